@@ -63,8 +63,8 @@ Public Module modPrv
 
         If strAktiven Then
             If wPatekaExe Is Nothing OrElse wPatekaExe.Trim = "" Then
-                ' Falls back to the startup folder with a trailing backslash.
-                wPatekaExe = Application.StartupPath & "\"
+                ' Falls back to the startup folder with a trailing separator.
+                wPatekaExe = Application.StartupPath & IO.Path.DirectorySeparatorChar
             End If
 
             Try
