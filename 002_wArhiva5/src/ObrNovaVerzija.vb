@@ -142,7 +142,7 @@ Public Class ObrNovaVerzija
                 useri = Zemi.VerServer.Substring(0, Zemi.VerServer.IndexOf(":"c))
                 pass = Zemi.VerServer.Substring(Zemi.VerServer.IndexOf(":"c) + 1, Zemi.VerServer.IndexOf("@"c) - Zemi.VerServer.IndexOf(":"c) - 1)
                 server = Zemi.VerServer.Substring(Zemi.VerServer.IndexOf("@"c) + 1)
-                wFtp = New FTPclient(Zemi.VerServer, useri, pass)
+                wFtp = New FTPclient(server, useri, pass)
             Else
                 wFtp = New FTPclient(Zemi.VerServer)
             End If
