@@ -167,7 +167,7 @@ Public Class BazaArhDefPotpis
     ''' <summary>
     ''' Loads by the given key. DodeliOdObj is raised whether or not the load succeeded.
     ''' </summary>
-    Public Function Podigni(ByVal pSifra_Oe As Int32, ByVal pRbr_Potpis As Int32, ByVal OpcPostoi As PodigniOpcii, ByRef NasaGreska As Greski) As Boolean
+    Public Overloads Function Podigni(ByVal pSifra_Oe As Int32, ByVal pRbr_Potpis As Int32, ByVal OpcPostoi As PodigniOpcii, ByRef NasaGreska As Greski) As Boolean
         bSifra_Oe = pSifra_Oe
         bRbr_Potpis = pRbr_Potpis
         Dim tmp As Boolean = Podigni(False, OpcPostoi, NasaGreska)

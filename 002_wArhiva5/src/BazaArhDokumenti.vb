@@ -757,7 +757,7 @@ Public Class BazaArhDokumenti
         Return True
     End Function
     '------------- Podigni (preku objektot) -----------------------------
-    Public Function Podigni(ByVal OpcPostoi As PodigniOpcii, ByRef NasaGreska As Greski) As Boolean
+    Public Overloads Function Podigni(ByVal OpcPostoi As PodigniOpcii, ByRef NasaGreska As Greski) As Boolean
         ' DodeliOdObj is raised after the call whatever its result.
         Podigni = Podigni(False, OpcPostoi, NasaGreska)
         RaiseEvent DodeliOdObj()

@@ -161,7 +161,7 @@ Public Class BazaKonfArhDokAvt
     ''' ParamKluc_OdParam reads them while the command is built. DodeliOdObj is raised whether or
     ''' not the load succeeded.
     ''' </summary>
-    Public Function Podigni(ByVal Sifra_Dok As String, ByVal Sifra_GrOe As String, ByVal Sifra_Nal As String, ByVal OpcPostoi As PodigniOpcii, ByRef NasaGreska As Greski) As Boolean
+    Public Overloads Function Podigni(ByVal Sifra_Dok As String, ByVal Sifra_GrOe As String, ByVal Sifra_Nal As String, ByVal OpcPostoi As PodigniOpcii, ByRef NasaGreska As Greski) As Boolean
         pSifra_Dok = Sifra_Dok
         pSifra_GrOe = Sifra_GrOe
         pSifra_Nal = Sifra_Nal

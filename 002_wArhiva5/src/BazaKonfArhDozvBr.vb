@@ -142,7 +142,7 @@ Public Class BazaKonfArhDozvBr
     ''' The keys are stored before the base Podigni runs, because ParamKluc_OdParam reads them while
     ''' the command is built. DodeliOdObj is raised after the load whatever the result.
     ''' </summary>
-    Public Function Podigni(ByVal Sifra_GrKor As String, ByVal Sifra_Oe As String, ByVal OpcPostoi As PodigniOpcii, ByRef NasaGreska As Greski) As Boolean
+    Public Overloads Function Podigni(ByVal Sifra_GrKor As String, ByVal Sifra_Oe As String, ByVal OpcPostoi As PodigniOpcii, ByRef NasaGreska As Greski) As Boolean
         pSifra_GrKor = Sifra_GrKor
         pSifra_Oe = Sifra_Oe
         Podigni = Podigni(False, OpcPostoi, NasaGreska)
