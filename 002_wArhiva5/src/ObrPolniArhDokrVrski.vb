@@ -83,7 +83,7 @@ Public Class ObrPolniArhDokrVrski
                     .Parameters.Add(New SqlClient.SqlParameter("@Sifra_Oe", ObjVoStr(txtSifra_Oe.Text)))
                 End If
                 If txtSifGrOe.Text <> "" Then
-                    .Parameters.Add(New SqlClient.SqlParameter("@Sif_GrOe", ObjVoStr(txtSifGrOe.Text)))
+                    .Parameters.Add(New SqlClient.SqlParameter("@Sif_GrOrg", ObjVoStr(txtSifGrOe.Text)))
                 End If
                 If txtSifDok.Text <> "" Then
                     .Parameters.Add(New SqlClient.SqlParameter("@Sifra_Dok", ObjVoStr(txtSifDok.Text)))
