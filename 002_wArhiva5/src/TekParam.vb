@@ -39,7 +39,7 @@ Public Class TekParam
             End If
         End Using
         Drzava = Pole("Drzava", "MK")
-        DelovGod = Pole("Delov_God", "")
+        DelovGod = Pole("DelovGod", "")
         DaliFtp = Pole("DaliFtp", "N")
         ResetirajPodvid = Pole("ResetirajPodvid", "N")
         StazVoMeseci = Pole("StazVoMeseci", "N")
