@@ -149,10 +149,11 @@ Public Class BazaKonfArhDokAvt
         End With
     End Sub
     Public Overrides Function KompletenKluc(ByVal GledajBroj As Boolean) As Boolean
-        If bSifra_Dok <> "" OrElse bSifra_GrOe <> "" OrElse bDelov_god <> "" OrElse bArh_Broj <> "" Then
-            KompletenKluc = False
-        Else
+        ' A row has a document or an order code; the other key parts may stay empty (0).
+        If bSifra_Dok <> "" OrElse bSifra_Nal <> "" Then
             KompletenKluc = True
+        Else
+            KompletenKluc = False
         End If
     End Function
 

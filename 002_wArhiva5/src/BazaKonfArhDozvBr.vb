@@ -131,10 +131,10 @@ Public Class BazaKonfArhDozvBr
         End With
     End Sub
     Public Overrides Function KompletenKluc(ByVal GledajBroj As Boolean) As Boolean
-        If bSifra_GrKor <> "" OrElse bSifra_Oe <> "" Then
-            KompletenKluc = False
-        Else
+        If bSifra_GrKor <> "" AndAlso bSifra_Oe <> "" Then
             KompletenKluc = True
+        Else
+            KompletenKluc = False
         End If
     End Function
 
@@ -193,9 +193,7 @@ Public Class BazaKonfArhDozvBr
         End Get
         Set(ByVal Value As String)
             bDelov_God = Value.Trim
-            If KompletenKluc(True) Then
-                SebePodigni()
-            End If
+            ObrabCepnat(True)
         End Set
     End Property
     Private bArh_Broj As String
@@ -205,9 +203,7 @@ Public Class BazaKonfArhDozvBr
         End Get
         Set(ByVal Value As String)
             bArh_Broj = Value.Trim
-            If KompletenKluc(True) Then
-                SebePodigni()
-            End If
+            ObrabCepnat(True)
         End Set
     End Property
 #End Region

@@ -93,6 +93,7 @@ Public Class MaskArhDefPotpis
         With MojDefPotpis
 
             txtSifra_Oe.Text = .Sifra_Oe.ToString()
+            txtRbr_Potpis.Text = .Rbr_Potpis.ToString()
             txtSifra_rab.Text = .Sifra_rab.ToString()
 
         End With

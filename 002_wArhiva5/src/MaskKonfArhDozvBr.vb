@@ -82,7 +82,7 @@ Partial Public Class MaskKonfArhDozvBr
         DodPoleOpis("m-oe", 6, lblSifra_Oe, txtSifra_Oe, lblImeSifra_OE, 10)
         DodPoleOpis("m-delovgod", 6, lblDelov_God, txtDelov_God, lblImeDelov_God, 10)
         DodPoleOpis("m-arhbroj", 6, lblArh_Broj, txtArh_Broj, lblImeArh_Broj, 10)
-        DodPoleOpis("m-oe", 6, lblOp, txtOperator, lblImeOp, 10)
+        DodPoleOpis("m-operator", 6, lblOp, txtOperator, lblImeOp, 10)
 
         ZavrsiGroup(520)
 

@@ -39,7 +39,6 @@ Public Class MaskOpst
         AddHandler cmdOtkazi.Click, Sub() Otkazi()
         AddHandler cmdPregled.Click, Sub() Pregled()
         AddHandler cmdKraj.Click, Sub() Close()
-        Me.Controls.Add(pnlKopcinja)
     End Sub
 
     Private Function Kopce(ByVal Ime As String, ByVal Natpis As String, ByVal Levo As Integer, ByVal Sirina As Integer) As Button
@@ -70,6 +69,7 @@ Public Class MaskOpst
 
     ''' <summary>Navigaciskite kopcinja se gledaat samo koga gi vodi Kluc.</summary>
     Protected Overrides Sub PoNacrtaj()
+        Me.Controls.Add(pnlKopcinja)
         Dim Navig As Boolean = MozeKopceNavig() AndAlso cmdPrv.Tag IsNot Nothing
         cmdPrv.Visible = Navig
         cmdNazad.Visible = Navig

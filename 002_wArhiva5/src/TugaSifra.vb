@@ -68,17 +68,24 @@ Public Class TugaSifra
         Me.New(KodTabela, Dolzina, Opis, Greska)
     End Sub
 
-    ''' <summary>Ja bara sifrata; True koga e prazna ili postoi (togas Text e kako vo tabelata).</summary>
-    Private Function Proveri() As Boolean
+    ''' <summary>
+    ''' Ja bara sifrata; True koga e prazna ili postoi (togas Text e kako vo tabelata, a imeto vo
+    ''' Opis). Javi: nepostoeckata sifra se oznacuva vo ErrorProvider.
+    ''' </summary>
+    Private Function Proveri(ByVal Javi As Boolean) As Boolean
         If Greska IsNot Nothing Then Greska.SetError(Me, "")
-        If Text.Trim = "" Then
-            If Opis IsNot Nothing Then Opis.Text = ""
-            Return True
-        End If
-        Dim Red() As String = Sifrarnici.ZemiRed(sKodTabela, Text)
+        If Opis IsNot Nothing Then Opis.Text = ""
+        If Text.Trim = "" Then Return True
+        Dim Red() As String
+        Dim Poraka As String = resTek.GetStrRob("nepostoi-sifra")
+        Try
+            Red = Sifrarnici.ZemiRed(sKodTabela, Text)
+        Catch ex As SqlException
+            Red = Nothing
+            Poraka = ex.Message
+        End Try
         If Red Is Nothing Then
-            If Opis IsNot Nothing Then Opis.Text = ""
-            If Greska IsNot Nothing Then Greska.SetError(Me, resTek.GetStrRob("nepostoi-sifra"))
+            If Javi AndAlso Greska IsNot Nothing Then Greska.SetError(Me, Poraka)
             Return False
         End If
         If Text <> Red(0) Then Text = Red(0)
@@ -87,18 +94,18 @@ Public Class TugaSifra
     End Function
 
     Public Overrides Function VoRed() As Boolean
-        Return Proveri()
+        Return Proveri(True)
     End Function
 
     Protected Overrides Sub OnValidating(ByVal e As System.ComponentModel.CancelEventArgs)
-        If Enabled AndAlso Not Me.ReadOnly AndAlso Not Proveri() Then e.Cancel = True
+        If Enabled AndAlso Not Me.ReadOnly AndAlso Not Proveri(True) Then e.Cancel = True
         MyBase.OnValidating(e)
     End Sub
 
     ''' <summary>Sifra postavena od kodot (zapis od bazata): imeto se pokazuva vednas.</summary>
     Protected Overrides Sub OnTextChanged(ByVal e As EventArgs)
         MyBase.OnTextChanged(e)
-        If Not Focused AndAlso cn IsNot Nothing AndAlso cn.State = ConnectionState.Open Then Proveri()
+        If Not Focused AndAlso cn IsNot Nothing AndAlso cn.State = ConnectionState.Open Then Proveri(False)
     End Sub
 
     Protected Overrides Sub OnKeyDown(ByVal e As KeyEventArgs)
@@ -157,7 +164,11 @@ Public Class Kluc
         Dim g As Greski
         Dim Sifra As String = Text.Trim
         If Sifra = "" Then Return
-        Obj.Podigni(Sifra, PodigniOpcii.PostoiNepostoi, g)
+        Try
+            Obj.Podigni(Sifra, PodigniOpcii.PostoiNepostoi, g)
+        Catch ex As Exception
+            g.Poraka = ex.Message
+        End Try
         If g.Poraka <> "" Then Msg.InternoPor(g.Poraka)
         sPodignat = Text
     End Sub
