@@ -5,6 +5,7 @@
 set -euo pipefail
 cd "$(dirname "$0")"
 dotnet build tests/wArhiva5.Tests/wArhiva5.Tests.vbproj -nologo -v q -clp:ErrorsOnly
+bash 002_wArhiva5/db/start.sh
 export MONO_IOMAP=all
 packages=$(dotnet nuget locals global-packages --list | sed 's/^global-packages: //')
 runner="$packages/nunit.consolerunner/3.16.3/tools/nunit3-console.exe"
