@@ -1,0 +1,128 @@
+Imports wArhiva5
+
+''' <summary>
+''' The six code-table jobs of the framework issue, each through its mask and data object as
+''' MeniAktSite.MeniAkt joins them: fields typed, the record saved through the base's save action,
+''' then loaded again by its key.
+''' </summary>
+<TestFixture>
+Public Class MaskSifrarniciTests
+
+    <OneTimeSetUp>
+    Public Sub Podgotvi()
+        TestForma.Pocni()
+        Sql("DELETE FROM OrgEd WHERE Sifra_Oe = 901")
+        Sql("INSERT INTO OrgEd (Sifra_Oe, ImeOE) VALUES (901, @p0)", "Тест ОЕ")
+        Sql("DELETE FROM Rabotnik WHERE Sifra_Rab = 901")
+        Sql("INSERT INTO Rabotnik (Sifra_Rab, ImeRab) VALUES (901, @p0)", "Тест Работник")
+        Sql("DELETE FROM GrOrg WHERE Sif_GrOrg = 'T9'")
+        Sql("INSERT INTO GrOrg (Sif_GrOrg, ImeGrOrg) VALUES ('T9', @p0)", "Тест група")
+        Sql("DELETE FROM TipDok WHERE Sifra_Dok = 901")
+        Sql("INSERT INTO TipDok (Sifra_Dok, ImeDok) VALUES (901, @p0)", "Тест документ")
+        Sql("DELETE FROM ArhVidDokum WHERE Sif_VidDok IN ('96', '97')")
+        Sql("INSERT INTO ArhVidDokum (Sif_VidDok, ImeVidDok) VALUES ('96', @p0)", "Вид за подвидови")
+        Sql("DELETE FROM ArhPodVidDok WHERE Sif_PodVid IN ('9601', '9602')")
+        Sql("INSERT INTO ArhPodVidDok (Sif_PodVid, ImePodVid, Sif_VidDok, Trajnost) VALUES ('9602', @p0, '96', 3)", "Подвид за конфигурација")
+    End Sub
+
+    <Test>
+    Public Sub VidoviDokumenti()
+        Dim f = OtvoriMaska(New MaskArhVidDokum(New BazaArhVidDokum, "a-arhviddokum"))
+        Vnesi(f, "txtSifra", "97")
+        Vnesi(f, "txtIme", "Тест вид")
+        Assert.IsTrue(f.Zacuvaj())
+        Assert.AreEqual("Тест вид", Sql("SELECT ImeVidDok FROM ArhVidDokum WHERE Sif_VidDok = '97'"))
+        Assert.AreEqual("", Pole(Of TextBox)(f, "txtIme").Text)
+        Vnesi(f, "txtSifra", "97")
+        Assert.AreEqual("Тест вид", Pole(Of TextBox)(f, "txtIme").Text)
+        f.Close()
+    End Sub
+
+    <Test>
+    Public Sub PodvidoviDokumenti()
+        Dim f = OtvoriMaska(New MaskArhPodVidDok(New BazaArhPodVidDok, "a-arhpodviddok"))
+        Vnesi(f, "txtSifra", "9601")
+        Vnesi(f, "txtImePodVid", "Тест подвид")
+        Vnesi(f, "txtSif_ArhVidDok", "96")
+        Assert.AreEqual("Вид за подвидови", Pole(Of Label)(f, "lblDodImeArhVid").Text)
+        Vnesi(f, "txtTrajnost", "5")
+        Vnesi(f, "txtPecPodBroevi", "D")
+        Vnesi(f, "txtNaslov1", "Наслов")
+        Assert.IsTrue(f.Zacuvaj())
+        Assert.AreEqual(5, Sql("SELECT Trajnost FROM ArhPodVidDok WHERE Sif_PodVid = '9601' AND Sif_VidDok = '96' AND Pec_PodBroevi = 'D'"))
+        Vnesi(f, "txtSifra", "9601")
+        Assert.AreEqual("Тест подвид", Pole(Of TextBox)(f, "txtImePodVid").Text)
+        Assert.AreEqual("96", Pole(Of TextBox)(f, "txtSif_ArhVidDok").Text)
+        Assert.AreEqual("Наслов", Pole(Of TextBox)(f, "txtNaslov1").Text)
+        f.Close()
+    End Sub
+
+    <Test>
+    Public Sub SostojbiDokumenti()
+        Sql("DELETE FROM ArhSostDok WHERE Sif_SostDok = 97")
+        Dim f = OtvoriMaska(New MaskArhSostDokum(New BazaArhSostDokum, "a-sostdok"))
+        Vnesi(f, "txtSifra", "97")
+        Vnesi(f, "txtIme", "Тест состојба")
+        Assert.IsTrue(f.Zacuvaj())
+        Vnesi(f, "txtSifra", "97")
+        Assert.AreEqual("Тест состојба", Pole(Of TextBox)(f, "txtIme").Text)
+        Assert.AreEqual("097", Pole(Of TextBox)(f, "txtSifra").Text)
+        f.Close()
+    End Sub
+
+    <Test>
+    Public Sub DefinicijaPotpisi()
+        Sql("DELETE FROM ArhDefPotpis WHERE Sifra_Oe = 901")
+        Dim f = OtvoriMaska(New MaskArhDefPotpis(New BazaArhDefPotpis, "a-arhdefpotpis"))
+        Vnesi(f, "txtSifra_Oe", "901")
+        Assert.AreEqual("Тест ОЕ", Pole(Of Label)(f, "lblImeOrg").Text)
+        Vnesi(f, "txtRbr_Potpis", "2")
+        Vnesi(f, "txtSifra_rab", "901")
+        Assert.IsTrue(f.Zacuvaj())
+        Assert.AreEqual(901, Sql("SELECT Sifra_rab FROM ArhDefPotpis WHERE Sifra_Oe = 901 AND Rbr_Potpis = 2"))
+        Assert.AreEqual("0", Pole(Of TextBox)(f, "txtRbr_Potpis").Text)
+        Vnesi(f, "txtSifra_Oe", "901")
+        Vnesi(f, "txtRbr_Potpis", "2")
+        Assert.AreEqual("901", Pole(Of TextBox)(f, "txtSifra_rab").Text)
+        Assert.AreEqual("Тест Работник", Pole(Of Label)(f, "lblImeRab").Text)
+        f.Close()
+    End Sub
+
+    <Test>
+    Public Sub KonfiguracijaAvtomatskoArhiviranje()
+        Sql("DELETE FROM KonfArhDokAvt WHERE Sifra_Dok = 901")
+        Dim f = OtvoriMaska(New MaskKonfArhDokAvt(New BazaKonfArhDokAvt, "a-konfarhdok"))
+        Vnesi(f, "txtSifGrOe", "T9")
+        Vnesi(f, "txtSifDok", "901")
+        Vnesi(f, "txtDelovGod", "2024")
+        Vnesi(f, "txtArhBroj", "15")
+        Vnesi(f, "txtSif_PodVidDok", "9602")
+        Assert.AreEqual("Подвид за конфигурација", Pole(Of Label)(f, "lblImePodVidDok").Text)
+        Assert.IsTrue(f.Zacuvaj())
+        Assert.AreEqual("9602", Sql("SELECT Sif_PodVid FROM KonfArhDokAvt WHERE Sifra_Dok = 901 AND Sif_GrOrg = 'T9' AND Sifra_Nal = 0 AND Arh_Broj = 15 AND Delov_God = 2024"))
+        Vnesi(f, "txtSifGrOe", "T9")
+        Vnesi(f, "txtSifDok", "901")
+        Vnesi(f, "txtDelovGod", "2024")
+        Vnesi(f, "txtArhBroj", "15")
+        Assert.AreEqual("9602", Pole(Of TextBox)(f, "txtSif_PodVidDok").Text)
+        f.Close()
+    End Sub
+
+    <Test>
+    Public Sub DozvoleniArhivskiBroevi()
+        Sql("DELETE FROM KonfArhDozvBr WHERE Sifra_Oe = 901")
+        Dim f = OtvoriMaska(New MaskKonfArhDozvBr(New BazaKonfArhDozvBr, "a-konfarhdozvbr"))
+        Vnesi(f, "txtSifra_GrKor", "db_owner")
+        Vnesi(f, "txtSifra_Oe", "901")
+        Vnesi(f, "txtDelov_God", "2024")
+        Vnesi(f, "txtArh_Broj", "100")
+        Assert.IsTrue(f.Zacuvaj())
+        Vnesi(f, "txtSifra_GrKor", "db_owner")
+        Vnesi(f, "txtSifra_Oe", "901")
+        Assert.AreEqual("100", Pole(Of TextBox)(f, "txtArh_Broj").Text)
+        Vnesi(f, "txtDelov_God", "2025")
+        Assert.IsTrue(f.Zacuvaj())
+        Assert.AreEqual("2025", Sql("SELECT Delov_God FROM KonfArhDozvBr WHERE Sifra_GrKor = 'db_owner' AND Sifra_Oe = 901 AND Arh_Broj = '100'"))
+        f.Close()
+    End Sub
+End Class

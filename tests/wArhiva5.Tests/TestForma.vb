@@ -1,0 +1,87 @@
+Imports System.Reflection
+Imports System.Data.SqlClient
+Imports wArhiva5
+
+''' <summary>
+''' Forms of the program driven as a user drives them: opened inside an MDI main window as
+''' MeniAktSite.MeniAkt opens them, fields typed and left (so they validate), dialogs answered.
+''' </summary>
+Public Module TestForma
+    ''' <summary>The shared connection and a plain MDI window as oForm.</summary>
+    Public Sub Pocni()
+        If modPrv.cn Is Nothing OrElse modPrv.cn.State <> ConnectionState.Open Then modPrv.cn = TestBaza.Otvori()
+        If modPrv.oForm Is Nothing OrElse modPrv.oForm.IsDisposed Then
+            modPrv.oForm = New Form With {.IsMdiContainer = True, .Size = New Size(1100, 800)}
+            modPrv.oForm.Show()
+        End If
+    End Sub
+
+    Public Function OtvoriMaska(Of T As Form)(ByVal Forma As T) As T
+        Forma.MdiParent = modPrv.oForm
+        Forma.Show()
+        Forma.Activate()
+        Osvezi()
+        Return Forma
+    End Function
+
+    Public Sub Osvezi()
+        For i As Integer = 1 To 5
+            Application.DoEvents()
+        Next
+    End Sub
+
+    Public Function Pole(Of T)(ByVal Forma As Object, ByVal Ime As String) As T
+        Dim Tip As Type = Forma.GetType()
+        Do
+            ' A WithEvents field is kept in _Name.
+            For Each Ime1 As String In New String() {Ime, "_" & Ime}
+                Dim f As FieldInfo = Tip.GetField(Ime1, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.DeclaredOnly)
+                If f IsNot Nothing Then Return CType(f.GetValue(Forma), T)
+            Next
+            Tip = Tip.BaseType
+        Loop While Tip IsNot Nothing
+        Throw New ArgumentException(Ime)
+    End Function
+
+    ''' <summary>Types into the field and leaves it with Enter; False when the field keeps the focus.</summary>
+    Public Function Vnesi(ByVal Forma As Form, ByVal Ime As String, ByVal Tekst As String) As Boolean
+        Dim c As Control = Pole(Of Control)(Forma, Ime)
+        Forma.ActiveControl = c
+        c.Text = Tekst
+        Forma.SelectNextControl(c, True, True, True, True)
+        Osvezi()
+        Return Not c.ContainsFocus
+    End Function
+
+    ''' <summary>Runs the action and answers the dialogs it shows; returns their texts.</summary>
+    Public Function Odgovori(ByVal Rez As DialogResult, ByVal Dejstvo As Action) As String
+        Dim Tekstovi As String = ""
+        Dim t As New Timer With {.Interval = 50}
+        AddHandler t.Tick, Sub()
+                               For Each f As Form In Application.OpenForms
+                                   If f.Modal Then
+                                       If TypeOf f Is MsgOsnova Then Tekstovi &= CType(f, MsgOsnova).Poraka & " " & CType(f, MsgOsnova).Poraka2 & "|"
+                                       f.DialogResult = Rez
+                                       Exit For
+                                   End If
+                               Next
+                           End Sub
+        t.Start()
+        Try
+            Dejstvo()
+        Finally
+            t.Stop()
+            t.Dispose()
+        End Try
+        Return Tekstovi
+    End Function
+
+    ''' <summary>A text batch with parameters @p0, @p1, ...; returns the first value.</summary>
+    Public Function Sql(ByVal Tekst As String, ParamArray Vrednosti() As Object) As Object
+        Dim Cmd As New SqlCommand(Tekst, modPrv.cn)
+        For i As Integer = 0 To Vrednosti.Length - 1
+            Cmd.Parameters.AddWithValue("@p" & i, Vrednosti(i))
+        Next
+        Return Cmd.ExecuteScalar()
+    End Function
+End Module
