@@ -1,0 +1,146 @@
+Imports wArhiva5
+
+''' <summary>
+''' The record cycle the code-table jobs rest on (MaskOpst, BazaOpstObj, Kluc, TugaSifra) and the
+''' privileges of the current account.
+''' </summary>
+<TestFixture>
+Public Class MaskOpstTests
+
+    ''' <summary>A document kind whose extra step after the insert fails.</summary>
+    Private Class VidDokSoGreska
+        Inherits BazaArhVidDokum
+        Protected Overrides Function DodatnoNov(ByVal MojCmd As SqlClient.SqlCommand) As Boolean
+            Return False
+        End Function
+    End Class
+
+    <OneTimeSetUp>
+    Public Sub Podgotvi()
+        TestForma.Pocni()
+    End Sub
+
+    <Test>
+    Public Sub PraznoPotrebnoPoleSeOdbiva()
+        Sql("DELETE FROM ArhVidDokum WHERE Sif_VidDok = '95'")
+        Dim f = OtvoriMaska(New MaskArhVidDokum(New BazaArhVidDokum, "a-arhviddokum"))
+        Vnesi(f, "txtSifra", "95")
+        Assert.IsFalse(f.Zacuvaj())
+        Dim txtIme As Control = Pole(Of Control)(f, "txtIme")
+        Assert.AreEqual(resTek.GetString("mora"), Pole(Of ErrorProvider)(f, "GreskaProv").GetError(txtIme))
+        Assert.AreEqual(0, CInt(Sql("SELECT COUNT(*) FROM ArhVidDokum WHERE Sif_VidDok = '95'")))
+        f.Close()
+    End Sub
+
+    <Test>
+    Public Sub ObjektotOdbivaZapisBezKluc()
+        Dim f = OtvoriMaska(New MaskArhDefPotpis(New BazaArhDefPotpis, "a-arhdefpotpis"))
+        Dim Ok As Boolean = True
+        Dim Poraka As String = Odgovori(DialogResult.Yes, Sub() Ok = f.Zacuvaj())
+        Assert.IsFalse(Ok)
+        StringAssert.Contains("Nedefiniran", Poraka)
+        f.Close()
+    End Sub
+
+    <Test>
+    Public Sub DrugoProveriAkcGoOtkazuvaZacuvuvanjeto()
+        Sql("DELETE FROM KonfArhDokAvt WHERE Sifra_Dok = 902")
+        Sql("DELETE FROM TipDok WHERE Sifra_Dok = 902")
+        Sql("INSERT INTO TipDok (Sifra_Dok, ImeDok) VALUES (902, 'Док')")
+        Sql("DELETE FROM TipNal WHERE Sifra_Nal = 902")
+        Sql("INSERT INTO TipNal (Sifra_Nal, ImeNal) VALUES (902, 'Нал')")
+        Dim f = OtvoriMaska(New MaskKonfArhDokAvt(New BazaKonfArhDokAvt, "a-konfarhdok"))
+        Vnesi(f, "txtSifDok", "902")
+        Vnesi(f, "txtSifNal", "902")
+        Vnesi(f, "txtDelovGod", "2024")
+        Dim Ok As Boolean = True
+        Odgovori(DialogResult.OK, Sub() Ok = f.Zacuvaj())
+        Assert.IsFalse(Ok)
+        Assert.AreEqual(0, CInt(Sql("SELECT COUNT(*) FROM KonfArhDokAvt WHERE Sifra_Dok = 902")))
+        f.Close()
+    End Sub
+
+    <Test>
+    Public Sub IzmenaPaBrisenjeSoPotvrda()
+        Sql("DELETE FROM ArhVidDokum WHERE Sif_VidDok = '94'")
+        Sql("INSERT INTO ArhVidDokum (Sif_VidDok, ImeVidDok) VALUES ('94', 'Старо')")
+        Dim f = OtvoriMaska(New MaskArhVidDokum(New BazaArhVidDokum, "a-arhviddokum"))
+        Vnesi(f, "txtSifra", "94")
+        Vnesi(f, "txtIme", "Ново")
+        Assert.IsTrue(f.Zacuvaj())
+        Assert.AreEqual("Ново", Sql("SELECT ImeVidDok FROM ArhVidDokum WHERE Sif_VidDok = '94'"))
+        Vnesi(f, "txtSifra", "94")
+        Odgovori(DialogResult.No, Sub() f.Brisi())
+        Assert.AreEqual(1, CInt(Sql("SELECT COUNT(*) FROM ArhVidDokum WHERE Sif_VidDok = '94'")))
+        Dim Prasanje As String = Odgovori(DialogResult.Yes, Sub() f.Brisi())
+        StringAssert.Contains("избрише", Prasanje)
+        Assert.AreEqual(0, CInt(Sql("SELECT COUNT(*) FROM ArhVidDokum WHERE Sif_VidDok = '94'")))
+        Assert.AreEqual("", Pole(Of Control)(f, "txtSifra").Text)
+        f.Close()
+    End Sub
+
+    <Test>
+    Public Sub NeuspesenDodatenCekorGoVrakaZapisot()
+        Sql("DELETE FROM ArhVidDokum WHERE Sif_VidDok = '93'")
+        Dim Obj As New VidDokSoGreska
+        Dim g As Greski
+        Obj.Podigni("93", PodigniOpcii.PostoiNepostoi, g)
+        Obj.ImeVidDok = "Се враќа"
+        Assert.IsFalse(Obj.Zacuvaj(g))
+        Assert.AreNotEqual("", g.Poraka)
+        Assert.AreEqual(SostDataObj.Nov, Obj.Sostojba)
+        Assert.AreEqual(0, CInt(Sql("SELECT COUNT(*) FROM ArhVidDokum WHERE Sif_VidDok = '93'")))
+    End Sub
+
+    <Test>
+    Public Sub NavigacijaDoKraevite()
+        Sql("DELETE FROM ArhVidDokum WHERE Sif_VidDok IN ('00', 'ZZ')")
+        Sql("INSERT INTO ArhVidDokum (Sif_VidDok, ImeVidDok) VALUES ('00', 'Прв'), ('ZZ', 'Последен')")
+        Dim f = OtvoriMaska(New MaskArhVidDokum(New BazaArhVidDokum, "a-arhviddokum"))
+        Dim txtSifra As Control = Pole(Of Control)(f, "txtSifra")
+        Dim txtIme As Control = Pole(Of Control)(f, "txtIme")
+        Pole(Of Button)(f, "cmdPrv").PerformClick()
+        Assert.AreEqual("00", txtSifra.Text)
+        Assert.AreEqual("Прв", txtIme.Text)
+        Pole(Of Button)(f, "cmdNazad").PerformClick()
+        Assert.AreEqual("00", txtSifra.Text)
+        Pole(Of Button)(f, "cmdNapred").PerformClick()
+        Assert.AreEqual(Sql("SELECT MIN(Sif_VidDok) FROM ArhVidDokum WHERE Sif_VidDok > '00'"), txtSifra.Text)
+        Pole(Of Button)(f, "cmdPosleden").PerformClick()
+        Assert.AreEqual("Последен", txtIme.Text)
+        Pole(Of Button)(f, "cmdNapred").PerformClick()
+        Assert.AreEqual("ZZ", txtSifra.Text)
+        f.Close()
+    End Sub
+
+    <Test>
+    Public Sub NepostoeckaTugaSifraSeOdbiva()
+        Sql("DELETE FROM ArhVidDokum WHERE Sif_VidDok = '88'")
+        Dim f = OtvoriMaska(New MaskArhPodVidDok(New BazaArhPodVidDok, "a-arhpodviddok"))
+        Vnesi(f, "txtSifra", "9603")
+        Vnesi(f, "txtImePodVid", "Подвид")
+        Dim Izleze As Boolean = Vnesi(f, "txtSif_ArhVidDok", "88")
+        Dim txtVid As Control = Pole(Of Control)(f, "txtSif_ArhVidDok")
+        Assert.AreEqual(resTek.GetString("nepostoi-sifra"), Pole(Of ErrorProvider)(f, "GreskaProv").GetError(txtVid))
+        Assert.AreEqual("", Pole(Of BazaArhPodVidDok)(f, "MojPodVidDok").Sif_VidDok)
+        Assert.IsFalse(Izleze)
+        txtVid.Text = ""
+        f.Close()
+    End Sub
+
+    <Test>
+    Public Sub DozvolaPoRedVoPrivilegiiIliPoDefault()
+        Sql("DELETE FROM Privilegii WHERE Sifra_GrKor = 'db_owner' AND Moznost = 'a-sostdok'")
+        Assert.IsTrue(New Korisnik("arhiva").ImaDozvola("a-sostdok", Korisnik.TipOperacija.Vleguvanje))
+        Sql("INSERT INTO Privilegii (Sifra_GrKor, Moznost, Vleguvanje) VALUES ('db_owner', 'a-sostdok', 'N')")
+        Try
+            Dim Kor As New Korisnik("arhiva")
+            Assert.AreEqual("db_owner", Korisnik.OdrGrupaKorisnici)
+            Assert.IsFalse(Kor.ImaDozvola("a-sostdok", Korisnik.TipOperacija.Vleguvanje))
+            Assert.IsTrue(Kor.ImaDozvola("a-arhviddokum", Korisnik.TipOperacija.Vleguvanje))
+            Assert.IsFalse(Kor.ImaDozvola("qwe", Korisnik.TipOperacija.Vleguvanje))
+        Finally
+            Sql("DELETE FROM Privilegii WHERE Sifra_GrKor = 'db_owner' AND Moznost = 'a-sostdok'")
+        End Try
+    End Sub
+End Class
