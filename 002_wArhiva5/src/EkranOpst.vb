@@ -80,6 +80,9 @@ Public Class EkranOpst
                 Vis = Math.Max(Vis, c.Bottom + 15)
             ElseIf c.Dock = DockStyle.Bottom Then
                 Dolu += c.Height
+                For Each k As Control In c.Controls
+                    If k.Visible Then Sir = Math.Max(Sir, k.Right + 10)
+                Next
             End If
         Next
         Me.ClientSize = New Size(Sir, Vis + Dolu)
@@ -98,6 +101,16 @@ Public Class EkranOpst
         e.SuppressKeyPress = True
     End Sub
 
+    ''' <summary>
+    ''' Go pomestuva fokusot na kopceto, za da se proveri (Validating/Validated) aktivnoto pole kako
+    ''' pri klik; False koga poleto ne go pusta fokusot.
+    ''' </summary>
+    Protected Function PotvrdiAktivno(ByVal Kopce As Control) As Boolean
+        If ActiveControl Is Kopce Then Return True
+        ActiveControl = Kopce
+        Return ActiveControl Is Kopce
+    End Function
+
     Protected Shared Function Tekst(ByVal Kod As String) As String
         If Kod = "" Then Return ""
         Return resTek.GetStrRob(Kod)
@@ -108,7 +121,7 @@ Public Class EkranOpst
         If KodNaslov <> "" Then Me.Text = Tekst(KodNaslov)
         Me.Font = New Font(ImeFont, GolFont)
         SirinaForma = Sirina
-        SirZnak = Math.Max(7, TextRenderer.MeasureText("0", Me.Font).Width - 2)
+        SirZnak = TextRenderer.MeasureText("0000000000", Me.Font).Width \ 10 + 1
         Gore = KonfPrvGoreY
     End Sub
 
@@ -196,7 +209,7 @@ Public Class EkranOpst
             Lbl.Text = Tekst(KodLabela)
             Lbl.AutoSize = False
             Lbl.TextAlign = ContentAlignment.MiddleLeft
-            Lbl.SetBounds(X, RedGore, SirL - 4, VisRed - 4)
+            Lbl.SetBounds(X, RedGore, SirL - 4, Math.Max(Pole.Height, 20))
             Kont.Controls.Add(Lbl)
         End If
         Pole.Location = New Point(X + SirL, RedGore)
@@ -214,7 +227,7 @@ Public Class EkranOpst
         Lbl.Text = Tekst1
         Lbl.AutoSize = False
         Lbl.TextAlign = ContentAlignment.MiddleLeft
-        Lbl.SetBounds(RedDesno + 6, RedGore, Sirina, VisRed - 4)
+        Lbl.SetBounds(RedDesno + 6, RedGore, Sirina, 20)
         Kont.Controls.Add(Lbl)
         RedDesno = Lbl.Right
     End Sub
@@ -241,7 +254,7 @@ Public Class EkranOpst
     ''' <summary>Pole so sifra i labela za imeto do nego.</summary>
     Protected Sub DodPoleOpis(ByVal KodLabela As String, ByVal Dolzina As Integer, ByVal Lbl As Label, ByVal Pole As Control, ByVal LblOpis As Label, ByVal DolzinaOpis As Integer)
         DodPole(KodLabela, Dolzina, Lbl, Pole)
-        DodLabelaDesno(LblOpis, "", SirinaPole(DolzinaOpis))
+        DodLabelaDesno(LblOpis, "", Math.Max(SirinaPole(DolzinaOpis), 160))
     End Sub
 
     Protected Sub DodPoleMe(ByVal KodLabela As String, ByVal Dolzina As Integer, ByVal Lbl As Label, ByVal Pole As Control)

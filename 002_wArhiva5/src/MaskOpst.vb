@@ -23,15 +23,15 @@ Public Class MaskOpst
         pnlKopcinja = New Panel
         pnlKopcinja.Dock = DockStyle.Bottom
         pnlKopcinja.Height = 38
-        cmdPrv = Kopce("cmdPrv", "|<", 10, 40)
-        cmdNazad = Kopce("cmdNazad", "<", 52, 40)
-        cmdNapred = Kopce("cmdNapred", ">", 94, 40)
-        cmdPosleden = Kopce("cmdPosleden", ">|", 136, 40)
-        cmdZacuvaj = Kopce("cmdZacuvaj", resTek.GetStrRob("c-zacuvaj"), 190, 100)
-        cmdBrisi = Kopce("cmdBrisi", resTek.GetStrRob("c-brisi") & " F8", 294, 90)
-        cmdOtkazi = Kopce("cmdOtkazi", resTek.GetStrRob("c-otkazi"), 388, 90)
-        cmdPregled = Kopce("cmdPregled", resTek.GetStrRob("c-pregled"), 482, 90)
-        cmdKraj = Kopce("cmdKraj", resTek.GetStrRob("c-kraj"), 576, 80)
+        cmdPrv = Kopce("cmdPrv", "|<", 40)
+        cmdNazad = Kopce("cmdNazad", "<", 40)
+        cmdNapred = Kopce("cmdNapred", ">", 40)
+        cmdPosleden = Kopce("cmdPosleden", ">|", 40)
+        cmdZacuvaj = Kopce("cmdZacuvaj", resTek.GetStrRob("c-zacuvaj"), 100)
+        cmdBrisi = Kopce("cmdBrisi", resTek.GetStrRob("c-brisi") & " F8", 90)
+        cmdOtkazi = Kopce("cmdOtkazi", resTek.GetStrRob("c-otkazi"), 90)
+        cmdPregled = Kopce("cmdPregled", resTek.GetStrRob("c-pregled"), 90)
+        cmdKraj = Kopce("cmdKraj", resTek.GetStrRob("c-kraj"), 80)
         cmdOtkazi.CausesValidation = False
         cmdKraj.CausesValidation = False
         AddHandler cmdZacuvaj.Click, Sub() Zacuvaj()
@@ -41,11 +41,11 @@ Public Class MaskOpst
         AddHandler cmdKraj.Click, Sub() Close()
     End Sub
 
-    Private Function Kopce(ByVal Ime As String, ByVal Natpis As String, ByVal Levo As Integer, ByVal Sirina As Integer) As Button
+    Private Function Kopce(ByVal Ime As String, ByVal Natpis As String, ByVal Sirina As Integer) As Button
         Dim k As New Button
         k.Name = Ime
         k.Text = Natpis
-        k.SetBounds(Levo, 6, Sirina, 26)
+        k.SetBounds(0, 6, Sirina, 26)
         pnlKopcinja.Controls.Add(k)
         Return k
     End Function
@@ -76,6 +76,13 @@ Public Class MaskOpst
         cmdNapred.Visible = Navig
         cmdPosleden.Visible = Navig
         cmdPregled.Visible = MozeKopcePregled()
+        Dim x As Integer = 10
+        For Each k As Button In New Button() {cmdPrv, cmdNazad, cmdNapred, cmdPosleden, cmdZacuvaj, cmdBrisi, cmdOtkazi, cmdPregled, cmdKraj}
+            If k.Visible Then
+                k.Left = x
+                x = k.Right + IIf(k Is cmdPosleden, 14, 4)
+            End If
+        Next
     End Sub
 
     Protected Overrides Sub OnKeyDown(ByVal e As KeyEventArgs)
@@ -95,7 +102,7 @@ Public Class MaskOpst
     ''' zapis vo bazata; po uspeh OdPocetok.
     ''' </summary>
     Public Function Zacuvaj() As Boolean
-        If Not Me.Validate() Then Return False
+        If Not PotvrdiAktivno(cmdZacuvaj) Then Return False
         If Not DrugoProveriAkc() Then Return False
         Dim Pole As OpstTextBox = PoleNeVoRed(Me)
         If Pole IsNot Nothing Then

@@ -44,7 +44,7 @@ Public Class frmMatic
             End Using
         End If
         For Each k As DataColumn In Tabela.Columns
-            lsvMatic.Columns.Add(k.ColumnName, IIf(k.Ordinal = 0, 100, 320))
+            lsvMatic.Columns.Add(resTek.GetStrRob(k.ColumnName), IIf(k.Ordinal = 0, 100, 320))
         Next
         For Each Red As DataRow In Tabela.Rows
             Dim Item As New ListViewItem(Konv.ObjVoStr(Red(0)).Trim)
