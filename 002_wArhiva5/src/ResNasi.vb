@@ -25,7 +25,9 @@ End Class
 
 Public Class ResNasi
     Private Shared Function Resurs(ByVal Ime As String) As ResourceManager
-        Return New ResourceManager("wArhiva5." & Ime, GetType(ResNasi).Assembly)
+        Dim rm As New ResourceManager("wArhiva5." & Ime, GetType(ResNasi).Assembly)
+        rm.IgnoreCase = True
+        Return rm
     End Function
 
     Private Shared rMeni As ResourceManager = Resurs("ResMeni")

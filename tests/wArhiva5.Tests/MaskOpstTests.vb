@@ -22,13 +22,13 @@ Public Class MaskOpstTests
 
     <Test>
     Public Sub PraznoPotrebnoPoleSeOdbiva()
-        Sql("DELETE FROM ArhVidDokum WHERE Sif_VidDok = '95'")
+        Sql("DELETE FROM ArhVidDokum WHERE Sif_VidDok = '75'")
         Dim f = OtvoriMaska(New MaskArhVidDokum(New BazaArhVidDokum, "a-arhviddokum"))
-        Vnesi(f, "txtSifra", "95")
+        Vnesi(f, "txtSifra", "75")
         Assert.IsFalse(f.Zacuvaj())
         Dim txtIme As Control = Pole(Of Control)(f, "txtIme")
         Assert.AreEqual(resTek.GetString("mora"), Pole(Of ErrorProvider)(f, "GreskaProv").GetError(txtIme))
-        Assert.AreEqual(0, CInt(Sql("SELECT COUNT(*) FROM ArhVidDokum WHERE Sif_VidDok = '95'")))
+        Assert.AreEqual(0, CInt(Sql("SELECT COUNT(*) FROM ArhVidDokum WHERE Sif_VidDok = '75'")))
         f.Close()
     End Sub
 
@@ -44,52 +44,52 @@ Public Class MaskOpstTests
 
     <Test>
     Public Sub DrugoProveriAkcGoOtkazuvaZacuvuvanjeto()
-        Sql("DELETE FROM KonfArhDokAvt WHERE Sifra_Dok = 902")
-        Sql("DELETE FROM TipDok WHERE Sifra_Dok = 902")
-        Sql("INSERT INTO TipDok (Sifra_Dok, ImeDok) VALUES (902, 'Док')")
-        Sql("DELETE FROM TipNal WHERE Sifra_Nal = 902")
-        Sql("INSERT INTO TipNal (Sifra_Nal, ImeNal) VALUES (902, 'Нал')")
+        Sql("DELETE FROM KonfArhDokAvt WHERE Sifra_Dok = 772")
+        Sql("DELETE FROM TipDok WHERE Sifra_Dok = 772")
+        Sql("INSERT INTO TipDok (Sifra_Dok, ImeDok) VALUES (772, 'Док')")
+        Sql("DELETE FROM TipNal WHERE Sifra_Nal = 772")
+        Sql("INSERT INTO TipNal (Sifra_Nal, ImeNal) VALUES (772, 'Нал')")
         Dim f = OtvoriMaska(New MaskKonfArhDokAvt(New BazaKonfArhDokAvt, "a-konfarhdok"))
-        Vnesi(f, "txtSifDok", "902")
-        Vnesi(f, "txtSifNal", "902")
+        Vnesi(f, "txtSifDok", "772")
+        Vnesi(f, "txtSifNal", "772")
         Vnesi(f, "txtDelovGod", "2024")
         Dim Ok As Boolean = True
         Odgovori(DialogResult.OK, Sub() Ok = f.Zacuvaj())
         Assert.IsFalse(Ok)
-        Assert.AreEqual(0, CInt(Sql("SELECT COUNT(*) FROM KonfArhDokAvt WHERE Sifra_Dok = 902")))
+        Assert.AreEqual(0, CInt(Sql("SELECT COUNT(*) FROM KonfArhDokAvt WHERE Sifra_Dok = 772")))
         f.Close()
     End Sub
 
     <Test>
     Public Sub IzmenaPaBrisenjeSoPotvrda()
-        Sql("DELETE FROM ArhVidDokum WHERE Sif_VidDok = '94'")
-        Sql("INSERT INTO ArhVidDokum (Sif_VidDok, ImeVidDok) VALUES ('94', 'Старо')")
+        Sql("DELETE FROM ArhVidDokum WHERE Sif_VidDok = '74'")
+        Sql("INSERT INTO ArhVidDokum (Sif_VidDok, ImeVidDok) VALUES ('74', 'Старо')")
         Dim f = OtvoriMaska(New MaskArhVidDokum(New BazaArhVidDokum, "a-arhviddokum"))
-        Vnesi(f, "txtSifra", "94")
+        Vnesi(f, "txtSifra", "74")
         Vnesi(f, "txtIme", "Ново")
         Assert.IsTrue(f.Zacuvaj())
-        Assert.AreEqual("Ново", Sql("SELECT ImeVidDok FROM ArhVidDokum WHERE Sif_VidDok = '94'"))
-        Vnesi(f, "txtSifra", "94")
+        Assert.AreEqual("Ново", Sql("SELECT ImeVidDok FROM ArhVidDokum WHERE Sif_VidDok = '74'"))
+        Vnesi(f, "txtSifra", "74")
         Odgovori(DialogResult.No, Sub() f.Brisi())
-        Assert.AreEqual(1, CInt(Sql("SELECT COUNT(*) FROM ArhVidDokum WHERE Sif_VidDok = '94'")))
+        Assert.AreEqual(1, CInt(Sql("SELECT COUNT(*) FROM ArhVidDokum WHERE Sif_VidDok = '74'")))
         Dim Prasanje As String = Odgovori(DialogResult.Yes, Sub() f.Brisi())
         StringAssert.Contains("избрише", Prasanje)
-        Assert.AreEqual(0, CInt(Sql("SELECT COUNT(*) FROM ArhVidDokum WHERE Sif_VidDok = '94'")))
+        Assert.AreEqual(0, CInt(Sql("SELECT COUNT(*) FROM ArhVidDokum WHERE Sif_VidDok = '74'")))
         Assert.AreEqual("", Pole(Of Control)(f, "txtSifra").Text)
         f.Close()
     End Sub
 
     <Test>
     Public Sub NeuspesenDodatenCekorGoVrakaZapisot()
-        Sql("DELETE FROM ArhVidDokum WHERE Sif_VidDok = '93'")
+        Sql("DELETE FROM ArhVidDokum WHERE Sif_VidDok = '73'")
         Dim Obj As New VidDokSoGreska
         Dim g As Greski
-        Obj.Podigni("93", PodigniOpcii.PostoiNepostoi, g)
+        Obj.Podigni("73", PodigniOpcii.PostoiNepostoi, g)
         Obj.ImeVidDok = "Се враќа"
         Assert.IsFalse(Obj.Zacuvaj(g))
         Assert.AreNotEqual("", g.Poraka)
         Assert.AreEqual(SostDataObj.Nov, Obj.Sostojba)
-        Assert.AreEqual(0, CInt(Sql("SELECT COUNT(*) FROM ArhVidDokum WHERE Sif_VidDok = '93'")))
+        Assert.AreEqual(0, CInt(Sql("SELECT COUNT(*) FROM ArhVidDokum WHERE Sif_VidDok = '73'")))
     End Sub
 
     <Test>
@@ -115,11 +115,11 @@ Public Class MaskOpstTests
 
     <Test>
     Public Sub NepostoeckaTugaSifraSeOdbiva()
-        Sql("DELETE FROM ArhVidDokum WHERE Sif_VidDok = '88'")
+        Sql("DELETE FROM ArhVidDokum WHERE Sif_VidDok = '72'")
         Dim f = OtvoriMaska(New MaskArhPodVidDok(New BazaArhPodVidDok, "a-arhpodviddok"))
-        Vnesi(f, "txtSifra", "9603")
+        Vnesi(f, "txtSifra", "7603")
         Vnesi(f, "txtImePodVid", "Подвид")
-        Dim Izleze As Boolean = Vnesi(f, "txtSif_ArhVidDok", "88")
+        Dim Izleze As Boolean = Vnesi(f, "txtSif_ArhVidDok", "72")
         Dim txtVid As Control = Pole(Of Control)(f, "txtSif_ArhVidDok")
         Assert.AreEqual(resTek.GetString("nepostoi-sifra"), Pole(Of ErrorProvider)(f, "GreskaProv").GetError(txtVid))
         Assert.AreEqual("", Pole(Of BazaArhPodVidDok)(f, "MojPodVidDok").Sif_VidDok)
