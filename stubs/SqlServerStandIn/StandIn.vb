@@ -156,8 +156,10 @@ Class Veza
 
     ' Transaction manager request: begin, commit, rollback.
     Sub Tm(p As Byte())
-        Dim Vid = Cit16(p, BitConverter.ToInt32(p, 0))
-        If Vid = 5 Then
+        Dim i = BitConverter.ToInt32(p, 0), Vid = Cit16(p, i)
+        If Vid = 5 Then ' begin, with the isolation level of BeginTransaction (0 = unspecified)
+            Dim Nivo = {"", "READ UNCOMMITTED", "READ COMMITTED", "REPEATABLE READ", "SERIALIZABLE"}
+            If p(i + 2) > 0 AndAlso p(i + 2) < 5 Then Mdb("SET TRANSACTION ISOLATION LEVEL " & Nivo(p(i + 2)))
             Mdb("START TRANSACTION")
             Tx = Interlocked.Increment(Brojac)
             B(&HE3) : U16(11) : B(8) : B(8) : I64(Tx) : B(0)
