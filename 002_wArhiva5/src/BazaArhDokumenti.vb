@@ -197,7 +197,7 @@ Public Class BazaArhDokumenti
         ' was loaded.
         If DaliPodigniSlika Then
             Call BrisiDocSlika(MojCmd)
-        Else
+        ElseIf DaliPodigniBrowser Then
             Call BrisiDrugiDoc(MojCmd)
         End If
 
@@ -451,6 +451,7 @@ Public Class BazaArhDokumenti
 
             Dim ftpStartuvaj As New wFtpClient(RacunarFTP, bUsername, bPassword)
             result = ftpStartuvaj.Download(A06 & "/" & Ftp, bPatekaExe & "ArhTempDoc\" & Ftp, True)
+            bDokumenti(i).PodatokDok = IO.File.ReadAllBytes(bPatekaExe & "ArhTempDoc\" & Ftp)
             bDokumenti(i).PatekaDokLocal = patekaLocal & Ftp
             bDokumenti(i).PatekaDokTemp = patekaLocal & Ftp
         Catch eError As Exception
@@ -654,12 +655,12 @@ Public Class BazaArhDokumenti
                     End With
                 End If
             Else
-                bImaseDrDok = False
+                bImaseArhDokrVrski = False
             End If
 
         Catch ex As Exception
             Try
-                bImaseDrDok = False
+                bImaseArhDokrVrski = False
             Catch ex2 As Exception
             End Try
         End Try
@@ -896,7 +897,8 @@ Public Class BazaArhDokumenti
 
         ' This works only when DaliPodigniBrowser is on. It removes the zero-based entry
         ' kojDokument by copying the others in order, and an index outside the array removes
-        ' nothing. Removing the only entry leaves bDokumenti as Nothing. Stored files change only
+        ' nothing. Removing the only entry leaves bDokumenti as Nothing and the record without
+        ' attachments. Stored files change only
         ' on the next save, when an update rewrites all of them from this array.
         If DaliPodigniBrowser Then
             If UBound(bDokumenti) >= 0 Then
@@ -912,6 +914,7 @@ Public Class BazaArhDokumenti
                     End If
                 Next
                 bDokumenti = noviDokumenti
+                bImaseDrDok = noviDokumenti IsNot Nothing
             End If
         End If
     End Sub

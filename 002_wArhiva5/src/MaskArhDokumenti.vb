@@ -531,42 +531,36 @@ Public Class MaskArhDokumenti
                         Koefic = mojRandom.Next
                         imeFajlTemp = "ArhDok" & Koefic.ToString
                     End If
-                    ' An existing temp file with the same name is reused without rewriting. A
-                    ' different document with that name shows the stored file.
-                    If File.Exists(patekaTemp & imeFajlTemp) Then
+                    ' The temp file is written afresh, so a same-named file of another record
+                    ' does not stay in its place.
+                    Try
+
+                        Dim Buflen As Integer = 1024
+                        Dim PrivremenoOdlozi As New MemoryStream(.DrugiDokumenti(i).PodatokDok)
+
+                        Dim PrivremenoCitaj As Stream = File.Create(patekaTemp & imeFajlTemp)
+                        ' A VB array bound is the last index, so this holds 1025 bytes. Only
+                        ' the first 1024 are used per read.
+                        Dim bojta(Buflen) As Byte
+                        ReDim bojta(Buflen)
+                        Dim Rabota As Boolean = True
+                        Do While Rabota
+                            Dim KolkuProcitao = PrivremenoOdlozi.Read(bojta, 0, Buflen)
+                            If KolkuProcitao > 0 Then
+                                PrivremenoCitaj.Write(bojta, 0, KolkuProcitao)
+                                Rabota = True
+                            Else
+                                Rabota = False
+                            End If
+                        Loop
+
+                        PrivremenoOdlozi.Close()
+                        PrivremenoCitaj.Close()
                         .DrugiDokumenti(i).PatekaDokTemp = patekaTemp & imeFajlTemp
-                    Else
-                        Try
 
-                            Dim Buflen As Integer = 1024
-                            Dim PrivremenoOdlozi As New MemoryStream(.DrugiDokumenti(i).PodatokDok)
-
-                            ' OpenWrite does not truncate, which is harmless here because this
-                            ' branch runs only when the file does not exist yet.
-                            Dim PrivremenoCitaj As Stream = File.OpenWrite(patekaTemp & imeFajlTemp)
-                            ' A VB array bound is the last index, so this holds 1025 bytes. Only
-                            ' the first 1024 are used per read.
-                            Dim bojta(Buflen) As Byte
-                            ReDim bojta(Buflen)
-                            Dim Rabota As Boolean = True
-                            Do While Rabota
-                                Dim KolkuProcitao = PrivremenoOdlozi.Read(bojta, 0, Buflen)
-                                If KolkuProcitao > 0 Then
-                                    PrivremenoCitaj.Write(bojta, 0, KolkuProcitao)
-                                    Rabota = True
-                                Else
-                                    Rabota = False
-                                End If
-                            Loop
-
-                            PrivremenoOdlozi.Close()
-                            PrivremenoCitaj.Close()
-                            .DrugiDokumenti(i).PatekaDokTemp = patekaTemp & imeFajlTemp
-
-                        Catch ex As Exception
-                            MsgBox("Nemozam da zacuvam privremeno : " & ex.Message)
-                        End Try
-                    End If
+                    Catch ex As Exception
+                        MsgBox("Nemozam da zacuvam privremeno : " & ex.Message)
+                    End Try
                 Next
             End With
             ZacuvajLokalno = True
@@ -958,7 +952,7 @@ Public Class MaskArhDokumenti
 
     End Sub
 
-    Private Sub txtVaznost_Dok_Validated(ByVal sender As Object, ByVal e As EventArgs) Handles txtPatekaDok.Validated
+    Private Sub txtVaznost_Dok_Validated(ByVal sender As Object, ByVal e As EventArgs) Handles txtVaznost_Dok.Validated
         MojarhDokumenti.Vaznost_Dok = txtVaznost_Dok.Value
     End Sub
 

@@ -74,7 +74,7 @@ Public Class UnvPreglarhBroj
     Public Shared Function PodigniArhivskiDokument(ByVal Delov_God As String, ByVal Arh_Broj As String, ByVal PodBroevi As String, ByVal cnTek As SqlClient.SqlConnection, ByVal Naslov As String) As Boolean
 
         Dim bDokumentiPateka() As String
-        Dim TmpPatekaExe As String = "C:\ib\temp\"
+        Dim TmpPatekaExe As String = Zemi.ZemiKonfig("PatekaTemp")
 
         Try
             If PodigniPatekiArhDokument(Delov_God, Arh_Broj, PodBroevi, cnTek, TmpPatekaExe, bDokumentiPateka) Then
@@ -150,6 +150,11 @@ Public Class UnvPreglarhBroj
                                 bDokumenti(i).PatekaDokLocal = ObjVoStr(.Rows(i)("PatekaDoc"))
                                 bDokumenti(i).PodatokDok = CType(.Rows(i)("SlikaDoc"), Byte())
                                 brDoc += 1
+                            ElseIf ObjVoStr(.Rows(i)("PatekaDoc")).StartsWith("ftp") Then
+                                ' Datotekata e na FTP serverot (TekParam.DaliFtp = "D")
+                                bDokumenti(i).PatekaDokLocal = ObjVoStr(.Rows(i)("PatekaDoc"))
+                                bDokumenti(i).PodatokDok = PrezemiFTP(bDokumenti(i).PatekaDokLocal)
+                                brDoc += 1
                             End If
                         Next
                     End With
@@ -170,6 +175,15 @@ Public Class UnvPreglarhBroj
 
         Return PodigniArhDokument
 
+    End Function
+
+    Private Shared Function PrezemiFTP(ByVal PatekaFTP As String) As Byte()
+        Dim Adresa As New Uri(PatekaFTP)
+        Dim Privremeno As String = IO.Path.GetTempFileName()
+        Dim Ftp As New Utilities.FTP.wFtpClient(Adresa.Authority, TekParam.ZemiStr("username"), TekParam.ZemiStr("pass"))
+        Ftp.Download(Adresa.AbsolutePath.TrimStart("/"c), Privremeno, True)
+        PrezemiFTP = IO.File.ReadAllBytes(Privremeno)
+        IO.File.Delete(Privremeno)
     End Function
 
     Private Shared Function ZacuvajLokalno(ByVal DrugiDokumenti() As ArhDokument, ByVal PatekaExe As String, ByRef ZacuvaniPateki() As String) As Boolean
@@ -211,7 +225,7 @@ Public Class UnvPreglarhBroj
                 Try
                     dolzPak = 1024
                     vlst = New IO.MemoryStream(DrugiDokumenti(i).PodatokDok)
-                    TokDat = IO.File.OpenWrite(PatekaStartTemp & FNDel)
+                    TokDat = IO.File.Create(PatekaStartTemp & FNDel)
                     ReDim BajtTekst(dolzPak)
                     ReDim BajtTekst(dolzPak)
                     raboten = True

@@ -3,7 +3,7 @@ Option Explicit On
 
 Imports wvControls.SqlBaza
 Imports wvControls.NumericTekst
-Imports wsFinans.BazaArhDokumenti
+Imports wArhiva5.BazaArhDokumenti
 Imports System.Data.SqlClient
 
 Partial Public Class frmSelektArhDokr
@@ -72,7 +72,7 @@ Partial Public Class frmSelektArhDokr
         bKojVidDok = OdKadeDok
         ' Any other OdKadeDok value leaves wKolkuPolinja at 0, so no columns are defined.
         If bKojVidDok = "C" Then
-            wKolkuPolinja = 11
+            wKolkuPolinja = 12
         ElseIf bKojVidDok = "A" Then
             wKolkuPolinja = 8
         End If

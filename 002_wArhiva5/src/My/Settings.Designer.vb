@@ -77,6 +77,18 @@ Namespace My
                 Me("VerServer") = value
             End Set
         End Property
+
+        ' Papka za privremenite kopii na dokumentite otvoreni od izvestaite (vo nea ArhTempDoc).
+        <Global.System.Configuration.UserScopedSettingAttribute(),
+         Global.System.Configuration.DefaultSettingValueAttribute("/tmp/ib/temp/")>
+        Public Property PatekaTemp() As String
+            Get
+                Return CType(Me("PatekaTemp"), String)
+            End Get
+            Set(ByVal value As String)
+                Me("PatekaTemp") = value
+            End Set
+        End Property
     End Class
 End Namespace
 
