@@ -1,7 +1,7 @@
 ''' <summary>
 ''' Osnova na obrabotkite: polinjata levo (pnlLev) i desno (pnlDesen), porakite pod niv
 ''' (TekstPoraki), kopcinja Obrabotka (F10) i Izlez. Potvrdata gi izvrsuva IzvrsiObrabotka, pa
-''' NaknPoPotv; koga DaliMozePak e False, obrabotkata ne se povtoruva.
+''' NaknPoPotv; potoa kopceto e aktivno samo koga DaliMozePak e True.
 ''' </summary>
 Public Class ObrOpst
     Inherits EkranOpst
@@ -57,18 +57,17 @@ Public Class ObrOpst
     ''' <summary>Po IzvrsiObrabotka.</summary>
     Protected Overridable Sub NaknPoPotv()
     End Sub
-    ''' <summary>False = obrabotkata se izvrsuva samo ednas.</summary>
+    ''' <summary>False = obrabotkata se izvrsuva samo ednas; True = po sekoja obrabotka kopceto pak e aktivno.</summary>
     Protected Overridable Function DaliMozePak() As Boolean
         Return True
     End Function
 #End Region
 
-    ''' <summary>Proverka na polinjata, IzvrsiObrabotka, pa NaknPoPotv.</summary>
-    Public Sub Potvrdi()
-        If Not cmdObrabotka.Enabled OrElse Not Me.Validate() Then Return
+    ''' <summary>IzvrsiObrabotka, pa NaknPoPotv (poleto sto se napusta e veke provereno).</summary>
+    Private Sub Potvrdi()
         IzvrsiObrabotka()
         NaknPoPotv()
-        If Not DaliMozePak() Then cmdObrabotka.Enabled = False
+        cmdObrabotka.Enabled = DaliMozePak()
     End Sub
 
     ''' <summary>Panelite po nivnata sodrzina, porakite pod se sto e nacrtano, kopcinjata dolu.</summary>
@@ -111,7 +110,7 @@ Public Class ObrOpst
 
     Protected Overrides Sub OnKeyDown(ByVal e As KeyEventArgs)
         If e.KeyCode = Keys.F10 Then
-            Potvrdi()
+            If cmdObrabotka.Enabled AndAlso PotvrdiAktivno(cmdObrabotka) Then Potvrdi()
             e.Handled = True
             Return
         End If
