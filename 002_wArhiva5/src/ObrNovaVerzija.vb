@@ -118,7 +118,8 @@ Public Class ObrNovaVerzija
     Private Function CopyOdTemp() As Boolean
         Dim wfile As String
         For Each wfile In My.Computer.FileSystem.GetFiles(TempFolder())
-            If Not CopyFile(Application.StartupPath, wfile) Then
+            ' CopyFile go zema imeto po posledniot "\"; GetFiles pod Mono vrakja pateki so "/".
+            If Not CopyFile(Application.StartupPath, wfile.Replace("/"c, "\"c)) Then
                 Return False
             End If
         Next
@@ -135,6 +136,8 @@ Public Class ObrNovaVerzija
         Dim useri As String
         Dim pass As String
         Dim server As String
+        Dim dar As FTPdirectory
+        Dim csvs As FTPdirectory
 
         Try
 
@@ -146,13 +149,13 @@ Public Class ObrNovaVerzija
             Else
                 wFtp = New FTPclient(Zemi.VerServer)
             End If
+            dar = wFtp.ListDirectoryDetail("")
+            csvs = dar.GetFiles("")
 
         Catch ex As Exception
+            TekstPoraki.AppendText(ex.Message & vbCrLf)
             Return False
         End Try
-
-        Dim dar As FTPdirectory = wFtp.ListDirectoryDetail("")
-        Dim csvs As FTPdirectory = dar.GetFiles("")
 
         Dim ftpFile As FTPfileInfo
 
