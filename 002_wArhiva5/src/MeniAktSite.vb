@@ -122,6 +122,8 @@ Public Class MeniAktSite
                 KonfArhDok(AktMoznost)
             ElseIf AktMoznost = "a-polniarhsodok" Then
                 PopolniDokOdCFMA(AktMoznost)
+            ElseIf AktMoznost = "a-popravivlizl" Then
+                PopraviVlIzl(AktMoznost)
             End If
         Catch ex As Exception
             MessageBox.Show(ex.Message)
