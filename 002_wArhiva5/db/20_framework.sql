@@ -57,9 +57,11 @@ BEGIN
   EXECUTE IMMEDIATE CONCAT('SELECT ', v_sif, ' AS Sifra, ', v_ime, ' AS Ime', v_od, ' ORDER BY ', v_sif);
 END$$
 
--- The configuration row (TekParam.Podigni): every column by name.
+-- The configuration row (TekParam.Podigni): every column by name. Run as dynamic SQL: a plain
+-- SELECT * in a procedure keeps the columns of its first run in the session, without those that
+-- arh_Konfig adds later.
 CREATE PROCEDURE arh_ZemiKonfig()
-  SELECT * FROM Konfig LIMIT 1$$
+  EXECUTE IMMEDIATE 'SELECT * FROM Konfig LIMIT 1'$$
 
 -- Privileges of a user group per menu option (MeniDef's action keys): Vleguvanje 'D' may enter,
 -- 'N' may not. An option without a row takes MeniDef.PoDefaultDozvolenaOpcija.
