@@ -1,11 +1,12 @@
 #!/usr/bin/env bash
-# Builds both programs, the stand-ins and the tests, starts the database, then runs every test
+# Builds both programs, the stand-ins and the tests, starts the database and the FTP server, then runs every test
 # under Mono's NUnit console runner (under Xvfb when there is no display). Extra arguments go to
 # the runner, e.g. --where "class == ViewerTests".
 set -euo pipefail
 cd "$(dirname "$0")"
 dotnet build tests/wArhiva5.Tests/wArhiva5.Tests.vbproj -nologo -v q -clp:ErrorsOnly
 bash 002_wArhiva5/db/start.sh
+bash 002_wArhiva5/ftp/start.sh
 export MONO_IOMAP=all
 packages=$(dotnet nuget locals global-packages --list | sed 's/^global-packages: //')
 runner="$packages/nunit.consolerunner/3.16.3/tools/nunit3-console.exe"
