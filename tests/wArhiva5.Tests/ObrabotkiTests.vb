@@ -148,6 +148,7 @@ Public Class ObrabotkiTests
         StringAssert.Contains(Konfig, Poraki)
         StringAssert.StartsWith(TekParam.DelovGod & vbTab & TekParam.Drzava, File.ReadAllText(Konfig))
         Assert.AreEqual(CInt(Sql("SELECT COUNT(*) FROM information_schema.TABLES WHERE TABLE_SCHEMA = 'arhiva' AND TABLE_TYPE = 'BASE TABLE'")), Directory.GetFiles(Papka).Length)
+        Directory.Delete(Papka, True)
     End Sub
 
 #Region " Nova verzija: vo posebna programa (kopija na NUnit konzolata), bidejki taa se restartira "
@@ -220,6 +221,7 @@ Public Class ObrabotkiTests
             Threading.Thread.Sleep(500)
         End While
         Assert.IsTrue(File.Exists(Path.Combine(Papka, "restartirana.txt")), "runner.log: " & Papka)
+        Directory.Delete(Papka, True)
     End Sub
 
     ''' <summary>Names, sizes and times of the files of the folder.</summary>
@@ -243,6 +245,7 @@ Public Class ObrabotkiTests
         Assert.IsFalse(File.Exists(Path.Combine(Papka, "restartirana.txt")))
         StringAssert.Contains("530", Poraki)
         StringAssert.Contains(resTek.GetString("greska_pri_nova_verzija"), Poraki)
+        Directory.Delete(Papka, True)
     End Sub
 
     ''' <summary>
