@@ -121,6 +121,8 @@ Public Class EkranOpst
         If KodNaslov <> "" Then Me.Text = Tekst(KodNaslov)
         Me.Font = New Font(ImeFont, GolFont)
         SirinaForma = Sirina
+        ' Kontrolite usidreni dolu (Anchor Bottom) se postavuvaat vo formata so ovaa golemina.
+        Me.ClientSize = New Size(SirinaForma, TocnaVisina())
         SirZnak = TextRenderer.MeasureText("0000000000", Me.Font).Width \ 10 + 1
         Gore = KonfPrvGoreY
     End Sub
