@@ -547,8 +547,9 @@ Public Class BazaArhDokumenti
         Dim rind As Integer
 
         ' bImaseDrDok stays False when no rows come back or the fill fails. In that case BrisiFTP
-        ' removes nothing from the FTP server.
+        ' removes nothing from the FTP server, and no file of the previously loaded record stays.
         bImaseDrDok = False 'za da go podignime odnovo
+        bDokumenti = New ArhDokument() {}
 
         If Not bDaliPodigniBrowser Then Return True 'ako ne e potrebno da se napravit browser ekransko
 
@@ -569,7 +570,7 @@ Public Class BazaArhDokumenti
                     rind = 0
                     bImaseDrDok = True
                     ' ReDim replaces the array, so files added with DodadiFajl before the load are
-                    ' dropped. When there are no rows, the array is left as it was.
+                    ' dropped.
                     ReDim bDokumenti(D6SD.Tables(0).Rows.Count - 1)
                     With D6SD.Tables(0)
                         For rind = 0 To .Rows.Count() - 1
@@ -614,6 +615,7 @@ Public Class BazaArhDokumenti
         Dim rind As Integer
 
         bImaseArhDokrVrski = False
+        bArhDokrVrska = New ArhDokr_Vrska() {}
 
         If Not bDaliPodigniDokrVrska Then Return True 'ako ne e potrebno da se napravit browser ekransko
 

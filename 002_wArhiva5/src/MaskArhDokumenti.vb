@@ -494,6 +494,9 @@ Public Class MaskArhDokumenti
             Try
                 If MojarhDokumenti.ImaArhDokrVrski Then
                     NapolniArhDokrVrski(MojarhDokumenti.ArhDokrVrski)
+                Else
+                    Me.lsvStavkiCFMA.BrisiLista()
+                    Me.lsvStavkiCFMA.DodajRedica()
                 End If
             Catch exp As Exception
                 MsgBox(exp.Message)
@@ -611,6 +614,7 @@ Public Class MaskArhDokumenti
         Me.Controls.Add(lblImeDok)
         Me.Controls.Add(wbSpusti)
         Me.Controls.Add(wbPrikazi)
+        Me.Controls.Add(wbZoom)
 
     End Sub
 
@@ -798,6 +802,14 @@ Public Class MaskArhDokumenti
             .Anchor = AnchorStyles.Bottom Or AnchorStyles.Left
             .BackColor = Color.DarkGray
             pozicijaLevo += .Width + 2
+        End With
+        With wbZoom
+            .Location = New System.Drawing.Point(pozicijaLevo, pozicijaGore)
+            .Size = New System.Drawing.Size(70, 40)
+            .Text = resTek.GetString("c-zgolemi")
+            .FlatStyle = FlatStyle.Popup
+            .Anchor = AnchorStyles.Bottom Or AnchorStyles.Left
+            .BackColor = Color.FromArgb(189, 189, 214)
         End With
         Try
             wbPrikazi.Image = System.Drawing.Bitmap.FromFile(modPrv.PatekaExe & "a-analmatd.ico")

@@ -191,4 +191,163 @@ Public Class ArhDokumentiTests
         Assert.AreEqual("tri-dva", Txt(f, "txtPredmet").Text)
         f.Close()
     End Sub
+    Private Shared Function Datoteka(ByVal Ime As String, ByVal Golemina As Integer) As String
+        Dim Pateka As String = Path.Combine(Papka, Ime)
+        Directory.CreateDirectory(Path.GetDirectoryName(Pateka))
+        Dim Bajti(Golemina - 1) As Byte
+        Call New Random(Golemina).NextBytes(Bajti)
+        File.WriteAllBytes(Pateka, Bajti)
+        Return Pateka
+    End Function
+
+    ''' <summary>
+    ''' Runs the action; the file dialog it opens is answered with Ime (as typed into its name box),
+    ''' the program's messages with their button. Returns the messages.
+    ''' </summary>
+    Private Shared Function Dijalog(ByVal Ime As String, ByVal Dejstvo As Action) As String
+        Dim Poraki As String = ""
+        Dim t As New Timer With {.Interval = 50}
+        AddHandler t.Tick, Sub()
+                               For Each m As Form In Application.OpenForms
+                                   If Not m.Modal Then Continue For
+                                   If TypeOf m Is MsgOsnova Then
+                                       Poraki &= CType(m, MsgOsnova).Poraka & "|"
+                                       m.DialogResult = DialogResult.Yes
+                                   ElseIf m.GetType().Name = "DialogForm" Then
+                                       Dim d As Object = Pole(Of Object)(m, "owner")
+                                       Pole(Of ComboBox)(d, "fileNameComboBox").Text = Ime
+                                       Pole(Of Button)(d, "openSaveButton").PerformClick()
+                                   End If
+                                   Exit For
+                               Next
+                           End Sub
+        t.Start()
+        Try
+            Dejstvo()
+        Finally
+            t.Dispose()
+        End Try
+        Return Poraki
+    End Function
+
+    Private Shared Function Klik(ByVal f As Form, ByVal Kopce As String, Optional ByVal Ime As String = "") As String
+        Return Dijalog(Ime, Sub() Pole(Of Button)(f, Kopce).PerformClick())
+    End Function
+
+    Private Shared Function Bajti(ByVal Sql1 As String) As Byte()
+        Return CType(Sql(Sql1), Byte())
+    End Function
+
+    ''' <summary>Picture mode: a click on the picture box picks the scan; it is stored with the record.</summary>
+    <Test>
+    Public Sub SlikaNaDokumentot()
+        Dim Sken As String = Path.Combine(Papka, "sken.png")
+        Using b As New Bitmap(40, 30)
+            b.Save(Sken, Imaging.ImageFormat.Png)
+        End Using
+        Dim f = Otvori("D")
+        Vnesi(f, "txtArhBroj", "30")
+        Vnesi(f, "txtPodBroevi", "1")
+        Dim Slika As PictureBox = Pole(Of PictureBox)(f, "pboxSlika")
+        Dijalog(Sken, Sub() GetType(Control).GetMethod("OnMouseDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Slika, New Object() {New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0)}))
+        Assert.IsNotNull(Slika.Image)
+        Assert.IsTrue(f.Zacuvaj())
+        Assert.IsNull(Slika.Image)
+        CollectionAssert.AreEqual(File.ReadAllBytes(Sken), Bajti("SELECT SlikaDoc FROM Arh_DocSlika WHERE Delov_God = 2091 AND Arh_Broj = 30 AND PodBroevi = 1"))
+        Vnesi(f, "txtArhBroj", "30")
+        Vnesi(f, "txtPodBroevi", "1")
+        Assert.AreEqual(New Size(40, 30), Slika.Image.Size)
+        Slika.ContextMenu.MenuItems(1).PerformClick()
+        Assert.IsTrue(f.Zacuvaj())
+        Assert.AreEqual(0, Sql("SELECT COUNT(*) FROM Arh_DocSlika WHERE Delov_God = 2091 AND Arh_Broj = 30"))
+        f.Close()
+    End Sub
+
+    ''' <summary>
+    ''' Browser mode, files in the database: attach two, save; loaded again they are written to the
+    ''' temp folder and stepped through; the shown one is saved to disk, opened in its program,
+    ''' enlarged, removed. Another record's file of the same name shows its own bytes.
+    ''' </summary>
+    <Test>
+    Public Sub PriloziVoBazata()
+        Dim A As String = Datoteka("a/skenA.pdf", 3000), B As String = Datoteka("a/skenB.pdf", 1200), B2 As String = Datoteka("b/skenB.pdf", 700)
+        Dim Temp As String = modPrv.PatekaExe & "ArhTempDoc" & Path.DirectorySeparatorChar
+        Dim f = Otvori("B")
+        Dim Ime As Label = Pole(Of Label)(f, "lblImeDok")
+        Vnesi(f, "txtArhBroj", "20")
+        Vnesi(f, "txtPodBroevi", "1")
+        Klik(f, "wbPostavi", A)
+        Klik(f, "wbPostavi", B)
+        Assert.AreEqual("skenB.pdf", Ime.Text)
+        Assert.IsTrue(f.Zacuvaj())
+        Vnesi(f, "txtArhBroj", "21")
+        Vnesi(f, "txtPodBroevi", "1")
+        Klik(f, "wbPostavi", B2)
+        Assert.IsTrue(f.Zacuvaj())
+        CollectionAssert.AreEqual(File.ReadAllBytes(B), Bajti("SELECT SlikaDoc FROM Arh_DrugiDoc WHERE Delov_God = 2091 AND Arh_Broj = 20 AND PatekaDoc LIKE '%skenB.pdf'"))
+
+        Vnesi(f, "txtArhBroj", "20")
+        Vnesi(f, "txtPodBroevi", "1")
+        Assert.AreEqual("skenA.pdf", Ime.Text)
+        Slikaj(f, "browser")
+        CollectionAssert.AreEqual(File.ReadAllBytes(A), File.ReadAllBytes(Temp & "skenA.pdf"))
+        Klik(f, "wbNazad")
+        Assert.AreEqual("skenA.pdf", Ime.Text)
+        Klik(f, "wbNapred")
+        Klik(f, "wbNapred")
+        Assert.AreEqual("skenB.pdf", Ime.Text)
+        CollectionAssert.AreEqual(File.ReadAllBytes(B), File.ReadAllBytes(Temp & "skenB.pdf"))
+        Dim Kopija As String = Path.Combine(Papka, "kopija-" & Guid.NewGuid().ToString("N") & ".pdf")
+        StringAssert.Contains(ResNasi.ResPorDaj.GetStrRob("p-uspehprevzemiDok"), Klik(f, "wbSpusti", Kopija))
+        CollectionAssert.AreEqual(File.ReadAllBytes(B), File.ReadAllBytes(Kopija))
+        ' Mono 6.8 hands a file that is not executable to no program (its shell-open gives up after
+        ' the direct start fails), so the program's own message for an unopened document shows.
+        Assert.AreEqual(ResNasi.ResPorDaj.GetStrRob("PrikError") & "|", Klik(f, "wbPrikazi"))
+        ' Zoom: placed on the form, it opens the enlarged view (its browser has no engine here either).
+        Assert.AreSame(f, Pole(Of Button)(f, "wbZoom").Parent)
+        Klik(f, "wbZoom")
+        Application.OpenForms.OfType(Of GolemBrowser)().Single().Close()
+        Klik(f, "wbBrisi")
+        Assert.AreEqual("skenA.pdf", Ime.Text)
+        Assert.IsTrue(f.Zacuvaj())
+        Assert.AreEqual(1, Sql("SELECT COUNT(*) FROM Arh_DrugiDoc WHERE Delov_God = 2091 AND Arh_Broj = 20"))
+
+        Vnesi(f, "txtArhBroj", "21")
+        Vnesi(f, "txtPodBroevi", "1")
+        Assert.AreEqual("skenB.pdf", Ime.Text)
+        CollectionAssert.AreEqual(File.ReadAllBytes(B2), File.ReadAllBytes(Temp & "skenB.pdf"))
+        f.Close()
+    End Sub
+
+    ''' <summary>
+    ''' Browser mode with TekParam.DaliFtp = "D": the file goes to the FTP server under
+    ''' year_number_sub-number_name and only its address to the database; loaded again it is
+    ''' downloaded, saved to disk, and removing the only file saves the record without it.
+    ''' </summary>
+    <Test>
+    Public Sub PriloziNaFtp()
+        Dim A As String = Datoteka("ftp/nalog.pdf", 2500)
+        Dim NaServer As String = Path.Combine(FtpPapka, "arhdok", "2091_40_1_nalog.pdf")
+        File.Delete(NaServer)
+        Dim f = Otvori("B", "D")
+        Vnesi(f, "txtArhBroj", "40")
+        Vnesi(f, "txtPodBroevi", "1")
+        Klik(f, "wbPostavi", A)
+        Assert.IsTrue(f.Zacuvaj())
+        CollectionAssert.AreEqual(File.ReadAllBytes(A), File.ReadAllBytes(NaServer))
+        Assert.AreEqual(1, Sql("SELECT COUNT(*) FROM Arh_DrugiDoc WHERE Delov_God = 2091 AND Arh_Broj = 40 AND SlikaDoc IS NULL AND PatekaDoc = @p0", FtpPateka & "2091_40_1_nalog.pdf"))
+        File.Delete(modPrv.PatekaExe & "ArhTempDoc" & Path.DirectorySeparatorChar & "2091_40_1_nalog.pdf")
+
+        Vnesi(f, "txtArhBroj", "40")
+        Vnesi(f, "txtPodBroevi", "1")
+        Assert.AreEqual("2091_40_1_nalog.pdf", Pole(Of Label)(f, "lblImeDok").Text)
+        Dim Kopija As String = Path.Combine(Papka, "ftp-kopija-" & Guid.NewGuid().ToString("N") & ".pdf")
+        StringAssert.Contains(ResNasi.ResPorDaj.GetStrRob("p-uspehprevzemiDok"), Klik(f, "wbSpusti", Kopija))
+        CollectionAssert.AreEqual(File.ReadAllBytes(A), File.ReadAllBytes(Kopija))
+        Klik(f, "wbBrisi")
+        Assert.AreEqual("", Pole(Of Label)(f, "lblImeDok").Text)
+        Assert.IsTrue(f.Zacuvaj())
+        Assert.AreEqual(0, Sql("SELECT COUNT(*) FROM Arh_DrugiDoc WHERE Delov_God = 2091 AND Arh_Broj = 40"))
+        f.Close()
+    End Sub
 End Class
