@@ -68,6 +68,10 @@ Public Module modPrv
             End If
 
             Try
+                ' So G=, B= i P= se prikazuvaat dokumentite zacuvani kon toj arhivski zapis.
+                If bGodina <> "" AndAlso bArhBroj <> "" AndAlso bPodBroevi <> "" Then
+                    strDocIds = ZemiDokumenti()
+                End If
                 frmNov = New MaskPregled(wPatekaExe, wNaslov, strDocIds)
                 frmNov.ShowDialog()
             Catch wExem
@@ -75,6 +79,30 @@ Public Module modPrv
             End Try
         End If
     End Sub
+
+    ''' <summary>
+    ''' The record's stored files (arh_PodigniDrugiDoc), each written to a temp file
+    ''' (PatekaDokTemp); their paths, as a D= list gives them. Nothing when there are none.
+    ''' </summary>
+    Private Function ZemiDokumenti() As String()
+        Dim b As New SqlConnectionStringBuilder(My.Settings.KonString)
+        Dim Porta As String = Environment.GetEnvironmentVariable("ARHIVA_TDS_PORT")
+        If Not String.IsNullOrEmpty(Porta) Then b.DataSource = b.DataSource.Split(","c)(0) & "," & Porta
+        Using cnTek As New SqlConnection(b.ConnectionString)
+            cnTek.Open()
+            PodigniDrugiDoc(bGodina, bArhBroj, bPodBroevi, cnTek)
+        End Using
+        If Not bImaDokumenti Then Return Nothing
+        Dim Papka As String = IO.Path.Combine(IO.Path.GetTempPath(), "ArhTempDoc")
+        IO.Directory.CreateDirectory(Papka)
+        Dim Pateki(UBound(bDokumenti)) As String
+        For i As Integer = 0 To UBound(bDokumenti)
+            bDokumenti(i).PatekaDokTemp = IO.Path.Combine(Papka, IO.Path.GetFileName(bDokumenti(i).PatekaDokLocal))
+            IO.File.WriteAllBytes(bDokumenti(i).PatekaDokTemp, bDokumenti(i).PodatokDok)
+            Pateki(i) = bDokumenti(i).PatekaDokTemp
+        Next
+        Return Pateki
+    End Function
 
     Private Function PodigniDrugiDoc(ByVal pDelov_god As String, ByVal pArh_Broj As String, ByVal pPodBroevi As String,
                                          ByVal cnTek As SqlConnection) As Boolean

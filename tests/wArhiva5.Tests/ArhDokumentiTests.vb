@@ -5,11 +5,11 @@ Imports wArhiva5
 ''' <summary>
 ''' Archive documents (issue 6): the entry form MaskArhDokumenti over BazaArhDokumenti as
 ''' MeniAktSite.MeniAkt opens it, with its picture, attached files (database and FTP) and links;
-''' the fill run; the report drill-down; the viewer given G=/B=/P=. Year 2091 is theirs alone.
+''' the fill run; the report drill-down; the viewer given G=/B=/P=. Year 2087 is theirs alone.
 ''' </summary>
 <TestFixture>
 Public Class ArhDokumentiTests
-    Private Const God As Integer = 2091
+    Private Const God As Integer = 2087
     Private Shared ReadOnly Papka As String = Path.Combine(Path.GetTempPath(), "arhdok-tests")
     Private Shared ReadOnly FtpPapka As String = If(Environment.GetEnvironmentVariable("ARHIVA_FTP_DIR"), "/tmp/arhiva-ftp")
     Private Shared ReadOnly FtpPateka As String = "ftp://127.0.0.1:" & If(Environment.GetEnvironmentVariable("ARHIVA_FTP_PORT"), "2121") & "/arhdok/"
@@ -28,31 +28,43 @@ Public Class ArhDokumentiTests
         Sql("INSERT INTO ArhVidDokum (Sif_VidDok, ImeVidDok) VALUES ('70', @p0)", "Договори")
         Sql("DELETE FROM ArhPodVidDok WHERE Sif_PodVid = '7001'")
         Sql("INSERT INTO ArhPodVidDok (Sif_PodVid, ImePodVid, Sif_VidDok, Trajnost) VALUES ('7001', @p0, '70', 5)", "Закуп")
+        Sql("DELETE FROM Dokr WHERE Sifra_Oe = 701")
+        Sql("INSERT INTO Dokr (Sifra_Oe, Sifra_Dok, Broj_Dok, Godina, Datum_Dok, Sifra_Kup, Iznos, Opis, Sifra_Nal, Broj_Nal) VALUES " &
+            "(701, 7010, 1, 2087, '2087-02-01', 701, 100, 'prva', 30, 7), (701, 7010, 2, 2087, '2087-02-03', 701, 250.5, 'vtora', 30, 7), " &
+            "(701, 7020, 5, 2087, '2087-02-05', 701, 80, 'treta', NULL, NULL), (701, 7010, 3, 2087, '2087-02-04', 702, 9, 'drug kupuvac', NULL, NULL)")
+        Sql("DELETE FROM Nalog WHERE Sifra_Nal = 30 AND Broj_Nal = 7")
+        Sql("INSERT INTO Nalog (Sifra_Nal, Broj_Nal, Datum_Nal) VALUES (30, 7, '2087-04-01')")
         Sql("DELETE FROM ArhSostDok WHERE Sif_SostDok = 71")
         Sql("INSERT INTO ArhSostDok (Sif_SostDok, ImeSostDok) VALUES (71, @p0)", "Во архива")
     End Sub
 
-    <SetUp>
+    <SetUp, OneTimeTearDown>
     Public Sub Isprazni()
         For Each t As String In New String() {"Arh_Dokumenti", "Arh_DocSlika", "Arh_DrugiDoc", "Arh_DokrVrska"}
-            Sql("DELETE FROM " & t & " WHERE Delov_God = " & God)
+            Sql("DELETE FROM " & t & " WHERE Delov_God IN (0, " & God & ")")
         Next
+        Sql("DELETE FROM KonfArhDokAvt WHERE Sifra_Dok IN (7010, 7011, 7020)")
+        Sql("DELETE FROM Dokr WHERE Sifra_Dok = 7011")
         Sql("DELETE FROM KonfArhDozvBr WHERE Sifra_GrKor = 'db_owner' OR Sifra_Oe = 701")
         Korisnik.OdrGrupaKorisnici = "db_owner"
     End Sub
 
     <OneTimeTearDown>
-    Public Sub Vrati()
+    Public Sub VratiKonfig()
         Sql("UPDATE Konfig SET DelovGod = YEAR(CURDATE()), SlikaDocPodigni = 'B', ArhivaSoCFMA = 'D', DaliFtp = 'N', patekaFtp = '', username = '', pass = ''")
         TekParam.Podigni()
     End Sub
 
     ''' <summary>The entry form as MeniAkt opens it, with the configuration's modes.</summary>
     Private Function Otvori(ByVal Mod1 As String, Optional ByVal Ftp As String = "N") As MaskArhDokumenti
-        Sql("UPDATE Konfig SET DelovGod = " & God & ", SlikaDocPodigni = @p0, ArhivaSoCFMA = 'D', DaliFtp = @p1, patekaFtp = @p2, username = 'arhiva', pass = 'arhiva'", Mod1, Ftp, FtpPateka)
-        TekParam.Podigni()
+        Konfig(Mod1, Ftp)
         Return OtvoriMaska(New MaskArhDokumenti(New BazaArhDokumenti, "a-arhdokumenti"))
     End Function
+
+    Private Shared Sub Konfig(ByVal Mod1 As String, ByVal Ftp As String)
+        Sql("UPDATE Konfig SET DelovGod = " & God & ", SlikaDocPodigni = @p0, ArhivaSoCFMA = 'D', DaliFtp = @p1, patekaFtp = @p2, username = 'arhiva', pass = 'arhiva'", Mod1, Ftp, FtpPateka)
+        TekParam.Podigni()
+    End Sub
 
     Private Shared Function Txt(ByVal f As Form, ByVal Ime As String) As TextBox
         Return Pole(Of TextBox)(f, Ime)
@@ -64,13 +76,14 @@ Public Class ArhDokumentiTests
         Osvezi()
     End Sub
 
-    Public Shared Sub Slikaj(ByVal f As Form, ByVal Ime As String)
-        Osvezi()
-        Process.Start("import", "-window root /tmp/dok-" & Ime & ".png").WaitForExit()
-    End Sub
-
+    ''' <summary>
+    ''' The entry form: the year fixed, the next number and sub-number offered; a new record typed with
+    ''' every field and lookup (validity from the sub-kind, then typed; path from "..."), saved,
+    ''' loaded, changed and deleted.
+    ''' </summary>
     <Test>
     Public Sub VnesIzmenaBrisenje()
+        Dim Dogovor As String = Datoteka("dogovor.pdf", 100)
         Sql("INSERT INTO Arh_Dokumenti (Delov_God, Arh_Broj, PodBroevi, Predmet) VALUES (" & God & ", 5, 1, 'prv')")
         Dim f = Otvori("N")
         Assert.AreEqual(God.ToString(), Txt(f, "txtDelovGod").Text)
@@ -80,7 +93,7 @@ Public Class ArhDokumentiTests
         Assert.AreEqual("2", Txt(f, "txtPodBroevi").Text)
         Vnesi(f, "txtPodBroevi", "2")
         Vnesi(f, "txtPredmet", "Договор за закуп")
-        Vnesi(f, "txtDatumDok", "15.03.2091")
+        Vnesi(f, "txtDatumDok", "15.03.2087")
         Vnesi(f, "txtImeLice", "Петре")
         Vnesi(f, "txtSifra_Kup", "701")
         Assert.AreEqual("Тест купувач", Pole(Of Label)(f, "lblImeKup").Text)
@@ -92,11 +105,10 @@ Public Class ArhDokumentiTests
         Vnesi(f, "txtIznos_Dok", "1500.50")
         Vnesi(f, "txtSif_SostDok", "71")
         Vnesi(f, "txtTraenDok", "D")
-        Vnesi(f, "txtPatekaDok", "/arhiva/dogovor.pdf")
+        Klik(f, "cmdBrowse", Dogovor)
         Vnesi(f, "txtVaznost_Dok", "31.12.2099")
-        Slikaj(f, "vnes")
         Assert.IsTrue(f.Zacuvaj())
-        Assert.AreEqual(1, Sql("SELECT COUNT(*) FROM Arh_Dokumenti WHERE Delov_God = @p0 AND Arh_Broj = 5 AND PodBroevi = 2 AND Predmet = @p1 AND Datum_Dok = '2091-03-15' AND Ime_Lice = @p2 AND Sifra_Kup = 701 AND BrojDok = '12/91' AND Sifra_Oe = 701 AND Sif_PodVid = '7001' AND Br_Lista_Dok = 3 AND Iznos_Dok = 1500.50 AND Sif_SostDok = 71 AND Traen_Dok = 'D' AND Vaznost_Dok = '2099-12-31' AND PatekaDok = '/arhiva/dogovor.pdf'", God, "Договор за закуп", "Петре"))
+        Assert.AreEqual(1, Sql("SELECT COUNT(*) FROM Arh_Dokumenti WHERE Delov_God = @p0 AND Arh_Broj = 5 AND PodBroevi = 2 AND Predmet = @p1 AND Datum_Dok = '2087-03-15' AND Ime_Lice = @p2 AND Sifra_Kup = 701 AND BrojDok = '12/91' AND Sifra_Oe = 701 AND Sif_PodVid = '7001' AND Br_Lista_Dok = 3 AND Iznos_Dok = 1500.50 AND Sif_SostDok = 71 AND Traen_Dok = 'D' AND Vaznost_Dok = '2099-12-31' AND PatekaDok = @p3", God, "Договор за закуп", "Петре", Dogovor))
         Assert.AreEqual("", Txt(f, "txtPredmet").Text)
 
         Vnesi(f, "txtArhBroj", "5")
@@ -104,9 +116,12 @@ Public Class ArhDokumentiTests
         Assert.AreEqual("Договор за закуп", Txt(f, "txtPredmet").Text)
         Assert.AreEqual("Во архива", Pole(Of Label)(f, "lblImeSostDok").Text)
         Assert.AreEqual("31.12.2099", Txt(f, "txtVaznost_Dok").Text)
+        ' A file attached on a workstation in browser mode stays when this one (neither mode) changes the record.
+        Sql("INSERT INTO Arh_DrugiDoc (Delov_God, Arh_Broj, PodBroevi, PatekaDoc) VALUES (@p0, 5, 2, 'sken.pdf')", God)
         Vnesi(f, "txtPredmet", "Анекс")
         Assert.IsTrue(f.Zacuvaj())
         Assert.AreEqual("Анекс", Sql("SELECT Predmet FROM Arh_Dokumenti WHERE Delov_God = @p0 AND Arh_Broj = 5 AND PodBroevi = 2", God))
+        Assert.AreEqual(1, Sql("SELECT COUNT(*) FROM Arh_DrugiDoc WHERE Delov_God = @p0 AND Arh_Broj = 5", God))
 
         Vnesi(f, "txtArhBroj", "5")
         Vnesi(f, "txtPodBroevi", "2")
@@ -114,6 +129,7 @@ Public Class ArhDokumentiTests
         Assert.AreEqual(0, Sql("SELECT COUNT(*) FROM Arh_Dokumenti WHERE Delov_God = @p0 AND Arh_Broj = 5 AND PodBroevi = 2", God))
         f.Close()
     End Sub
+
     ''' <summary>
     ''' The group's allowed number replaces the offered one; another number is refused with
     ''' p-nemapriv and the form starts over; a group other than db_owner without a list may use none.
@@ -253,13 +269,13 @@ Public Class ArhDokumentiTests
         Assert.IsNotNull(Slika.Image)
         Assert.IsTrue(f.Zacuvaj())
         Assert.IsNull(Slika.Image)
-        CollectionAssert.AreEqual(File.ReadAllBytes(Sken), Bajti("SELECT SlikaDoc FROM Arh_DocSlika WHERE Delov_God = 2091 AND Arh_Broj = 30 AND PodBroevi = 1"))
+        CollectionAssert.AreEqual(File.ReadAllBytes(Sken), Bajti("SELECT SlikaDoc FROM Arh_DocSlika WHERE Delov_God = 2087 AND Arh_Broj = 30 AND PodBroevi = 1"))
         Vnesi(f, "txtArhBroj", "30")
         Vnesi(f, "txtPodBroevi", "1")
         Assert.AreEqual(New Size(40, 30), Slika.Image.Size)
         Slika.ContextMenu.MenuItems(1).PerformClick()
         Assert.IsTrue(f.Zacuvaj())
-        Assert.AreEqual(0, Sql("SELECT COUNT(*) FROM Arh_DocSlika WHERE Delov_God = 2091 AND Arh_Broj = 30"))
+        Assert.AreEqual(0, Sql("SELECT COUNT(*) FROM Arh_DocSlika WHERE Delov_God = 2087 AND Arh_Broj = 30"))
         f.Close()
     End Sub
 
@@ -284,12 +300,11 @@ Public Class ArhDokumentiTests
         Vnesi(f, "txtPodBroevi", "1")
         Klik(f, "wbPostavi", B2)
         Assert.IsTrue(f.Zacuvaj())
-        CollectionAssert.AreEqual(File.ReadAllBytes(B), Bajti("SELECT SlikaDoc FROM Arh_DrugiDoc WHERE Delov_God = 2091 AND Arh_Broj = 20 AND PatekaDoc LIKE '%skenB.pdf'"))
+        CollectionAssert.AreEqual(File.ReadAllBytes(B), Bajti("SELECT SlikaDoc FROM Arh_DrugiDoc WHERE Delov_God = 2087 AND Arh_Broj = 20 AND PatekaDoc LIKE '%skenB.pdf'"))
 
         Vnesi(f, "txtArhBroj", "20")
         Vnesi(f, "txtPodBroevi", "1")
         Assert.AreEqual("skenA.pdf", Ime.Text)
-        Slikaj(f, "browser")
         CollectionAssert.AreEqual(File.ReadAllBytes(A), File.ReadAllBytes(Temp & "skenA.pdf"))
         Klik(f, "wbNazad")
         Assert.AreEqual("skenA.pdf", Ime.Text)
@@ -310,7 +325,7 @@ Public Class ArhDokumentiTests
         Klik(f, "wbBrisi")
         Assert.AreEqual("skenA.pdf", Ime.Text)
         Assert.IsTrue(f.Zacuvaj())
-        Assert.AreEqual(1, Sql("SELECT COUNT(*) FROM Arh_DrugiDoc WHERE Delov_God = 2091 AND Arh_Broj = 20"))
+        Assert.AreEqual(1, Sql("SELECT COUNT(*) FROM Arh_DrugiDoc WHERE Delov_God = 2087 AND Arh_Broj = 20"))
 
         Vnesi(f, "txtArhBroj", "21")
         Vnesi(f, "txtPodBroevi", "1")
@@ -327,7 +342,7 @@ Public Class ArhDokumentiTests
     <Test>
     Public Sub PriloziNaFtp()
         Dim A As String = Datoteka("ftp/nalog.pdf", 2500)
-        Dim NaServer As String = Path.Combine(FtpPapka, "arhdok", "2091_40_1_nalog.pdf")
+        Dim NaServer As String = Path.Combine(FtpPapka, "arhdok", "2087_40_1_nalog.pdf")
         File.Delete(NaServer)
         Dim f = Otvori("B", "D")
         Vnesi(f, "txtArhBroj", "40")
@@ -335,19 +350,155 @@ Public Class ArhDokumentiTests
         Klik(f, "wbPostavi", A)
         Assert.IsTrue(f.Zacuvaj())
         CollectionAssert.AreEqual(File.ReadAllBytes(A), File.ReadAllBytes(NaServer))
-        Assert.AreEqual(1, Sql("SELECT COUNT(*) FROM Arh_DrugiDoc WHERE Delov_God = 2091 AND Arh_Broj = 40 AND SlikaDoc IS NULL AND PatekaDoc = @p0", FtpPateka & "2091_40_1_nalog.pdf"))
-        File.Delete(modPrv.PatekaExe & "ArhTempDoc" & Path.DirectorySeparatorChar & "2091_40_1_nalog.pdf")
+        Assert.AreEqual(1, Sql("SELECT COUNT(*) FROM Arh_DrugiDoc WHERE Delov_God = 2087 AND Arh_Broj = 40 AND SlikaDoc IS NULL AND PatekaDoc = @p0", FtpPateka & "2087_40_1_nalog.pdf"))
+        File.Delete(modPrv.PatekaExe & "ArhTempDoc" & Path.DirectorySeparatorChar & "2087_40_1_nalog.pdf")
 
         Vnesi(f, "txtArhBroj", "40")
         Vnesi(f, "txtPodBroevi", "1")
-        Assert.AreEqual("2091_40_1_nalog.pdf", Pole(Of Label)(f, "lblImeDok").Text)
+        Assert.AreEqual("2087_40_1_nalog.pdf", Pole(Of Label)(f, "lblImeDok").Text)
         Dim Kopija As String = Path.Combine(Papka, "ftp-kopija-" & Guid.NewGuid().ToString("N") & ".pdf")
         StringAssert.Contains(ResNasi.ResPorDaj.GetStrRob("p-uspehprevzemiDok"), Klik(f, "wbSpusti", Kopija))
         CollectionAssert.AreEqual(File.ReadAllBytes(A), File.ReadAllBytes(Kopija))
         Klik(f, "wbBrisi")
         Assert.AreEqual("", Pole(Of Label)(f, "lblImeDok").Text)
         Assert.IsTrue(f.Zacuvaj())
-        Assert.AreEqual(0, Sql("SELECT COUNT(*) FROM Arh_DrugiDoc WHERE Delov_God = 2091 AND Arh_Broj = 40"))
+        Assert.AreEqual(0, Sql("SELECT COUNT(*) FROM Arh_DrugiDoc WHERE Delov_God = 2087 AND Arh_Broj = 40"))
         f.Close()
+    End Sub
+    Private Shared Function Redici(ByVal f As Form) As String
+        Dim Lista As ListView = Pole(Of ListView)(f, "lsvStavkiCFMA")
+        Return String.Join(";", Lista.Items.Cast(Of ListViewItem)().Select(Function(r) String.Join(",", r.SubItems.Cast(Of ListViewItem.ListViewSubItem)().Select(Function(c) c.Text))))
+    End Function
+
+    ''' <summary>
+    ''' Links: "Izbor" lists the partner's accounting documents (frmSelektArhDokr); the rows marked
+    ''' with "+" replace the record's links, are saved with it and come back on load; a record
+    ''' without links loaded next shows none and keeps none.
+    ''' </summary>
+    <Test>
+    Public Sub VrskiSoSmetkovodstvenDokumenti()
+        Sql("INSERT INTO Arh_Dokumenti (Delov_God, Arh_Broj, PodBroevi, Sifra_Kup, Datum_Dok) VALUES (2087, 12, 1, 701, '2087-03-01'), (2087, 13, 1, 701, '2087-03-01')")
+        Sql("INSERT INTO Arh_DokrVrska (Delov_God, Arh_Broj, PodBroevi, Sifra_Oe, Sifra_Dok, Broj_Dok) VALUES (2087, 12, 1, 701, 7010, 1)")
+        Dim f = Otvori("N")
+        Vnesi(f, "txtArhBroj", "12")
+        Vnesi(f, "txtPodBroevi", "1")
+        Assert.AreEqual("701,7010,1,30,7,01/04/2087", Redici(f))
+        Dim t As New Timer With {.Interval = 50}
+        Dim Dijalog As frmSelektArhDokr = Nothing
+        AddHandler t.Tick, Sub()
+                               Dijalog = Application.OpenForms.OfType(Of frmSelektArhDokr)().FirstOrDefault()
+                               If Dijalog Is Nothing Then Return
+                               t.Stop()
+                               Dim Plus As TextBox = Pole(Of TextBox)(Dijalog, "txtPlus")
+                               For Each Znak As Char In "-++"
+                                   GetType(Control).GetMethod("OnKeyPress", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Plus, New Object() {New KeyPressEventArgs(Znak)})
+                               Next
+                               Pole(Of Button)(Dijalog, "cmdObrabotka").PerformClick()
+                           End Sub
+        t.Start()
+        Pole(Of Button)(f, "cmdDajListaCFMA").PerformClick()
+        t.Dispose()
+        Assert.AreEqual(3, Pole(Of ListView)(Dijalog, "lsvMatic").Items.Count)
+        Assert.AreEqual("701,7010,2,30,7,01/04/2087;701,7020,5,0,0,", Redici(f))
+        Assert.IsTrue(f.Zacuvaj())
+        Assert.AreEqual("7010-2,7020-5", Sql("SELECT GROUP_CONCAT(CONCAT(Sifra_Dok, '-', Broj_Dok) ORDER BY Sifra_Dok) FROM Arh_DokrVrska WHERE Delov_God = 2087 AND Arh_Broj = 12 AND PodBroevi = 1 AND Sifra_Oe = 701"))
+        Vnesi(f, "txtArhBroj", "12")
+        Vnesi(f, "txtPodBroevi", "1")
+        Assert.AreEqual("701,7010,2,30,7,01/04/2087;701,7020,5,0,0,", Redici(f))
+        Vnesi(f, "txtArhBroj", "13")
+        Vnesi(f, "txtPodBroevi", "1")
+        Assert.AreEqual(",,,,,", Redici(f))
+        Vnesi(f, "txtPredmet", "bez vrski")
+        Assert.IsTrue(f.Zacuvaj())
+        Assert.AreEqual(0, Sql("SELECT COUNT(*) FROM Arh_DokrVrska WHERE Delov_God = 2087 AND Arh_Broj = 13"))
+        f.Close()
+    End Sub
+    Private Shared Function Polni(ByRef Poraki As String) As Form
+        Dim f = OtvoriMaska(New ObrPolniArhDokrVrski("a-polniarhsodok"))
+        Vnesi(f, "txtDatumOd", "01.02.2087")
+        Vnesi(f, "txtDatumDO", "28.02.2087")
+        Poraki = Odgovori(DialogResult.OK, Sub() Pole(Of Button)(f, "cmdObrabotka").PerformClick())
+        Poraki &= Pole(Of TextBox)(f, "TekstPoraki").Text
+        Return f
+    End Function
+
+    ''' <summary>
+    ''' The fill run: each accounting document of the period that a configuration row covers gets an
+    ''' archive record (the next number, or the row's fixed number with the next sub-number), the
+    ''' sub-kind's validity and a link; the run lists them.
+    ''' </summary>
+    <Test>
+    Public Sub PolnenjeOdSmetkovodstvo()
+        Sql("INSERT INTO KonfArhDokAvt (Sifra_Dok, Sif_GrOrg, Sifra_Nal, Arh_Broj, Delov_God, Sif_PodVid) VALUES (7010, '0', 0, 0, 2087, '7001'), (7020, '0', 0, 77, 2087, '7001')")
+        Sql("INSERT INTO Arh_Dokumenti (Delov_God, Arh_Broj, PodBroevi) VALUES (2087, 77, 1)")
+        Dim Poraki As String = ""
+        Dim f = Polni(Poraki)
+        StringAssert.Contains("Postapkata e uspesno zavrsena", Poraki)
+        StringAssert.Contains("Dokument :701-7020/5Arhivski dokument : 2087-77/2", Poraki)
+        Assert.AreEqual("77/2:7020-5,78/1:7010-1,79/1:7010-2,80/1:7010-3", Sql("SELECT GROUP_CONCAT(CONCAT(a.Arh_Broj, '/', a.PodBroevi, ':', v.Sifra_Dok, '-', v.Broj_Dok) ORDER BY a.Arh_Broj, a.PodBroevi) " &
+            "FROM Arh_Dokumenti a JOIN Arh_DokrVrska v ON v.Delov_God = a.Delov_God AND v.Arh_Broj = a.Arh_Broj AND v.PodBroevi = a.PodBroevi WHERE a.Delov_God = 2087"))
+        Assert.AreEqual(4, Sql("SELECT COUNT(*) FROM Arh_Dokumenti WHERE Delov_God = 2087 AND Sif_PodVid = '7001' AND Vaznost_Dok = @p0 AND Sifra_Oe = 701", Date.Today.AddYears(5)))
+        f.Close()
+    End Sub
+
+    ''' <summary>One failing document rolls the whole run back: no record or link of it stays.</summary>
+    <Test>
+    Public Sub PolnenjeSeVrakjaPriGreska()
+        Sql("INSERT INTO KonfArhDokAvt (Sifra_Dok, Sif_GrOrg, Sifra_Nal, Arh_Broj, Delov_God, Sif_PodVid) VALUES (7010, '0', 0, 0, 2087, '7001'), (7011, '0', 0, 0, 0, '7001')")
+        ' Two documents without a year: both would be archive record 0/0/0.
+        Sql("INSERT INTO Dokr (Sifra_Oe, Sifra_Dok, Broj_Dok, Godina, Datum_Dok, Sifra_Kup, Iznos) VALUES (701, 7011, 1, NULL, '2087-02-10', 701, 1), (701, 7011, 2, NULL, '2087-02-11', 701, 2)")
+        Dim Poraki As String = ""
+        Dim f = Polni(Poraki)
+        StringAssert.EndsWith("Greska", Poraki)
+        Assert.AreEqual(Color.Red, Pole(Of TextBox)(f, "TekstPoraki").BackColor)
+        Assert.AreEqual(0, Sql("SELECT COUNT(*) FROM Arh_Dokumenti WHERE Delov_God IN (0, 2087)"))
+        Assert.AreEqual(0, Sql("SELECT COUNT(*) FROM Arh_DokrVrska WHERE Delov_God IN (0, 2087)"))
+        f.Close()
+    End Sub
+    Private Shared Sub DvaPrilozi(ByVal A As String, ByVal B As String)
+        Sql("INSERT INTO Arh_Dokumenti (Delov_God, Arh_Broj, PodBroevi) VALUES (2087, 50, 1)")
+        Sql("INSERT INTO Arh_DrugiDoc (Delov_God, Arh_Broj, PodBroevi, SlikaDoc, PatekaDoc) VALUES (2087, 50, 1, @p0, @p1)", File.ReadAllBytes(A), A)
+        File.Copy(B, Path.Combine(FtpPapka, "arhdok", "2087_50_1_izv-b.pdf"), True)
+        Sql("INSERT INTO Arh_DrugiDoc (Delov_God, Arh_Broj, PodBroevi, SlikaDoc, PatekaDoc) VALUES (2087, 50, 1, NULL, @p0)", FtpPateka & "2087_50_1_izv-b.pdf")
+    End Sub
+
+    ''' <summary>
+    ''' Report drill-down: the record's stored files, from the database and from FTP, are written
+    ''' whole to the temp folder of the setting PatekaTemp (over a longer file of the same name)
+    ''' and handed to their program, which Mono 6.8 does not start here (its message shows).
+    ''' </summary>
+    <Test>
+    Public Sub IzvestajGiOtvoraZacuvaniteDatoteki()
+        Dim A As String = Datoteka("izv/izv-a.pdf", 900), B As String = Datoteka("izv/izv-b.pdf", 1300)
+        DvaPrilozi(A, B)
+        Konfig("B", "D")
+        Dim Temp As String = Zemi.ZemiKonfig("PatekaTemp") & "ArhTempDoc/"
+        Directory.CreateDirectory(Temp)
+        File.WriteAllBytes(Temp & "izv-a.pdf", New Byte(4999) {})
+        Odgovori(DialogResult.OK, Sub() UnvPreglarhBroj.PodigniArhivskiDokument(God.ToString(), "50", "1", modPrv.cn, ""))
+        CollectionAssert.AreEqual(File.ReadAllBytes(A), File.ReadAllBytes(Temp & "izv-a.pdf"))
+        CollectionAssert.AreEqual(File.ReadAllBytes(B), File.ReadAllBytes(Temp & "2087_50_1_izv-b.pdf"))
+    End Sub
+
+    ''' <summary>The viewer started with G=, B=, P= shows the record's files from the database.</summary>
+    <Test>
+    Public Sub PregleduvacSoGodinaBrojPodbroj()
+        Dim A As String = Datoteka("pregled/pregled-a.pdf", 600), B As String = Datoteka("pregled/pregled-b.pdf", 800)
+        DvaPrilozi(A, B)
+        Sql("UPDATE Arh_DrugiDoc SET SlikaDoc = @p0 WHERE Delov_God = 2087 AND Arh_Broj = 50 AND SlikaDoc IS NULL", File.ReadAllBytes(B))
+        Dim Temp As String = Path.Combine(Path.GetTempPath(), "ArhTempDoc")
+        File.Delete(Path.Combine(Temp, "pregled-a.pdf"))
+        Dim Naslov As String = "Arhiva-" & Guid.NewGuid().ToString("N").Substring(0, 8)
+        Dim Exe As String = Path.GetDirectoryName(GetType(ArhDokumentiTests).Assembly.Location) & "/wArhDokPregled.exe"
+        Dim Pr As Process = Process.Start(New ProcessStartInfo(Process.GetCurrentProcess().MainModule.FileName,
+            """" & Exe & """ G=2087 B=50 P=1 ""N=" & Naslov & """") With {.UseShellExecute = False})
+        Try
+            Dim Baraj As Process = Process.Start(New ProcessStartInfo("xdotool", "search --sync --name " & Naslov) With {.UseShellExecute = False, .RedirectStandardOutput = True})
+            Assert.IsTrue(Baraj.WaitForExit(30000), "no window titled " & Naslov)
+            CollectionAssert.AreEqual(File.ReadAllBytes(A), File.ReadAllBytes(Path.Combine(Temp, "pregled-a.pdf")))
+            CollectionAssert.AreEqual(File.ReadAllBytes(B), File.ReadAllBytes(Path.Combine(Temp, "2087_50_1_izv-b.pdf")))
+        Finally
+            If Not Pr.HasExited Then Pr.Kill()
+        End Try
     End Sub
 End Class

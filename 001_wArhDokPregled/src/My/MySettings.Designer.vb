@@ -43,5 +43,15 @@ Namespace My
                 Return defaultInstance
             End Get
         End Property
+
+        ' Bazata na arhivata (preku zamenata za SQL Server na ovaa masina), za G=, B=, P=.
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(),
+         Global.System.Configuration.SpecialSettingAttribute(Global.System.Configuration.SpecialSetting.ConnectionString),
+         Global.System.Configuration.DefaultSettingValueAttribute("Data Source=127.0.0.1,1433;Initial Catalog=arhiva;User ID=arhiva;Password=arhiva")>
+        Public ReadOnly Property KonString() As String
+            Get
+                Return CType(Me("KonString"), String)
+            End Get
+        End Property
     End Class
 End Namespace
