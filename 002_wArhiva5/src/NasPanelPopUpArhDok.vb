@@ -45,7 +45,7 @@ Public Class NasPanelPopUpArhDok
             Dim Item As New ListViewItem(Konv.ObjVoStr(Red("Sifra")))
             Item.SubItems.Add(Konv.ObjVoStr(Red("Ime")))
             Item.SubItems.Add(Konv.ObjVoStr(Red("Predmet")))
-            Item.SubItems.Add(Format(Konv.ObjVoDate(Red("Datum_Arh")), "dd.MM.yyyy"))
+            Item.SubItems.Add(If(IsDBNull(Red("Datum_Arh")), "", Format(Konv.ObjVoDate(Red("Datum_Arh")), "dd.MM.yyyy")))
             lsvDok.Items.Add(Item)
         Next
         If lsvDok.Items.Count > 0 Then lsvDok.Items(0).Selected = True
@@ -61,12 +61,18 @@ Public Class NasPanelPopUpArhDok
     End Sub
 
     Private Sub Zatvori(ByVal Fokus As Control)
-        Me.Parent.Controls.Remove(Me)
+        Skrij()
         Dim Forma As Form = Fokus.FindForm()
         Forma.Activate()
         ' Brojot se proveruva pri izlezot od nego, kako da e vnesen.
         Forma.ActiveControl = txtBroj
         Forma.ActiveControl = Fokus
+    End Sub
+
+    ''' <summary>Panelot se gubi i koga korisnikot ke otide na drugo mesto.</summary>
+    Private Sub Skrij() Handles lsvDok.Leave
+        If Me.Parent Is Nothing Then Return
+        Me.Parent.Controls.Remove(Me)
         Me.Dispose()
     End Sub
 
