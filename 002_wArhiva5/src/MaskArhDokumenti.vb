@@ -1082,7 +1082,7 @@ Public Class MaskArhDokumenti
     End Sub
 
     Protected Overrides Function DefMeniLevo() As String()
-        Dim temp As String() = {"a-a-arhpodviddok"}
+        Dim temp As String() = {"a-arhpodviddok"}
         Return temp
     End Function
 

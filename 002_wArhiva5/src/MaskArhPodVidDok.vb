@@ -142,7 +142,7 @@ Public Class MaskArhPodVidDok
         MojPodVidDok.Naslov3 = Konv.ObjVoStr(txtNaslov3.Text)
     End Sub
     Protected Overrides Function DefMeniLevo() As String()
-        Return New String() {"a-pregorg"}
+        Return New String() {"a-pregorged"}
     End Function
 
 End Class

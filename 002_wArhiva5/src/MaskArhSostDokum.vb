@@ -78,7 +78,7 @@ Public Class MaskArhSostDokum
     End Sub
 
     Protected Overrides Function DefMeniLevo() As String()
-        Return New String() {"a-pregorg"}
+        Return New String() {"a-pregorged"}
     End Function
 
 End Class

@@ -82,7 +82,7 @@ Public Class MaskArhVidDokum
     End Sub
 
     Protected Overrides Function DefMeniLevo() As String()
-        Return New String() {"a-pregorg"}
+        Return New String() {"a-pregorged"}
     End Function
 
 End Class

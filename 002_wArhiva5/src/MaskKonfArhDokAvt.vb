@@ -191,7 +191,7 @@ Partial Public Class MaskKonfArhDokAvt
 
 
     Protected Overrides Function DefMeniLevo() As String()
-        Return New String() {"a-a-arhpodviddok"}
+        Return New String() {"a-arhpodviddok"}
     End Function
 #End Region
 

@@ -155,7 +155,7 @@ Partial Public Class MaskKonfArhDozvBr
     End Sub
 
     Protected Overrides Function DefMeniLevo() As String()
-        Return New String() {"a-pregorg"}
+        Return New String() {"a-pregorged"}
     End Function
 
 
