@@ -175,15 +175,19 @@ Public Class EkranOpst
     End Sub
 
     Protected Sub NovTabCelAnchorGore(ByVal Tab As TabControl, ByVal Visina As Integer)
-        Tab.SetBounds(5, Gore, SirinaForma - 10, Visina)
+        Tab.SetBounds(5, Gore, Kont.ClientSize.Width - 10, Visina)
         Tab.Anchor = AnchorStyles.Top Or AnchorStyles.Left Or AnchorStyles.Right
-        Kont.Controls.Add(Tab)
         Gore += Visina + 5
     End Sub
 
+    ''' <summary>
+    ''' Tabot vleguva vo kontejnerot po prvata strana: taka prvata strana ne javuva
+    ''' SelectedIndexChanged (pod Mono go javuva koga tabot e vekje na formata).
+    ''' </summary>
     Protected Sub NovTabEden(ByVal KodNaslov As String, ByVal Strana As TabPage, ByVal Tab As TabControl)
         Strana.Text = Tekst(KodNaslov)
         Tab.TabPages.Add(Strana)
+        If Tab.Parent Is Nothing Then Kont.Controls.Add(Tab)
     End Sub
 
     Private Function SirinaPole(ByVal Dolzina As Integer) As Integer

@@ -75,9 +75,9 @@ Public Class NasLstEd
     End Sub
 
     Public Sub DodajRedica(ByVal Redica As String())
-        Dim Item As New ListViewItem(IIf(Redica.Length > 0, Redica(0), "").ToString())
+        Dim Item As New ListViewItem(If(Redica.Length > 0, Redica(0), ""))
         For i As Integer = 1 To Koloni.Count - 1
-            Item.SubItems.Add(IIf(i < Redica.Length, Redica(i), "").ToString())
+            Item.SubItems.Add(If(i < Redica.Length, Redica(i), ""))
         Next
         Items.Add(Item)
     End Sub
