@@ -59,6 +59,7 @@ Public Class MaskRabotnik
 		Me.ActiveControl = txtSifra
 
 		txtSifra.VoForma = Me
+		bImaFirmi = ProveriFirmi()
 	End Sub
 
 	Protected Overrides Sub OdPocetok()
