@@ -111,6 +111,15 @@ Public Class EkranOpst
         Return ActiveControl Is Kopce
     End Function
 
+    ''' <summary>
+    ''' Zatvoranjeto ne go zapira neispravno ili nevneseno pole (Mono gi proveruva site polinja
+    ''' pred zatvoranje, pa maska so prazno zadolzitelno pole ne mozese da se zatvori).
+    ''' </summary>
+    Protected Overrides Sub OnFormClosing(ByVal e As FormClosingEventArgs)
+        e.Cancel = False
+        MyBase.OnFormClosing(e)
+    End Sub
+
     Protected Shared Function Tekst(ByVal Kod As String) As String
         If Kod = "" Then Return ""
         Return resTek.GetStrRob(Kod)
