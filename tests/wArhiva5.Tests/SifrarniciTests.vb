@@ -102,7 +102,8 @@ Public Class SifrarniciTests
         Vnesi(f, "txtSifra", "9901")
         Odgovori(DialogResult.Yes, Sub() Assert.IsTrue(f.Brisi()))
         Assert.AreEqual("", BazaArhVidDokum.ImeDaj("9901"))
-        f.Close()
+        Pole(Of Button)(f, "cmdKraj").PerformClick()
+        Assert.IsTrue(f.IsDisposed)
     End Sub
 
     ''' <summary>A privilege taken away in MaskPriv makes ImaDozvola refuse that option at the next log-in;
