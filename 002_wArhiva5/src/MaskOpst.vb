@@ -140,12 +140,9 @@ Public Class MaskOpst
         OdPocetok()
     End Sub
 
-    ''' <summary>
-    ''' Pregled na sifrarnikot (MozeKopcePregled). Izvestaite se so issue 7: toj ja vklucuva linijata
-    ''' IzvMatic.PregledMatic("E", Obj.InternoIme(), Uslov) tuka, koga ArhivaIzvestai.vb vleze vo build.
-    ''' </summary>
+    ''' <summary>Pregled na sifrarnikot na ekran (MozeKopcePregled).</summary>
     Protected Overridable Sub Pregled()
-        ' ISSUE-7-HOOK: IzvMatic.PregledMatic("E", Obj.InternoIme(), Uslov)
+        IzvMatic.PregledMatic("E", Obj.InternoIme(), Uslov)
     End Sub
 
 End Class
