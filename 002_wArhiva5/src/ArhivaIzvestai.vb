@@ -341,7 +341,7 @@ Public Class IzvIzvestai
         End If
         ' Filter lines collect in str2, each ending with a line break, and become the report's
         ' second subtitle argument.
-        If Orged <> "" Then str2 = str2 & "za org. ed" & ImeOrged & vbCrLf
+        If Orged <> "" Then str2 = str2 & "za org. ed: " & ImeOrged & vbCrLf
 
         If KomintOd <> "" Then
             BazaKomint = New BazaKomint
@@ -490,35 +490,35 @@ Public Class IzvMatic
         ElseIf ImeRep = "arhPrRabotnik" Then
             Naslov = "PREGLED NA Rabotnici"
             If TekParam.Drzava = "AL" Then
-                Naslov = "Rishikimi i njesive organizative"
+                Naslov = "Rishikimi i Punetoreve"
             ElseIf TekParam.Drzava = "SR" Then
                 Naslov = "PREGLED RADNIKA"
             End If
         ElseIf ImeRep = "arhPrArhVidDokum" Then
             Naslov = "PREGLED NA VID DOKUMENTI"
             If TekParam.Drzava = "AL" Then
-                Naslov = "Rishikimi i njesive organizative"
+                Naslov = "Rishikimi i Llojeve te Dokumenteve"
             ElseIf TekParam.Drzava = "SR" Then
                 Naslov = "PREGLED TIPA DOKUMENATA"
             End If
         ElseIf ImeRep = "arhPrArhPodVidDok" Then
             Naslov = "PREGLED NA PODVIDOVI DOKUMENTI"
             If TekParam.Drzava = "AL" Then
-                Naslov = "Rishikimi i njesive organizative"
+                Naslov = "Rishikimi i Nenllojeve te Dokumenteve"
             ElseIf TekParam.Drzava = "SR" Then
-                Naslov = "DOKUMENT PREDLED PODVRSTA"
+                Naslov = "PREGLED PODVRSTA DOKUMENATA"
             End If
         ElseIf ImeRep = "arhPrArhSostDok" Then
             Naslov = "PREGLED NA SOSTOJBA NA DOKUMENT"
             If TekParam.Drzava = "AL" Then
-                Naslov = "Rishikimi i njesive organizative"
+                Naslov = "Rishikimi i Gjendjes se Dokumenteve"
             ElseIf TekParam.Drzava = "SR" Then
                 Naslov = "PREGLED STANJA DOKUMENT"
             End If
         ElseIf ImeRep = "arhPrArhDefPotpis" Then
             Naslov = "PREGLED NA DEFINICIJA NA POTPISI"
             If TekParam.Drzava = "AL" Then
-                Naslov = "Rishikimi i njesive organizative"
+                Naslov = "Rishikimi i Percaktimit te Nenshkrimeve"
             ElseIf TekParam.Drzava = "SR" Then
                 Naslov = "PREISPITA DEFINICIJU POTPISA"
             End If

@@ -153,7 +153,7 @@ Public Class PodgKnigaPodVid
         End If
 
 
-        IzvIzvestai.KnigaPodVidDok(KadeIzv, txtDatumOd.Text, txtDatumDO.Text, txtSif_PodVidDok.Text, _
+        IzvIzvestai.KnigaPodVidDok(KadeIzv, txtDatumOd.Value, txtDatumDO.Value, txtSif_PodVidDok.Text, _
         sOe, ImeCek, txtKomintOd.Text, txtKomintDo.Text, txtBrojOd.Text, txtBrojDo.Text)
 
     End Sub

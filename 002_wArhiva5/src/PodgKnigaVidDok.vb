@@ -122,7 +122,7 @@ Public Class PodgKnigaVidDok
         End If
 
 
-        IzvIzvestai.KnigaVidDok(KadeIzv, txtDatumOd.Text, txtDatumDO.Text, txtSif_VidDok.Text, Dol, Od)
+        IzvIzvestai.KnigaVidDok(KadeIzv, txtDatumOd.Value, txtDatumDO.Value, txtSif_VidDok.Text, Dol, Od)
 
 
     End Sub
