@@ -149,10 +149,11 @@ Public Class BazaKonfArhDokAvt
         End With
     End Sub
     Public Overrides Function KompletenKluc(ByVal GledajBroj As Boolean) As Boolean
-        If bSifra_Dok <> "" OrElse bSifra_GrOe <> "" OrElse bDelov_god <> "" OrElse bArh_Broj <> "" Then
-            KompletenKluc = False
-        Else
+        ' A row has a document or an order code; the other key parts may stay empty (0).
+        If bSifra_Dok <> "" OrElse bSifra_Nal <> "" Then
             KompletenKluc = True
+        Else
+            KompletenKluc = False
         End If
     End Function
 
@@ -161,7 +162,7 @@ Public Class BazaKonfArhDokAvt
     ''' ParamKluc_OdParam reads them while the command is built. DodeliOdObj is raised whether or
     ''' not the load succeeded.
     ''' </summary>
-    Public Function Podigni(ByVal Sifra_Dok As String, ByVal Sifra_GrOe As String, ByVal Sifra_Nal As String, ByVal OpcPostoi As PodigniOpcii, ByRef NasaGreska As Greski) As Boolean
+    Public Overloads Function Podigni(ByVal Sifra_Dok As String, ByVal Sifra_GrOe As String, ByVal Sifra_Nal As String, ByVal OpcPostoi As PodigniOpcii, ByRef NasaGreska As Greski) As Boolean
         pSifra_Dok = Sifra_Dok
         pSifra_GrOe = Sifra_GrOe
         pSifra_Nal = Sifra_Nal

@@ -131,10 +131,10 @@ Public Class BazaKonfArhDozvBr
         End With
     End Sub
     Public Overrides Function KompletenKluc(ByVal GledajBroj As Boolean) As Boolean
-        If bSifra_GrKor <> "" OrElse bSifra_Oe <> "" Then
-            KompletenKluc = False
-        Else
+        If bSifra_GrKor <> "" AndAlso bSifra_Oe <> "" Then
             KompletenKluc = True
+        Else
+            KompletenKluc = False
         End If
     End Function
 
@@ -142,7 +142,7 @@ Public Class BazaKonfArhDozvBr
     ''' The keys are stored before the base Podigni runs, because ParamKluc_OdParam reads them while
     ''' the command is built. DodeliOdObj is raised after the load whatever the result.
     ''' </summary>
-    Public Function Podigni(ByVal Sifra_GrKor As String, ByVal Sifra_Oe As String, ByVal OpcPostoi As PodigniOpcii, ByRef NasaGreska As Greski) As Boolean
+    Public Overloads Function Podigni(ByVal Sifra_GrKor As String, ByVal Sifra_Oe As String, ByVal OpcPostoi As PodigniOpcii, ByRef NasaGreska As Greski) As Boolean
         pSifra_GrKor = Sifra_GrKor
         pSifra_Oe = Sifra_Oe
         Podigni = Podigni(False, OpcPostoi, NasaGreska)
@@ -193,9 +193,7 @@ Public Class BazaKonfArhDozvBr
         End Get
         Set(ByVal Value As String)
             bDelov_God = Value.Trim
-            If KompletenKluc(True) Then
-                SebePodigni()
-            End If
+            ObrabCepnat(True)
         End Set
     End Property
     Private bArh_Broj As String
@@ -205,9 +203,7 @@ Public Class BazaKonfArhDozvBr
         End Get
         Set(ByVal Value As String)
             bArh_Broj = Value.Trim
-            If KompletenKluc(True) Then
-                SebePodigni()
-            End If
+            ObrabCepnat(True)
         End Set
     End Property
 #End Region
