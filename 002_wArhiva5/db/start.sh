@@ -30,6 +30,7 @@ skip-name-resolve
 lower_case_table_names=1
 character-set-server=utf8mb4
 collation-server=utf8mb4_general_ci
+max-allowed-packet=1G
 EOF
 # The administrator is the account of the user running this script, logged in over the socket.
 adm=(mariadb --socket="$sock" -u "$me")
