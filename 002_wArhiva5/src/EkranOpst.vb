@@ -80,6 +80,9 @@ Public Class EkranOpst
                 Vis = Math.Max(Vis, c.Bottom + 15)
             ElseIf c.Dock = DockStyle.Bottom Then
                 Dolu += c.Height
+                For Each k As Control In c.Controls
+                    If k.Visible Then Sir = Math.Max(Sir, k.Right + 10)
+                Next
             End If
         Next
         Me.ClientSize = New Size(Sir, Vis + Dolu)
@@ -98,6 +101,25 @@ Public Class EkranOpst
         e.SuppressKeyPress = True
     End Sub
 
+    ''' <summary>
+    ''' Go pomestuva fokusot na kopceto, za da se proveri (Validating/Validated) aktivnoto pole kako
+    ''' pri klik; False koga poleto ne go pusta fokusot.
+    ''' </summary>
+    Protected Function PotvrdiAktivno(ByVal Kopce As Control) As Boolean
+        If ActiveControl Is Kopce Then Return True
+        ActiveControl = Kopce
+        Return ActiveControl Is Kopce
+    End Function
+
+    ''' <summary>
+    ''' Zatvoranjeto ne go zapira neispravno ili nevneseno pole (Mono gi proveruva site polinja
+    ''' pred zatvoranje, pa maska so prazno zadolzitelno pole ne mozese da se zatvori).
+    ''' </summary>
+    Protected Overrides Sub OnFormClosing(ByVal e As FormClosingEventArgs)
+        e.Cancel = False
+        MyBase.OnFormClosing(e)
+    End Sub
+
     Protected Shared Function Tekst(ByVal Kod As String) As String
         If Kod = "" Then Return ""
         Return resTek.GetStrRob(Kod)
@@ -108,7 +130,7 @@ Public Class EkranOpst
         If KodNaslov <> "" Then Me.Text = Tekst(KodNaslov)
         Me.Font = New Font(ImeFont, GolFont)
         SirinaForma = Sirina
-        SirZnak = Math.Max(7, TextRenderer.MeasureText("0", Me.Font).Width - 2)
+        SirZnak = TextRenderer.MeasureText("0000000000", Me.Font).Width \ 10 + 1
         Gore = KonfPrvGoreY
     End Sub
 
@@ -175,15 +197,19 @@ Public Class EkranOpst
     End Sub
 
     Protected Sub NovTabCelAnchorGore(ByVal Tab As TabControl, ByVal Visina As Integer)
-        Tab.SetBounds(5, Gore, SirinaForma - 10, Visina)
+        Tab.SetBounds(5, Gore, Kont.ClientSize.Width - 10, Visina)
         Tab.Anchor = AnchorStyles.Top Or AnchorStyles.Left Or AnchorStyles.Right
-        Kont.Controls.Add(Tab)
         Gore += Visina + 5
     End Sub
 
+    ''' <summary>
+    ''' Tabot vleguva vo kontejnerot po prvata strana: taka prvata strana ne javuva
+    ''' SelectedIndexChanged (pod Mono go javuva koga tabot e vekje na formata).
+    ''' </summary>
     Protected Sub NovTabEden(ByVal KodNaslov As String, ByVal Strana As TabPage, ByVal Tab As TabControl)
         Strana.Text = Tekst(KodNaslov)
         Tab.TabPages.Add(Strana)
+        If Tab.Parent Is Nothing Then Kont.Controls.Add(Tab)
     End Sub
 
     Private Function SirinaPole(ByVal Dolzina As Integer) As Integer
@@ -196,7 +222,7 @@ Public Class EkranOpst
             Lbl.Text = Tekst(KodLabela)
             Lbl.AutoSize = False
             Lbl.TextAlign = ContentAlignment.MiddleLeft
-            Lbl.SetBounds(X, RedGore, SirL - 4, VisRed - 4)
+            Lbl.SetBounds(X, RedGore, SirL - 4, Math.Max(Pole.Height, 20))
             Kont.Controls.Add(Lbl)
         End If
         Pole.Location = New Point(X + SirL, RedGore)
@@ -214,7 +240,7 @@ Public Class EkranOpst
         Lbl.Text = Tekst1
         Lbl.AutoSize = False
         Lbl.TextAlign = ContentAlignment.MiddleLeft
-        Lbl.SetBounds(RedDesno + 6, RedGore, Sirina, VisRed - 4)
+        Lbl.SetBounds(RedDesno + 6, RedGore, Sirina, 20)
         Kont.Controls.Add(Lbl)
         RedDesno = Lbl.Right
     End Sub
@@ -241,7 +267,7 @@ Public Class EkranOpst
     ''' <summary>Pole so sifra i labela za imeto do nego.</summary>
     Protected Sub DodPoleOpis(ByVal KodLabela As String, ByVal Dolzina As Integer, ByVal Lbl As Label, ByVal Pole As Control, ByVal LblOpis As Label, ByVal DolzinaOpis As Integer)
         DodPole(KodLabela, Dolzina, Lbl, Pole)
-        DodLabelaDesno(LblOpis, "", SirinaPole(DolzinaOpis))
+        DodLabelaDesno(LblOpis, "", Math.Max(SirinaPole(DolzinaOpis), 160))
     End Sub
 
     Protected Sub DodPoleMe(ByVal KodLabela As String, ByVal Dolzina As Integer, ByVal Lbl As Label, ByVal Pole As Control)
