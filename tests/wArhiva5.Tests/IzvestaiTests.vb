@@ -35,9 +35,7 @@ Public Class IzvestaiTests
     ''' <summary>Confirms the listing form with the output chosen, returns the report window it opened.</summary>
     Private Function Prikazi(ByVal Podg As PodgOpst, Optional ByVal Kade As String = "E") As IzvPreglOpst
         Dim Pred As New List(Of Form)(modPrv.oForm.MdiChildren)
-        For Each opt As RadioButton In Pole(Of Dictionary(Of String, RadioButton))(Podg, "optKade").Values
-            opt.Checked = (opt.Text = resTek.GetStrRob("p-izl-" & Kade.ToLower))
-        Next
+        Pole(Of Dictionary(Of String, RadioButton))(Podg, "optKade")(Kade).Checked = True
         Pole(Of Button)(Podg, "cmdPotvrdi").PerformClick()
         Osvezi()
         Return NovIzvestaj(Pred)
