@@ -1,8 +1,8 @@
 Imports System.Data.SqlClient
 
 ''' <summary>
-''' Globalni vrednosti na programata. Startot (Sub Main), najavata i glavniot prozorec se vo
-''' issue 9; tie ja otvoraat cn preku KonString i go postavuvaat TekKorisnik.
+''' Start na programata (Sub Main) i globalni vrednosti: najavata ja otvora cn preku KonString i
+''' go postavuva TekKorisnik; glavniot prozorec e oForm.
 ''' </summary>
 Public Module modPrv
     Public cn As SqlConnection
@@ -12,6 +12,40 @@ Public Module modPrv
     Public PatekaExe As String = Application.StartupPath & "\"
     Public PatekaKonfig As String = PatekaExe
     Public ImeNaBazata As String = "arhiva"
+
+    <STAThread()>
+    Sub Main()
+        Application.EnableVisualStyles()
+        If Not Najava() Then Exit Sub
+        MeniDef.InicDefMenija()
+        MeniDef.InicSlikiMap()
+        oForm = New frmGlaven
+        Application.Run(oForm)
+    End Sub
+
+    ''' <summary>
+    ''' Najava dodeka ne uspee: ja otvora cn, go postavuva TekKorisnik (i grupata) i go cita
+    ''' TekParam. Pogresna lozinka se javuva i se bara povtorno; False koga korisnikot otkaze.
+    ''' </summary>
+    Public Function Najava() As Boolean
+        Dim f As New frmNajava
+        Do
+            If f.ShowDialog() <> DialogResult.OK Then Return False
+            Dim cnNova As New SqlConnection(KonString(f.txtKorisnik.Text, f.txtLozinka.Text))
+            Try
+                cnNova.Open()
+            Catch ex As SqlException
+                Msg.Por("p-greskanajava")
+                f.txtLozinka.Text = ""
+                Continue Do
+            End Try
+            cn = cnNova
+            TekKorisnik = New Korisnik(f.txtKorisnik.Text)
+            TekParam.Podigni()
+            If oForm IsNot Nothing Then oForm.Text = "ARHIVA - " & TekKorisnik.Ime
+            Return True
+        Loop
+    End Function
 
     ''' <summary>
     ''' Konekcijata od postavkata KonString so korisnikot i lozinkata od najavata; ARHIVA_TDS_PORT
@@ -32,7 +66,12 @@ Public Module modPrv
         Msg.Por("p-nemapriv")
     End Sub
 
-    ''' <summary>Odjava i nova najava: ja dopisuva issue 9 (najavata e tamu).</summary>
+    ''' <summary>Odjava (gi zatvora prozorcite i konekcijata) i nova najava; bez najava programata zavrsuva.</summary>
     Public Sub LogOffOn()
+        For Each f As Form In oForm.MdiChildren
+            f.Close()
+        Next
+        cn.Close()
+        If Not Najava() Then oForm.Close()
     End Sub
 End Module
