@@ -16,6 +16,9 @@ Public Module modPrv
     <STAThread()>
     Sub Main()
         Application.EnableVisualStyles()
+        ' Papkata na programata so separatorot na platformata (slikite gi cita i GDI+ direktno).
+        PatekaExe = Application.StartupPath & IO.Path.DirectorySeparatorChar
+        PatekaKonfig = PatekaExe
         If Not Najava() Then Exit Sub
         MeniDef.InicDefMenija()
         MeniDef.InicSlikiMap()
