@@ -79,15 +79,12 @@ Namespace My
         End Property
 
         ' Papka za privremenite kopii na dokumentite otvoreni od izvestaite (vo nea ArhTempDoc).
-        <Global.System.Configuration.UserScopedSettingAttribute(),
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(),
          Global.System.Configuration.DefaultSettingValueAttribute("/tmp/ib/temp/")>
-        Public Property PatekaTemp() As String
+        Public ReadOnly Property PatekaTemp() As String
             Get
                 Return CType(Me("PatekaTemp"), String)
             End Get
-            Set(ByVal value As String)
-                Me("PatekaTemp") = value
-            End Set
         End Property
     End Class
 End Namespace
