@@ -1,5 +1,4 @@
 Imports System.IO
-Imports System.Reflection
 Imports wArhDokPregled
 
 ''' <summary>
@@ -25,18 +24,6 @@ Public Class ViewerTests
         File.WriteAllText(Tekst, "tekst")
     End Sub
 
-    Private Shared Function Kontrola(ByVal Forma As Form, ByVal Ime As String) As Object
-        Return GetType(MaskPregled).GetProperty(Ime, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(Forma)
-    End Function
-
-    Private Shared Function TekovenDok(ByVal Forma As Form) As Integer
-        Return CInt(GetType(MaskPregled).GetField("tekovenDok", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(Forma))
-    End Function
-
-    Private Shared Function Sliceni(ByVal Forma As Form) As List(Of Button)
-        Return CType(GetType(MaskPregled).GetField("wKopcina", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(Forma), List(Of Button))
-    End Function
-
     ''' <summary>
     ''' Started as a user starts it: N= gives the title, D= the documents, the images come from the
     ''' exe's folder when there is no E=. A failure shows a message box instead of the window.
@@ -61,23 +48,23 @@ Public Class ViewerTests
             Forma.Show()
             Application.DoEvents()
             Assert.AreEqual("Primer", Forma.Text)
-            Assert.AreEqual(0, TekovenDok(Forma))
-            Dim Kopcina = Sliceni(Forma)
+            Assert.AreEqual(0, Pole(Of Integer)(Forma, "tekovenDok"))
+            Dim Kopcina = Pole(Of List(Of Button))(Forma, "wKopcina")
             Assert.AreEqual(3, Kopcina.Count)
             Assert.IsNotNull(Kopcina(0).BackgroundImage)
             Assert.AreEqual(Tekst, Kopcina(2).Text)
             ' Napred and Nazad stop at the ends of the list.
-            Dim Napred As Button = Kontrola(Forma, "wbNapred")
-            Dim Nazad As Button = Kontrola(Forma, "wbNazad")
+            Dim Napred As Button = Pole(Of Button)(Forma, "wbNapred")
+            Dim Nazad As Button = Pole(Of Button)(Forma, "wbNazad")
             Nazad.PerformClick()
-            Assert.AreEqual(0, TekovenDok(Forma))
+            Assert.AreEqual(0, Pole(Of Integer)(Forma, "tekovenDok"))
             Napred.PerformClick() : Napred.PerformClick() : Napred.PerformClick()
-            Assert.AreEqual(2, TekovenDok(Forma))
+            Assert.AreEqual(2, Pole(Of Integer)(Forma, "tekovenDok"))
             Nazad.PerformClick()
-            Assert.AreEqual(1, TekovenDok(Forma))
+            Assert.AreEqual(1, Pole(Of Integer)(Forma, "tekovenDok"))
             ' With a document open, "Prevzemi" and "Pecati" hand on to the browser, which has no
             ' engine under Mono and says so.
-            Dim Spusti As Button = Kontrola(Forma, "wbSpusti")
+            Dim Spusti As Button = Pole(Of Button)(Forma, "wbSpusti")
             Assert.Throws(Of NotImplementedException)(Sub() Spusti.PerformClick())
         End Using
     End Sub
@@ -87,9 +74,9 @@ Public Class ViewerTests
         Using Forma As New MaskPregled(ExePapka, "Prazno", Nothing)
             Forma.Show()
             Application.DoEvents()
-            Assert.AreEqual(0, Sliceni(Forma).Count)
-            Assert.AreEqual(-1, TekovenDok(Forma))
-            Dim Spusti As Button = Kontrola(Forma, "wbSpusti")
+            Assert.AreEqual(0, Pole(Of List(Of Button))(Forma, "wKopcina").Count)
+            Assert.AreEqual(-1, Pole(Of Integer)(Forma, "tekovenDok"))
+            Dim Spusti As Button = Pole(Of Button)(Forma, "wbSpusti")
             Assert.DoesNotThrow(Sub() Spusti.PerformClick())
         End Using
     End Sub
@@ -99,7 +86,7 @@ Public Class ViewerTests
         Using Forma As New MaskPregled(ExePapka, "Prazni", New String() {Slika1, "", Slika2, ""})
             Forma.Show()
             Application.DoEvents()
-            Assert.AreEqual(2, Sliceni(Forma).Count)
+            Assert.AreEqual(2, Pole(Of List(Of Button))(Forma, "wKopcina").Count)
         End Using
     End Sub
 End Class
