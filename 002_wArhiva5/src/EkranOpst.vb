@@ -229,6 +229,9 @@ Public Class EkranOpst
         End If
         Pole.Location = New Point(X + SirL, RedGore)
         Pole.Width = SirinaPole(Dolzina)
+        ' Polinjata odat po redot na crtanje; kontrola so TabIndex od formata (MaskArhDokumenti:
+        ' mrezata so 1) doagja po niv.
+        Pole.TabIndex = 0
         Kont.Controls.Add(Pole)
         RedDesno = Pole.Right
     End Sub

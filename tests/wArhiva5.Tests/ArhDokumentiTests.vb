@@ -93,6 +93,8 @@ Public Class ArhDokumentiTests
         Assert.AreEqual("2", Txt(f, "txtPodBroevi").Text)
         Vnesi(f, "txtPodBroevi", "2")
         Vnesi(f, "txtPredmet", "Договор за закуп")
+        ' Enter goes on in the order of the fields, not into the links grid (its own TabIndex 1).
+        Assert.IsTrue(Txt(f, "txtDatumDok").Focused)
         Vnesi(f, "txtDatumDok", "15.03.2087")
         Vnesi(f, "txtImeLice", "Петре")
         Vnesi(f, "txtSifra_Kup", "701")
