@@ -220,6 +220,10 @@ Public Class EkranOpst
 
     ''' <summary>Labela na X so dadena sirina, pole po nea; redot ostanuva tekoven.</summary>
     Private Sub Postavi(ByVal X As Integer, ByVal SirL As Integer, ByVal KodLabela As String, ByVal Dolzina As Integer, ByVal Lbl As Label, ByVal Pole As Control)
+        ' Opisot na poleto levo vo istiot red (MaskArhDokumenti: imeto na sostojbata) ne go pokriva ova.
+        For Each c As Control In Kont.Controls
+            If TypeOf c Is Label AndAlso c.Top = RedGore AndAlso c.Left < X AndAlso c.Right > X Then c.Width = X - c.Left
+        Next
         If Lbl IsNot Nothing Then
             Lbl.Text = Tekst(KodLabela)
             Lbl.AutoSize = False

@@ -107,6 +107,9 @@ Public Class ArhDokumentiTests
         Vnesi(f, "txtIznos_Dok", "1500.50")
         Vnesi(f, "txtSif_SostDok", "71")
         Vnesi(f, "txtTraenDok", "D")
+        ' The state's name beside its code does not cover the field to its right.
+        Dim Traen As TextBox = Txt(f, "txtTraenDok")
+        Assert.AreSame(Traen, Traen.Parent.GetChildAtPoint(New Point(Traen.Left + 2, Traen.Top + 2)))
         Klik(f, "cmdBrowse", Dogovor)
         Vnesi(f, "txtVaznost_Dok", "31.12.2099")
         Assert.IsTrue(f.Zacuvaj())
