@@ -300,6 +300,7 @@ Public Class BazaArhDokumenti
             For indeks = 0 To brDokumenti - 1
 
                 Patekapom = (bDokumenti(indeks).PatekaFTP)
+                If Not Patekapom.StartsWith("ftp") Then Continue For
                 Faltovi = Patekapom.Split("/")
                 RacunarFTP = Faltovi(2)
                 A06 = Faltovi(3)
@@ -383,11 +384,13 @@ Public Class BazaArhDokumenti
             .Parameters.Add(New SqlParameter("@PatekaDoc", SqlDbType.NVarChar))
 
             ' After DrugoReset bDokumenti is an empty array, UBound is -1 and no row is written.
-            ' In FTP mode only the FTP path is stored, and a file whose upload threw gets no row.
+            ' In FTP mode only the FTP path is stored, and a file whose upload threw gets no row; a
+            ' file kept in the database before FTP was switched on is stored there again.
             For indeks = 0 To UBound(bDokumenti)
 
-                If daliFtp = "D" Then
+                If daliFtp = "D" AndAlso ObjVoStr(bDokumenti(indeks).PatekaFTP).StartsWith("ftp") Then
                     If ZacuvajFTP(bDokumenti(indeks).PatekaDokLocal, bDokumenti(indeks).PatekaFTP) = True Then
+                        .Parameters("@SlikaDoc").Value = DBNull.Value
                         .Parameters("@PatekaDoc").Value = bDokumenti(indeks).PatekaFTP
                         .ExecuteNonQuery()
                     End If
@@ -574,7 +577,8 @@ Public Class BazaArhDokumenti
                     ReDim bDokumenti(D6SD.Tables(0).Rows.Count - 1)
                     With D6SD.Tables(0)
                         For rind = 0 To .Rows.Count() - 1
-                            If daliFtp = "D" Then
+                            ' Datoteka zacuvana vo bazata pred da se vkluci FTP se podiga od bazata.
+                            If daliFtp = "D" AndAlso ObjVoStr(.Rows(rind)("PatekaDoc")).StartsWith("ftp") Then
                                 bDokumenti(rind).PatekaFTP = ObjVoStr(.Rows(rind)("PatekaDoc"))
                                 ' In FTP mode each file is downloaded, and PatekaDokLocal and
                                 ' PatekaDokTemp point to the local copy. PatekaExe must be set
@@ -584,6 +588,7 @@ Public Class BazaArhDokumenti
 
                             Else
                                 bDokumenti(rind).PatekaDokLocal = ObjVoStr(.Rows(rind)("PatekaDoc"))
+                                bDokumenti(rind).PatekaFTP = bDokumenti(rind).PatekaDokLocal
                                 bDokumenti(rind).PodatokDok = .Rows(rind)("SlikaDoc")
 
                             End If

@@ -368,6 +368,17 @@ Public Class ArhDokumentiTests
         Assert.AreEqual("", Pole(Of Label)(f, "lblImeDok").Text)
         Assert.IsTrue(f.Zacuvaj())
         Assert.AreEqual(0, Sql("SELECT COUNT(*) FROM Arh_DrugiDoc WHERE Delov_God = 2087 AND Arh_Broj = 40"))
+
+        ' A file kept in the database before FTP was switched on is shown, and kept beside a file added on FTP.
+        Sql("INSERT INTO Arh_Dokumenti (Delov_God, Arh_Broj, PodBroevi) VALUES (2087, 41, 1)")
+        Sql("INSERT INTO Arh_DrugiDoc (Delov_God, Arh_Broj, PodBroevi, SlikaDoc, PatekaDoc) VALUES (2087, 41, 1, @p0, @p1)", File.ReadAllBytes(A), A)
+        Vnesi(f, "txtArhBroj", "41")
+        Odgovori(DialogResult.OK, Sub() Vnesi(f, "txtPodBroevi", "1"))
+        Assert.AreEqual("nalog.pdf", Pole(Of Label)(f, "lblImeDok").Text)
+        Klik(f, "wbPostavi", Datoteka("ftp/nov.pdf", 900))
+        Odgovori(DialogResult.OK, Sub() Assert.IsTrue(f.Zacuvaj()))
+        CollectionAssert.AreEqual(File.ReadAllBytes(A), Bajti("SELECT SlikaDoc FROM Arh_DrugiDoc WHERE Delov_God = 2087 AND Arh_Broj = 41 AND PatekaDoc NOT LIKE 'ftp%'"))
+        Assert.AreEqual(1, Sql("SELECT COUNT(*) FROM Arh_DrugiDoc WHERE Delov_God = 2087 AND Arh_Broj = 41 AND SlikaDoc IS NULL AND PatekaDoc = @p0", FtpPateka & "2087_41_1_nov.pdf"))
         f.Close()
     End Sub
     Private Shared Function Redici(ByVal f As Form) As String
