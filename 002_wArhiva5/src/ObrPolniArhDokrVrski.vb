@@ -195,7 +195,7 @@ Public Class ObrPolniArhDokrVrski
                         .Broj_Dok = ObjVoInt(LRead.Item("Broj_Dok"))
                         .Datum_Dok = ObjVoDate(LRead.Item("Datum_Dok"))
                         .Sifra_Kup = ObjVoStr(LRead.Item("Sifra_Kup"))
-                        .IznosDok = ObjVoInt(LRead.Item("Toc200"))
+                        .IznosDok = ObjVoDec(LRead.Item("Toc200"))
                         .Opis = ObjVoStr(LRead.Item("Opis"))
                         .IdentifBr = ObjVoStr(LRead.Item("Identif_Br"))
                         .GodinaDok = ObjVoInt(LRead.Item("Godina"))

@@ -454,6 +454,7 @@ Public Class ArhDokumentiTests
         Assert.AreEqual("77/2:7020-5,78/1:7010-1,79/1:7010-2,80/1:7010-3", Sql("SELECT GROUP_CONCAT(CONCAT(a.Arh_Broj, '/', a.PodBroevi, ':', v.Sifra_Dok, '-', v.Broj_Dok) ORDER BY a.Arh_Broj, a.PodBroevi) " &
             "FROM Arh_Dokumenti a JOIN Arh_DokrVrska v ON v.Delov_God = a.Delov_God AND v.Arh_Broj = a.Arh_Broj AND v.PodBroevi = a.PodBroevi WHERE a.Delov_God = 2087"))
         Assert.AreEqual(4, Sql("SELECT COUNT(*) FROM Arh_Dokumenti WHERE Delov_God = 2087 AND Sif_PodVid = '7001' AND Vaznost_Dok = @p0 AND Sifra_Oe = 701", Date.Today.AddYears(5)))
+        Assert.AreEqual(250.5D, Sql("SELECT Iznos_Dok FROM Arh_Dokumenti WHERE Delov_God = 2087 AND Arh_Broj = 79"))
         f.Close()
     End Sub
 
