@@ -373,14 +373,32 @@ Public Class ArhDokumentiTests
         Sql("INSERT INTO Arh_Dokumenti (Delov_God, Arh_Broj, PodBroevi) VALUES (2087, 41, 1)")
         Sql("INSERT INTO Arh_DrugiDoc (Delov_God, Arh_Broj, PodBroevi, SlikaDoc, PatekaDoc) VALUES (2087, 41, 1, @p0, @p1)", File.ReadAllBytes(A), A)
         Vnesi(f, "txtArhBroj", "41")
-        Odgovori(DialogResult.OK, Sub() Vnesi(f, "txtPodBroevi", "1"))
+        Assert.AreEqual(0, Dijalozi(Sub() Vnesi(f, "txtPodBroevi", "1")))
         Assert.AreEqual("nalog.pdf", Pole(Of Label)(f, "lblImeDok").Text)
+        File.Delete(Path.Combine(FtpPapka, "arhdok", "2087_41_1_nov.pdf"))
         Klik(f, "wbPostavi", Datoteka("ftp/nov.pdf", 900))
-        Odgovori(DialogResult.OK, Sub() Assert.IsTrue(f.Zacuvaj()))
+        Assert.AreEqual(0, Dijalozi(Sub() Assert.IsTrue(f.Zacuvaj())))
         CollectionAssert.AreEqual(File.ReadAllBytes(A), Bajti("SELECT SlikaDoc FROM Arh_DrugiDoc WHERE Delov_God = 2087 AND Arh_Broj = 41 AND PatekaDoc NOT LIKE 'ftp%'"))
         Assert.AreEqual(1, Sql("SELECT COUNT(*) FROM Arh_DrugiDoc WHERE Delov_God = 2087 AND Arh_Broj = 41 AND SlikaDoc IS NULL AND PatekaDoc = @p0", FtpPateka & "2087_41_1_nov.pdf"))
         f.Close()
     End Sub
+    ''' <summary>Runs the action, closing the dialogs it shows (of any kind); returns how many there were.</summary>
+    Private Shared Function Dijalozi(ByVal Dejstvo As Action) As Integer
+        Dim Videni As New HashSet(Of Form)
+        Dim t As New Timer With {.Interval = 50}
+        AddHandler t.Tick, Sub()
+                               For Each m As Form In Application.OpenForms
+                                   If m.Modal Then Videni.Add(m) : m.DialogResult = DialogResult.OK : Exit For
+                               Next
+                           End Sub
+        t.Start()
+        Try
+            Dejstvo()
+        Finally
+            t.Dispose()
+        End Try
+        Return Videni.Count
+    End Function
     Private Shared Function Redici(ByVal f As Form) As String
         Dim Lista As ListView = Pole(Of ListView)(f, "lsvStavkiCFMA")
         Return String.Join(";", Lista.Items.Cast(Of ListViewItem)().Select(Function(r) String.Join(",", r.SubItems.Cast(Of ListViewItem.ListViewSubItem)().Select(Function(c) c.Text))))

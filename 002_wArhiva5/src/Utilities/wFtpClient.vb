@@ -14,8 +14,13 @@ Namespace Utilities.FTP
             MyBase.New(Host, User, Pass)
         End Sub
 
+        ''' <summary>Datoteka sto ja nema na serverot (dodadena, a uste neprenesena) nema sto da se brise.</summary>
         Public Sub FtpDelete(ByVal Pateka As String)
-            Baranje(Pateka, WebRequestMethods.Ftp.DeleteFile).GetResponse().Close()
+            Try
+                Baranje(Pateka, WebRequestMethods.Ftp.DeleteFile).GetResponse().Close()
+            Catch ex As WebException When TypeOf ex.Response Is FtpWebResponse AndAlso
+                CType(ex.Response, FtpWebResponse).StatusCode = FtpStatusCode.ActionNotTakenFileUnavailable
+            End Try
         End Sub
 
         Public Function Upload(ByVal Lokalno As String, ByVal Cel As String) As Boolean
