@@ -138,13 +138,26 @@ Public Class MaskOpst
             Msg.InternoPor(g.Poraka)
             Return False
         End If
-        OdPocetok()
+        OdPocetokBezProverka()
         Return True
     End Function
 
     Public Sub Otkazi()
         If Obj.Cepnat AndAlso Not Msg.Pras("otkazi-promeni", DaNe.Ne) Then Return
+        OdPocetokBezProverka()
+    End Sub
+
+    ''' <summary>
+    ''' OdPocetok bez proverka na poleto vo koe e fokusot: OdPocetok go prazni, pa zadolzitelnoto
+    ''' pole inaku ne bi go pustilo fokusot kon klucot (Mono ne proveruva kontrola so
+    ''' CausesValidation False sto go gubi fokusot).
+    ''' </summary>
+    Private Sub OdPocetokBezProverka()
+        Dim Pole As Control = ActiveControl
+        Dim Proveruva As Boolean = Pole IsNot Nothing AndAlso Pole.CausesValidation
+        If Proveruva Then Pole.CausesValidation = False
         OdPocetok()
+        If Proveruva Then Pole.CausesValidation = True
     End Sub
 
     ''' <summary>Pregled na sifrarnikot na ekran (MozeKopcePregled).</summary>

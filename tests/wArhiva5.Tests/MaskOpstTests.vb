@@ -80,6 +80,20 @@ Public Class MaskOpstTests
     End Sub
 
     <Test>
+    Public Sub OtkaziGoVrakaFokusotNaKlucot()
+        Sql("DELETE FROM ArhVidDokum WHERE Sif_VidDok = '71'")
+        Sql("INSERT INTO ArhVidDokum (Sif_VidDok, ImeVidDok) VALUES ('71', 'Вид')")
+        Dim f = OtvoriMaska(New MaskArhVidDokum(New BazaArhVidDokum, "a-arhviddokum"))
+        Vnesi(f, "txtSifra", "71")
+        Assert.IsTrue(Pole(Of Control)(f, "txtIme").Focused)
+        f.Otkazi()
+        Osvezi()
+        Assert.IsTrue(Pole(Of Control)(f, "txtSifra").Focused)
+        Assert.AreEqual("", Pole(Of ErrorProvider)(f, "GreskaProv").GetError(Pole(Of Control)(f, "txtIme")))
+        f.Close()
+    End Sub
+
+    <Test>
     Public Sub NeuspesenDodatenCekorGoVrakaZapisot()
         Sql("DELETE FROM ArhVidDokum WHERE Sif_VidDok = '73'")
         Dim Obj As New VidDokSoGreska
