@@ -82,11 +82,18 @@ Public Class NasLstEd
         Items.Add(Item)
     End Sub
 
+    ''' <summary>
+    ''' Bez redovi polinjata ostanuvaat prazni: skrienoto pole vo koe e fokusot inaku bi ja cuvalo
+    ''' neispravnata vrednost i ne bi go pustilo fokusot.
+    ''' </summary>
     Public Sub BrisiLista()
         Items.Clear()
         TekRed = -1
         TekKol = -1
         SkrijPolinja()
+        For Each k As Kolona In Koloni
+            k.Txt.Text = ""
+        Next
     End Sub
 
     Public ReadOnly Property BrojNaRedici() As Integer

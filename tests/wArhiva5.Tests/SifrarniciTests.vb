@@ -61,6 +61,14 @@ Public Class SifrarniciTests
         Assert.AreEqual("Тест банка", Pole(Of NasLstEd)(f, "lstBanki").Pole("Ime", 1))
         Odgovori(DialogResult.Yes, Sub() Assert.IsTrue(f.Brisi()))
         Assert.AreEqual(0, Sql("SELECT COUNT(*) FROM Komint k, KomintBanki b WHERE k.Sif_Komint = 9901 OR b.Sif_Komint = 9901"))
+        ' A wrong bank code cancelled with Esc does not keep the user on the bank tab.
+        Pole(Of TabControl)(f, "MojTabCel").SelectedIndex = 1
+        Pole(Of Control)(f, "lstBanki").Focus()
+        Assert.IsFalse(Vnesi(f, "txtSifBan", "Z9"))
+        f.Otkazi()
+        Pole(Of TabControl)(f, "MojTabCel").SelectedIndex = 0
+        Osvezi()
+        Assert.IsTrue(Pole(Of Control)(f, "txtIme").Focused)
         f.Close()
     End Sub
 
