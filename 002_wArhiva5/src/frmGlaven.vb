@@ -124,9 +124,23 @@ Public Class frmGlaven
     ''' <summary>Levoto meni ja sledi aktivnata forma.</summary>
     Protected Overrides Sub OnMdiChildActivate(ByVal e As EventArgs)
         MyBase.OnMdiChildActivate(e)
+        PokaziLevo()
+    End Sub
+
+    ''' <summary>
+    ''' Po zatvoranjeto na forma levoto meni e na formata sto ostanuva aktivna (pod Mono
+    ''' MdiChildActivate ne se javuva za nea).
+    ''' </summary>
+    Private Sub FormaZatvorena(ByVal sender As Object, ByVal e As FormClosedEventArgs)
+        If Not IsDisposed Then BeginInvoke(New MethodInvoker(AddressOf PokaziLevo))
+    End Sub
+
+    Private Sub PokaziLevo()
         Levo.Items.Clear()
         Dim Forma As EkranOpst = TryCast(Me.ActiveMdiChild, EkranOpst)
         If Forma IsNot Nothing Then
+            RemoveHandler Forma.FormClosed, AddressOf FormaZatvorena
+            AddHandler Forma.FormClosed, AddressOf FormaZatvorena
             For Each Kluc As String In Forma.MeniLevo()
                 If Kluc <> "" Then Levo.Items.Add(Stavka(Kluc, MeniDef.DajSlika(Kluc), True))
             Next

@@ -145,5 +145,10 @@ Public Class StartTests
         Levo.Items(0).PerformClick()
         Assert.AreEqual(2, oForm.MdiChildren.Length)
         Assert.IsInstanceOf(Of MaskArhPodVidDok)(oForm.ActiveMdiChild)
+        ' Closing it gives the left menu back to the window that stays.
+        oForm.ActiveMdiChild.Close()
+        Application.DoEvents()
+        Assert.IsTrue(Levo.Visible)
+        Assert.AreEqual("a-arhpodviddok", Levo.Items(0).Tag)
     End Sub
 End Class
