@@ -71,6 +71,19 @@ Public Class MsgOsnova
         If Me.DialogResult = DialogResult.Cancel AndAlso Not bMozeEsc Then e.Cancel = True
         MyBase.OnFormClosing(e)
     End Sub
+
+    ''' <summary>
+    ''' Pod Mono tastaturata ne se vrakja sama vo formata od koja e prasano: po zatvoranjeto (i
+    ''' po ona sto povikuvacot go pravi so odgovorot) odi vo aktivnoto pole na aktivnata forma.
+    ''' </summary>
+    Protected Overrides Sub OnFormClosed(ByVal e As FormClosedEventArgs)
+        MyBase.OnFormClosed(e)
+        Dim Forma As Form = If(oForm Is Nothing OrElse oForm.IsDisposed, Nothing, oForm.ActiveMdiChild)
+        If Forma Is Nothing OrElse Not Forma.IsHandleCreated Then Return
+        Forma.BeginInvoke(New MethodInvoker(Sub()
+                                                If Not Forma.IsDisposed AndAlso Forma.ActiveControl IsNot Nothing Then Forma.ActiveControl.Focus()
+                                            End Sub))
+    End Sub
 End Class
 
 ''' <summary>Prasanje DA / NE; DefDaNe e kopceto vo fokus.</summary>

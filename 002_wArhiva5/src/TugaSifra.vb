@@ -113,6 +113,8 @@ Public Class TugaSifra
             Dim f As New frmMatic(sKodTabela, Nothing)
             f.ShowDialog()
             If f.Sifra <> "" Then Text = f.Sifra
+            ' Pod Mono tastaturata ne se vrakja sama vo poleto po zatvoranjeto na listata.
+            Focus()
             e.Handled = True
         End If
         MyBase.OnKeyDown(e)
@@ -182,6 +184,7 @@ Public Class Kluc
         If e.KeyCode = Keys.F12 Then
             Dim f As New frmMatic(sKodTabela, Nothing)
             f.ShowDialog()
+            Focus()
             If f.Sifra <> "" Then
                 Text = f.Sifra
                 Podigni()

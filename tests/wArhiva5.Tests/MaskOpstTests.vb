@@ -76,6 +76,8 @@ Public Class MaskOpstTests
         StringAssert.Contains("избрише", Prasanje)
         Assert.AreEqual(0, CInt(Sql("SELECT COUNT(*) FROM ArhVidDokum WHERE Sif_VidDok = '74'")))
         Assert.AreEqual("", Pole(Of Control)(f, "txtSifra").Text)
+        Osvezi()
+        Assert.IsTrue(Pole(Of Control)(f, "txtSifra").Focused)
         f.Close()
     End Sub
 
@@ -139,6 +141,20 @@ Public Class MaskOpstTests
         Assert.AreEqual("", Pole(Of BazaArhPodVidDok)(f, "MojPodVidDok").Sif_VidDok)
         Assert.IsFalse(Izleze)
         txtVid.Text = ""
+        f.Close()
+    End Sub
+
+    <Test>
+    Public Sub PoIzborotSoF12FokusotOstanuvaVoPoleto()
+        Dim f = OtvoriMaska(New MaskArhPodVidDok(New BazaArhPodVidDok, "a-arhpodviddok"))
+        Vnesi(f, "txtSifra", "7603")
+        Vnesi(f, "txtImePodVid", "Подвид")
+        Dim txtVid As Control = Pole(Of Control)(f, "txtSif_ArhVidDok")
+        Assert.IsTrue(txtVid.Focused)
+        Dim Dolu = GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
+        Odgovori(DialogResult.Cancel, Sub() Dolu.Invoke(txtVid, New Object() {New KeyEventArgs(Keys.F12)}))
+        Osvezi()
+        Assert.IsTrue(txtVid.Focused)
         f.Close()
     End Sub
 
