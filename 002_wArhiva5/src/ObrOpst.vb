@@ -101,9 +101,11 @@ Public Class ObrOpst
         Return Y
     End Function
 
-    ''' <summary>DrugoLoad smee da gi pomesti porakite: formata raste do niv.</summary>
+    ''' <summary>DrugoLoad smee da gi pomesti polinjata i porakite: panelite i formata rastat do niv.</summary>
     Protected Overrides Sub OnLoad(ByVal e As System.EventArgs)
         MyBase.OnLoad(e)
+        Prilagodi(pnlLev)
+        pnlDesen.Left = pnlLev.Right
         Dim Vis As Integer = Dolu() + 10 + pnlKopcinja.Height
         If Vis > Me.ClientSize.Height Then Me.ClientSize = New Size(Me.ClientSize.Width, Vis)
     End Sub

@@ -121,9 +121,23 @@ Public Class frmGlaven
         MyBase.OnFormClosing(e)
     End Sub
 
-    ''' <summary>Levoto meni ja sledi aktivnata forma.</summary>
+    ''' <summary>
+    ''' Levoto meni ja sledi aktivnata forma, i koga taa se zatvora (Mono togas ne go javuva nastanot).
+    ''' </summary>
     Protected Overrides Sub OnMdiChildActivate(ByVal e As EventArgs)
         MyBase.OnMdiChildActivate(e)
+        If ActiveMdiChild IsNot Nothing Then
+            RemoveHandler ActiveMdiChild.FormClosed, AddressOf Zatvorena
+            AddHandler ActiveMdiChild.FormClosed, AddressOf Zatvorena
+        End If
+        OsveziLevo()
+    End Sub
+
+    Private Sub Zatvorena(ByVal sender As Object, ByVal e As FormClosedEventArgs)
+        OsveziLevo()
+    End Sub
+
+    Private Sub OsveziLevo()
         Levo.Items.Clear()
         Dim Forma As EkranOpst = TryCast(Me.ActiveMdiChild, EkranOpst)
         If Forma IsNot Nothing Then

@@ -66,7 +66,10 @@ Public Class ObrabotkiTests
         Assert.AreEqual("", Pole(Of TextBox)(f, "txtVrednost").Text)
         Assert.IsTrue(Pole(Of Control)(f, "cboDataType").Visible)
         Vnesi(f, "cboDataType", "decimal")
-        Assert.IsTrue(Pole(Of Control)(f, "txtGolemina").Visible)
+        Dim Golemina As Control = Pole(Of Control)(f, "txtGolemina")
+        Assert.IsTrue(Golemina.Visible)
+        ' Inside its panel, where the user sees what is typed.
+        Assert.LessOrEqual(Golemina.Right, Golemina.Parent.Width)
         Vnesi(f, "txtGolemina", "8,2")
         Vnesi(f, "txtVrednost", "12.50")
         Vnesi(f, "txtAkcija", "D")

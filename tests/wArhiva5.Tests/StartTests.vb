@@ -145,5 +145,12 @@ Public Class StartTests
         Levo.Items(0).PerformClick()
         Assert.AreEqual(2, oForm.MdiChildren.Length)
         Assert.IsInstanceOf(Of MaskArhPodVidDok)(oForm.ActiveMdiChild)
+        ' Closing a window gives the left menu back to the one under it; with none left it goes.
+        oForm.ActiveMdiChild.Close()
+        Application.DoEvents()
+        Assert.AreEqual("a-arhpodviddok", Levo.Items(0).Tag)
+        oForm.ActiveMdiChild.Close()
+        Application.DoEvents()
+        Assert.IsFalse(Levo.Visible)
     End Sub
 End Class
