@@ -222,7 +222,7 @@ Public Class MeniDef
     ''' </summary>
     ''' <remarks></remarks>
     Private Shared Sub DefMeniMdi1()
-        MeniMdi1 = New String() {"a-meni1", "a-kraj", "-", "a-password", "a-konfigizm", _
+        MeniMdi1 = New String() {"a-meni1", "a-kraj", "a-logoff-on", "-", "a-password", "a-konfigizm", _
                 "a-backupbaza", "a-site1sif", "a-tekopc", "a-truncatelog", "-", "a-privil", "a-privorgtip", _
                 "-", "a-akt-levo", "a-kor_po_grupi"}
 

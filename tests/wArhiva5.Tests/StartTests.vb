@@ -153,4 +153,18 @@ Public Class StartTests
         Application.DoEvents()
         Assert.IsFalse(Levo.Visible)
     End Sub
+
+    ''' <summary>"Одјава и нова најава" in the System menu closes the windows and logs on again.</summary>
+    <Test>
+    Public Sub OdjavaINovaNajavaOdMenito()
+        TekKorisnik = New Korisnik("arhiva")
+        oForm = New frmGlaven
+        oForm.Show()
+        Opcija("a-konfarhdok").PerformClick()
+        Dim cnPred As SqlConnection = cn
+        SoOdgovori(Sub() Opcija("a-logoff-on").PerformClick(), Najavi("arhiva", "arhiva"))
+        Assert.AreEqual(0, oForm.MdiChildren.Length)
+        Assert.AreNotSame(cnPred, cn)
+        Assert.AreEqual(ConnectionState.Open, cn.State)
+    End Sub
 End Class
