@@ -193,6 +193,8 @@ Public Class NasLstEd
             .BringToFront()
             If Fokus Then .Focus()
         End With
+        ' Kako pri vlez vo pole: vneseniot znak ja zamenuva vrednosta (i vo pole so eden znak).
+        If Fokus AndAlso TypeOf Koloni(Kol).Txt Is TextBox Then CType(Koloni(Kol).Txt, TextBox).SelectAll()
         If Koloni(Kol).Vlez IsNot Nothing Then Koloni(Kol).Vlez()
         Return True
     End Function

@@ -145,6 +145,8 @@ Public Class ObrPopraviVlIzl
             .Left += 170
             .Text = resTek.GetString("m-prikazi")
             .BringToFront()
+            ' Po datumite (BringToFront go stava pred niv vo redot na Enter/Tab).
+            .TabIndex = 1
         End With
 
         txtSifra_Rab.VoForma = Me

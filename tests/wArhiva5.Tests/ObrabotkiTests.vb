@@ -123,6 +123,8 @@ Public Class ObrabotkiTests
         Assert.AreEqual("Работник за влез/излез", Pole(Of Label)(f, "lblImeRab").Text)
         Vnesi(f, "txtDatOd", "01.03.2030")
         Vnesi(f, "txtDatDo", "31.03.2030")
+        ' Enter from the last date goes to the show button, not past it into the empty grid.
+        Assert.IsTrue(Pole(Of Button)(f, "cmdPrik").Focused)
         Pole(Of Button)(f, "cmdPrik").PerformClick()
         Dim Lista As NasLstEd = Pole(Of NasLstEd)(f, "lstStavki")
         Assert.AreEqual(3, Lista.BrojNaRedici)
@@ -132,6 +134,8 @@ Public Class ObrabotkiTests
         Dim txtKod As TextBox = Pole(Of TextBox)(f, "txtKod")
         txtKod.Text = "Z"
         GetType(Control).GetMethod("OnKeyDown", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(txtKod, New Object() {New KeyEventArgs(Keys.Enter)})
+        ' The next row's code is selected, so the one key typed replaces it.
+        Assert.AreEqual("I", txtKod.SelectedText)
         StringAssert.StartsWith("VNESENI SE 1 DOKUMENTI", Obrabotaj(f))
         f.Close()
         Assert.AreEqual("Z", Sql("SELECT Kod FROM VlIzlRab WHERE Sifra_Rab = 951 AND Datum = '2030-03-02 07:58:12'"))
