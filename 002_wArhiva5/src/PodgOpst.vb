@@ -80,7 +80,9 @@ Public Class PodgOpst
     Protected Overrides Sub OnKeyDown(ByVal e As KeyEventArgs)
         Dim Kade As String = ""
         Select Case e.KeyCode
-            Case Keys.F12 : Kade = "E"
+            Case Keys.F12
+                ' Vo pole so sifra F12 ja otvora listata na poleto.
+                If Not TypeOf ActiveControl Is TugaSifra Then Kade = "E"
             Case Keys.F11 : Kade = "G"
             Case Keys.F8 : Kade = "P"
             Case Keys.Escape

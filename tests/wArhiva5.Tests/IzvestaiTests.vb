@@ -94,6 +94,21 @@ Public Class IzvestaiTests
         StringAssert.StartsWith("2093|1|1|", p(2))
     End Sub
 
+    ''' <summary>F12 in a code field is left to the field (its list): the report is not run.</summary>
+    <Test>
+    Public Sub KnigaPodVid_F12VoPoleSoSifraNeGoPustaIzvestajot()
+        Dim f = Kniga(New PodgKnigaPodVid("a-knigapodvid"), "01.01.2093", "31.12.2093")
+        f.ActiveControl = Pole(Of Control)(f, "txtKomintOd")
+        Dim Pred As New List(Of Form)(modPrv.oForm.MdiChildren)
+        Dim Kopce As New KeyEventArgs(Keys.F12)
+        ' The form sees the key first (KeyPreview).
+        GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f, New Object() {Kopce})
+        Osvezi()
+        Assert.IsFalse(Kopce.Handled)
+        Assert.IsNull(NovIzvestaj(Pred))
+        f.Close()
+    End Sub
+
     <Test>
     Public Sub KnigaPodVid_PrazniFiltriOdatKakoNull_SiteRedoviNaPeriodot()
         Dim p = Prikazano(Prikazi(Kniga(New PodgKnigaPodVid("a-knigapodvid"), "01.01.2093", "31.12.2093")))
