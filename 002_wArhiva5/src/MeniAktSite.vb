@@ -381,7 +381,8 @@ Public Class MeniAktSite
     Private Shared Sub NovaVerzija(ByVal AktMoznost As String)
         Dim oObr As New ObrNovaVerzija(AktMoznost)
         oObr.ShowDialog()
-
+        ' Po Application.Restart glavniot prozorec e zatvoren, no pod Mono programata ne zavrsuva sama.
+        If oForm.IsDisposed Then End
     End Sub
     Private Shared Sub KonfArhDok(ByVal AktMoznost As String)
         Dim oBaza As New BazaKonfArhDokAvt

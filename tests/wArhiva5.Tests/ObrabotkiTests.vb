@@ -256,9 +256,10 @@ Public Class ObrabotkiTests
     End Sub
 
     ''' <summary>
-    ''' Inside the program started by the two tests above: ObrNovaVerzija modal, as MeniAktSite opens
-    ''' it, run with its button; on error the code of the day is typed into its question. The
-    ''' messages go to poraki.txt; the restarted program only leaves restartirana.txt.
+    ''' Inside the program started by the two tests above: the option chosen in a running main window
+    ''' (MeniAktSite opens ObrNovaVerzija modal), run with its button; on error the code of the day is
+    ''' typed into its question. The messages go to poraki.txt; the restarted program only leaves
+    ''' restartirana.txt. After a restart the old program must end (its runner exits).
     ''' </summary>
     <Test, Explicit>
     Public Sub NovaVerzijaVoPrograma()
@@ -269,10 +270,14 @@ Public Class ObrabotkiTests
         End If
         Dim Postavki = CType(GetType(ObrOpst).Assembly.GetType("wArhiva5.My.MySettings").GetProperty("Default").GetValue(Nothing), Configuration.ApplicationSettingsBase)
         Postavki("VerServer") = Environment.GetEnvironmentVariable(NovaVerzijaEnv)
-        Dim f As New ObrNovaVerzija("a-novaverzija")
+        modPrv.cn = TestBaza.Otvori()
+        TekKorisnik = New Korisnik("arhiva")
+        modPrv.oForm = New Form With {.IsMdiContainer = True}
         Dim Poraki As String = ""
         Dim t As New Timer With {.Interval = 300}
         AddHandler t.Tick, Sub()
+                               Dim f As ObrNovaVerzija = Application.OpenForms.OfType(Of ObrNovaVerzija)().FirstOrDefault()
+                               If f Is Nothing Then Return
                                t.Stop()
                                Dim Prasanje As New Timer With {.Interval = 300}
                                AddHandler Prasanje.Tick, Sub()
@@ -294,7 +299,11 @@ Public Class ObrabotkiTests
                                If Not f.IsDisposed Then f.Close()
                            End Sub
         t.Start()
-        f.ShowDialog()
+        AddHandler modPrv.oForm.Shown, Sub()
+                                           MeniAktSite.MeniAkt("a-novaverzija")
+                                           If Not modPrv.oForm.IsDisposed Then modPrv.oForm.Close()
+                                       End Sub
+        Application.Run(modPrv.oForm)
     End Sub
 #End Region
 
