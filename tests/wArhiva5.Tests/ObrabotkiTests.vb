@@ -66,7 +66,10 @@ Public Class ObrabotkiTests
         Assert.AreEqual("", Pole(Of TextBox)(f, "txtVrednost").Text)
         Assert.IsTrue(Pole(Of Control)(f, "cboDataType").Visible)
         Vnesi(f, "cboDataType", "decimal")
-        Assert.IsTrue(Pole(Of Control)(f, "txtGolemina").Visible)
+        Dim Golemina As Control = Pole(Of Control)(f, "txtGolemina")
+        Assert.IsTrue(Golemina.Visible)
+        ' Inside its panel, where the user sees what is typed.
+        Assert.LessOrEqual(Golemina.Right, Golemina.Parent.Width)
         Vnesi(f, "txtGolemina", "8,2")
         Vnesi(f, "txtVrednost", "12.50")
         Vnesi(f, "txtAkcija", "D")
@@ -120,6 +123,8 @@ Public Class ObrabotkiTests
         Assert.AreEqual("Работник за влез/излез", Pole(Of Label)(f, "lblImeRab").Text)
         Vnesi(f, "txtDatOd", "01.03.2030")
         Vnesi(f, "txtDatDo", "31.03.2030")
+        ' Enter from the last date goes to the show button, not past it into the empty grid.
+        Assert.IsTrue(Pole(Of Button)(f, "cmdPrik").Focused)
         Pole(Of Button)(f, "cmdPrik").PerformClick()
         Dim Lista As NasLstEd = Pole(Of NasLstEd)(f, "lstStavki")
         Assert.AreEqual(3, Lista.BrojNaRedici)
@@ -129,6 +134,8 @@ Public Class ObrabotkiTests
         Dim txtKod As TextBox = Pole(Of TextBox)(f, "txtKod")
         txtKod.Text = "Z"
         GetType(Control).GetMethod("OnKeyDown", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(txtKod, New Object() {New KeyEventArgs(Keys.Enter)})
+        ' The next row's code is selected, so the one key typed replaces it.
+        Assert.AreEqual("I", txtKod.SelectedText)
         StringAssert.StartsWith("VNESENI SE 1 DOKUMENTI", Obrabotaj(f))
         f.Close()
         Assert.AreEqual("Z", Sql("SELECT Kod FROM VlIzlRab WHERE Sifra_Rab = 951 AND Datum = '2030-03-02 07:58:12'"))
@@ -249,9 +256,10 @@ Public Class ObrabotkiTests
     End Sub
 
     ''' <summary>
-    ''' Inside the program started by the two tests above: ObrNovaVerzija modal, as MeniAktSite opens
-    ''' it, run with its button; on error the code of the day is typed into its question. The
-    ''' messages go to poraki.txt; the restarted program only leaves restartirana.txt.
+    ''' Inside the program started by the two tests above: the option chosen in a running main window
+    ''' (MeniAktSite opens ObrNovaVerzija modal), run with its button; on error the code of the day is
+    ''' typed into its question. The messages go to poraki.txt; the restarted program only leaves
+    ''' restartirana.txt. After a restart the old program must end (its runner exits).
     ''' </summary>
     <Test, Explicit>
     Public Sub NovaVerzijaVoPrograma()
@@ -262,10 +270,14 @@ Public Class ObrabotkiTests
         End If
         Dim Postavki = CType(GetType(ObrOpst).Assembly.GetType("wArhiva5.My.MySettings").GetProperty("Default").GetValue(Nothing), Configuration.ApplicationSettingsBase)
         Postavki("VerServer") = Environment.GetEnvironmentVariable(NovaVerzijaEnv)
-        Dim f As New ObrNovaVerzija("a-novaverzija")
+        modPrv.cn = TestBaza.Otvori()
+        TekKorisnik = New Korisnik("arhiva")
+        modPrv.oForm = New Form With {.IsMdiContainer = True}
         Dim Poraki As String = ""
         Dim t As New Timer With {.Interval = 300}
         AddHandler t.Tick, Sub()
+                               Dim f As ObrNovaVerzija = Application.OpenForms.OfType(Of ObrNovaVerzija)().FirstOrDefault()
+                               If f Is Nothing Then Return
                                t.Stop()
                                Dim Prasanje As New Timer With {.Interval = 300}
                                AddHandler Prasanje.Tick, Sub()
@@ -287,7 +299,11 @@ Public Class ObrabotkiTests
                                If Not f.IsDisposed Then f.Close()
                            End Sub
         t.Start()
-        f.ShowDialog()
+        AddHandler modPrv.oForm.Shown, Sub()
+                                           MeniAktSite.MeniAkt("a-novaverzija")
+                                           If Not modPrv.oForm.IsDisposed Then modPrv.oForm.Close()
+                                       End Sub
+        Application.Run(modPrv.oForm)
     End Sub
 #End Region
 

@@ -145,10 +145,26 @@ Public Class StartTests
         Levo.Items(0).PerformClick()
         Assert.AreEqual(2, oForm.MdiChildren.Length)
         Assert.IsInstanceOf(Of MaskArhPodVidDok)(oForm.ActiveMdiChild)
-        ' Closing it gives the left menu back to the window that stays.
+        ' Closing a window gives the left menu back to the one under it; with none left it goes.
         oForm.ActiveMdiChild.Close()
         Application.DoEvents()
-        Assert.IsTrue(Levo.Visible)
         Assert.AreEqual("a-arhpodviddok", Levo.Items(0).Tag)
+        oForm.ActiveMdiChild.Close()
+        Application.DoEvents()
+        Assert.IsFalse(Levo.Visible)
+    End Sub
+
+    ''' <summary>"Одјава и нова најава" in the System menu closes the windows and logs on again.</summary>
+    <Test>
+    Public Sub OdjavaINovaNajavaOdMenito()
+        TekKorisnik = New Korisnik("arhiva")
+        oForm = New frmGlaven
+        oForm.Show()
+        Opcija("a-konfarhdok").PerformClick()
+        Dim cnPred As SqlConnection = cn
+        SoOdgovori(Sub() Opcija("a-logoff-on").PerformClick(), Najavi("arhiva", "arhiva"))
+        Assert.AreEqual(0, oForm.MdiChildren.Length)
+        Assert.AreNotSame(cnPred, cn)
+        Assert.AreEqual(ConnectionState.Open, cn.State)
     End Sub
 End Class
