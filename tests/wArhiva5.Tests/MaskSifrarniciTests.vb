@@ -124,5 +124,7 @@ Public Class MaskSifrarniciTests
         Assert.IsTrue(f.Zacuvaj())
         Assert.AreEqual("2025", Sql("SELECT Delov_God FROM KonfArhDozvBr WHERE Sifra_GrKor = 'db_owner' AND Sifra_Oe = 771 AND Arh_Broj = '100'"))
         f.Close()
+        ' The row would restrict db_owner's numbers in the entry form after the tests.
+        Sql("DELETE FROM KonfArhDozvBr WHERE Sifra_Oe = 771")
     End Sub
 End Class
