@@ -10,6 +10,10 @@ bash 002_wArhiva5/ftp/start.sh
 export MONO_IOMAP=all
 packages=$(dotnet nuget locals global-packages --list | sed 's/^global-packages: //')
 runner="$packages/nunit.consolerunner/3.16.3/tools/nunit3-console.exe"
-run=(mono "$runner" tests/wArhiva5.Tests/bin/Debug/wArhiva5.Tests.dll --noresult "$@")
+# A home folder of the run's own: Mono's file dialog keeps its last folder there, and one that no
+# longer exists leaves the dialog unable to open any file.
+home=$(mktemp -d)
+trap 'rm -rf "$home"' EXIT
+run=(env HOME="$home" mono "$runner" tests/wArhiva5.Tests/bin/Debug/wArhiva5.Tests.dll --noresult "$@")
 if [ -z "${DISPLAY:-}" ]; then run=(xvfb-run -a -s "-screen 0 1280x1024x24" "${run[@]}"); fi
 "${run[@]}"

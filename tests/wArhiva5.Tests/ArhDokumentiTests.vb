@@ -228,19 +228,23 @@ Public Class ArhDokumentiTests
     Private Shared Function Dijalog(ByVal Ime As String, ByVal Dejstvo As Action) As String
         Dim Poraki As String = ""
         Dim t As New Timer With {.Interval = 50}
+        Dim Odgovoreni As New HashSet(Of Form)
         AddHandler t.Tick, Sub()
-                               For Each m As Form In Application.OpenForms
-                                   If Not m.Modal Then Continue For
-                                   If TypeOf m Is MsgOsnova Then
-                                       Poraki &= CType(m, MsgOsnova).Poraka & "|"
-                                       m.DialogResult = DialogResult.Yes
-                                   ElseIf m.GetType().Name = "DialogForm" Then
-                                       Dim d As Object = Pole(Of Object)(m, "owner")
-                                       Pole(Of ComboBox)(d, "fileNameComboBox").Text = Ime
-                                       Pole(Of Button)(d, "openSaveButton").PerformClick()
-                                   End If
-                                   Exit For
-                               Next
+                               Dim m As Form = Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(f) f.Modal)
+                               If m Is Nothing Then Return
+                               If TypeOf m Is MsgOsnova Then
+                                   Poraki &= CType(m, MsgOsnova).Poraka & "|"
+                                   m.DialogResult = DialogResult.Yes
+                               ElseIf m.GetType().Name = "DialogForm" AndAlso Odgovoreni.Add(m) Then
+                                   Dim d As Object = Pole(Of Object)(m, "owner")
+                                   Pole(Of ComboBox)(d, "fileNameComboBox").Text = Ime
+                                   ' Clicked from the queue, not inside this tick, so that a message it shows is answered too.
+                                   m.BeginInvoke(New Action(Sub() Pole(Of Button)(d, "openSaveButton").PerformClick()))
+                               Else
+                                   ' A file dialog that refused the name, or Mono's own message: closed, so the test fails instead of waiting.
+                                   Poraki &= m.Text & "|"
+                                   m.DialogResult = DialogResult.Cancel
+                               End If
                            End Sub
         t.Start()
         Try
