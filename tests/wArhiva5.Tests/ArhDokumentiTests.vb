@@ -227,31 +227,22 @@ Public Class ArhDokumentiTests
     ''' </summary>
     Private Shared Function Dijalog(ByVal Ime As String, ByVal Dejstvo As Action) As String
         Dim Poraki As String = ""
-        Dim t As New Timer With {.Interval = 50}
         Dim Odgovoreni As New HashSet(Of Form)
-        AddHandler t.Tick, Sub()
-                               Dim m As Form = Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(f) f.Modal)
-                               If m Is Nothing Then Return
-                               If TypeOf m Is MsgOsnova Then
-                                   Poraki &= CType(m, MsgOsnova).Poraka & "|"
-                                   m.DialogResult = DialogResult.Yes
-                               ElseIf m.GetType().Name = "DialogForm" AndAlso Odgovoreni.Add(m) Then
-                                   Dim d As Object = Pole(Of Object)(m, "owner")
-                                   Pole(Of ComboBox)(d, "fileNameComboBox").Text = Ime
-                                   ' Clicked from the queue, not inside this tick, so that a message it shows is answered too.
-                                   m.BeginInvoke(New Action(Sub() Pole(Of Button)(d, "openSaveButton").PerformClick()))
-                               Else
-                                   ' A file dialog that refused the name, or Mono's own message: closed, so the test fails instead of waiting.
-                                   Poraki &= m.Text & "|"
-                                   m.DialogResult = DialogResult.Cancel
-                               End If
-                           End Sub
-        t.Start()
-        Try
-            Dejstvo()
-        Finally
-            t.Dispose()
-        End Try
+        SoDijalozi(Sub(m)
+                       If TypeOf m Is MsgOsnova Then
+                           Poraki &= CType(m, MsgOsnova).Poraka & "|"
+                           m.DialogResult = DialogResult.Yes
+                       ElseIf m.GetType().Name = "DialogForm" AndAlso Odgovoreni.Add(m) Then
+                           Dim d As Object = Pole(Of Object)(m, "owner")
+                           Pole(Of ComboBox)(d, "fileNameComboBox").Text = Ime
+                           ' Clicked from the queue, not inside this tick, so that a message it shows is answered too.
+                           m.BeginInvoke(New Action(Sub() Pole(Of Button)(d, "openSaveButton").PerformClick()))
+                       Else
+                           ' A file dialog that refused the name, or Mono's own message: closed, so the test fails instead of waiting.
+                           Poraki &= m.Text & "|"
+                           m.DialogResult = DialogResult.Cancel
+                       End If
+                   End Sub, Dejstvo)
         Return Poraki
     End Function
 
@@ -389,18 +380,10 @@ Public Class ArhDokumentiTests
     ''' <summary>Runs the action, closing the dialogs it shows (of any kind); returns how many there were.</summary>
     Private Shared Function Dijalozi(ByVal Dejstvo As Action) As Integer
         Dim Videni As New HashSet(Of Form)
-        Dim t As New Timer With {.Interval = 50}
-        AddHandler t.Tick, Sub()
-                               For Each m As Form In Application.OpenForms
-                                   If m.Modal Then Videni.Add(m) : m.DialogResult = DialogResult.OK : Exit For
-                               Next
-                           End Sub
-        t.Start()
-        Try
-            Dejstvo()
-        Finally
-            t.Dispose()
-        End Try
+        SoDijalozi(Sub(m)
+                       Videni.Add(m)
+                       m.DialogResult = DialogResult.OK
+                   End Sub, Dejstvo)
         Return Videni.Count
     End Function
     Private Shared Function Redici(ByVal f As Form) As String

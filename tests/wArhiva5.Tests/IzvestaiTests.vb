@@ -189,20 +189,11 @@ Public Class IzvestaiTests
     ''' <summary>Double-clicks a cell of the shown row, as the user picks it; returns the dialogs' texts.</summary>
     Private Function Izberi(ByVal Mreza As DataGridView, ByVal Red As Integer) As String
         Dim Poraki As String = ""
-        Dim t As New Timer With {.Interval = 50}
-        AddHandler t.Tick, Sub()
-                               For Each f As Form In Application.OpenForms
-                                   If f.Modal Then
-                                       Poraki &= Convert.ToString(f.GetType().GetField("msgbox_text", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)?.GetValue(f)) & "|"
-                                       f.DialogResult = DialogResult.OK
-                                       Exit For
-                                   End If
-                               Next
-                           End Sub
-        t.Start()
         Dim Metod = GetType(DataGridView).GetMethod("OnCellDoubleClick", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
-        Metod.Invoke(Mreza, New Object() {New DataGridViewCellEventArgs(1, Red)})
-        t.Stop()
+        SoDijalozi(Sub(f)
+                       Poraki &= Convert.ToString(f.GetType().GetField("msgbox_text", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)?.GetValue(f)) & "|"
+                       f.DialogResult = DialogResult.OK
+                   End Sub, Sub() Metod.Invoke(Mreza, New Object() {New DataGridViewCellEventArgs(1, Red)}))
         Return Poraki
     End Function
 

@@ -53,18 +53,12 @@ Public Module TestForma
         Return Not c.ContainsFocus
     End Function
 
-    ''' <summary>Runs the action and answers the dialogs it shows; returns their texts.</summary>
-    Public Function Odgovori(ByVal Rez As DialogResult, ByVal Dejstvo As Action) As String
-        Dim Tekstovi As String = ""
+    ''' <summary>Runs the action; while a dialog is open, the one on top is handed to Odgovor to answer.</summary>
+    Public Sub SoDijalozi(ByVal Odgovor As Action(Of Form), ByVal Dejstvo As Action)
         Dim t As New Timer With {.Interval = 50}
         AddHandler t.Tick, Sub()
-                               For Each f As Form In Application.OpenForms
-                                   If f.Modal Then
-                                       If TypeOf f Is MsgOsnova Then Tekstovi &= CType(f, MsgOsnova).Poraka & " " & CType(f, MsgOsnova).Poraka2 & "|"
-                                       f.DialogResult = Rez
-                                       Exit For
-                                   End If
-                               Next
+                               Dim Gore As Form = Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(f) f.Modal)
+                               If Gore IsNot Nothing Then Odgovor(Gore)
                            End Sub
         t.Start()
         Try
@@ -73,6 +67,15 @@ Public Module TestForma
             t.Stop()
             t.Dispose()
         End Try
+    End Sub
+
+    ''' <summary>Runs the action and answers the dialogs it shows; returns their texts.</summary>
+    Public Function Odgovori(ByVal Rez As DialogResult, ByVal Dejstvo As Action) As String
+        Dim Tekstovi As String = ""
+        SoDijalozi(Sub(f)
+                       If TypeOf f Is MsgOsnova Then Tekstovi &= CType(f, MsgOsnova).Poraka & " " & CType(f, MsgOsnova).Poraka2 & "|"
+                       f.DialogResult = Rez
+                   End Sub, Dejstvo)
         Return Tekstovi
     End Function
 
