@@ -223,7 +223,7 @@ Public Class MeniDef
     ''' <remarks></remarks>
     Private Shared Sub DefMeniMdi1()
         MeniMdi1 = New String() {"a-meni1", "a-kraj", "a-logoff-on", "-", "a-password", "a-konfigizm", _
-                "a-backupbaza", "a-site1sif", "a-tekopc", "a-truncatelog", "-", "a-privil", "a-privorgtip", _
+                "a-backupbaza", "a-site1sif", "a-tekopc", "a-truncatelog", "-", "a-privil", "a-privorgtip", "a-priv-koncept", _
                 "-", "a-akt-levo", "a-kor_po_grupi"}
 
         MeniMdiPocetno = New String() {"a-meni1", "a-kraj", "-", "a-password", _
@@ -243,7 +243,7 @@ Public Class MeniDef
         MeniMdi3 = New String() {"a-meni3", "a-pregkomint", "a-pregorged", "a-pregrabotnik", "a-pregarhviddokum", _
                                 "a-pregarhpodviddok", "a-pregarhsostdok", "a-pregarhdefpotpis"}
         MeniMdi4 = New String() {"a-meni4", "a-arhdokumenti"}
-        MeniMdi5 = New String() {"a-meni5", "a-promdelovgod", "a-konfarhdok", "a-polniarhsodok"}
+        MeniMdi5 = New String() {"a-meni5", "a-promdelovgod", "a-konfarhdok", "a-konfarhdozvbr", "a-polniarhsodok"}
         MeniMdi6 = New String() {"a-meni6", "a-delovodnik", "a-knigapodvid", "a-knigaviddok"}
         MeniMdi7 = New String() {""}
         MeniMdi8 = New String() {""}

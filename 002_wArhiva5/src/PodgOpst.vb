@@ -69,7 +69,7 @@ Public Class PodgOpst
     End Sub
 
     Public Sub Potvrdi()
-        If Not Me.Validate() Then Return
+        If Not Me.ValidateChildren() Then Return
         For Each p As KeyValuePair(Of String, RadioButton) In optKade
             If p.Value.Checked Then KadeIzv = p.Key
         Next

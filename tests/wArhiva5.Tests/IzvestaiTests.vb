@@ -109,8 +109,21 @@ Public Class IzvestaiTests
         f.Close()
     End Sub
 
+    ''' <summary>A sub-kind that does not exist is refused when the report is asked for: no report, the focus stays in the field.</summary>
+    <Test>
+    Public Sub KnigaPodVid_NepostoeckiPodvidSeOdbiva()
+        Dim f = Kniga(New PodgKnigaPodVid("a-knigapodvid"), "01.01.2093", "31.12.2093")
+        Dim PodVid As Control = Pole(Of Control)(f, "txtSif_PodVidDok")
+        Vnesi(f, "txtSif_PodVidDok", "9999")
+        Assert.IsNull(Prikazi(f))
+        Assert.IsTrue(PodVid.Focused)
+        PodVid.Text = ""
+        f.Close()
+    End Sub
+
     <Test>
     Public Sub KnigaPodVid_PrazniFiltriOdatKakoNull_SiteRedoviNaPeriodot()
+
         Dim p = Prikazano(Prikazi(Kniga(New PodgKnigaPodVid("a-knigapodvid"), "01.01.2093", "31.12.2093")))
         Assert.AreEqual("Kniga po podvidovi dokumenti", p(0))
         Assert.AreEqual(3, p.Length - 2)

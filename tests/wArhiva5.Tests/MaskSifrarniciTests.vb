@@ -111,7 +111,8 @@ Public Class MaskSifrarniciTests
     <Test>
     Public Sub DozvoleniArhivskiBroevi()
         Sql("DELETE FROM KonfArhDozvBr WHERE Sifra_Oe = 771")
-        Dim f = OtvoriMaska(New MaskKonfArhDozvBr(New BazaKonfArhDozvBr, "a-konfarhdozvbr"))
+        Dim f = OdMeni(Of MaskKonfArhDozvBr)("a-konfarhdozvbr")
+
         Vnesi(f, "txtSifra_GrKor", "db_owner")
         Vnesi(f, "txtSifra_Oe", "771")
         Vnesi(f, "txtDelov_God", "2024")

@@ -167,7 +167,8 @@ Public Class SifrarniciTests
 
     <Test>
     Public Sub PrivilegiiZaKoncepti()
-        Dim f = OtvoriMaska(New MaskPrivKoncept(New BazaPrivKoncept, "a-priv-koncept"))
+        Dim f = OdMeni(Of MaskPrivKoncept)("a-priv-koncept")
+
         Vnesi(f, "txtSifra_GrKor", "tst9")
         Vnesi(f, "txtKoncept", "FAKT")
         Vnesi(f, "txtImeKoncept", "Концепт фактура")

@@ -63,15 +63,6 @@ Public Class StartTests
             End Sub)
     End Function
 
-    ''' <summary>The option with that key in the main window's menu bar.</summary>
-    Private Shared Function Opcija(ByVal Kluc As String) As ToolStripItem
-        For Each m As ToolStripMenuItem In oForm.MainMenuStrip.Items
-            For Each s As ToolStripItem In m.DropDownItems
-                If Kluc.Equals(s.Tag) Then Return s
-            Next
-        Next
-        Return Nothing
-    End Function
 
     <SetUp>
     Public Sub Podgotvi()

@@ -7,11 +7,14 @@ Imports wArhiva5
 ''' MeniAktSite.MeniAkt opens them, fields typed and left (so they validate), dialogs answered.
 ''' </summary>
 Public Module TestForma
-    ''' <summary>The shared connection and a plain MDI window as oForm.</summary>
+    ''' <summary>The shared connection and, as after the first account's log-in, the main window as oForm.</summary>
     Public Sub Pocni()
         If modPrv.cn Is Nothing OrElse modPrv.cn.State <> ConnectionState.Open Then modPrv.cn = TestBaza.Otvori()
         If modPrv.oForm Is Nothing OrElse modPrv.oForm.IsDisposed Then
-            modPrv.oForm = New Form With {.IsMdiContainer = True, .Size = New Size(1100, 800)}
+            modPrv.TekKorisnik = New Korisnik("arhiva")
+            MeniDef.InicDefMenija()
+            MeniDef.InicSlikiMap()
+            modPrv.oForm = New frmGlaven
             modPrv.oForm.Show()
         End If
     End Sub
@@ -22,6 +25,40 @@ Public Module TestForma
         Forma.Activate()
         Osvezi()
         Return Forma
+    End Function
+
+    ''' <summary>The option's window as the program opens it: MeniAktSite.MeniAkt with its key.</summary>
+
+    Public Function Otvori(Of T As Form)(ByVal Kluc As String) As T
+        Dim Forma As Form = MeniAktSite.MeniAkt(Kluc)
+        Osvezi()
+        Return CType(Forma, T)
+    End Function
+
+    ''' <summary>The option with that key in the main window's menu bar.</summary>
+    Public Function Opcija(ByVal Kluc As String) As ToolStripItem
+        For Each m As ToolStripMenuItem In modPrv.oForm.MainMenuStrip.Items
+            For Each s As ToolStripItem In m.DropDownItems
+                If Kluc.Equals(s.Tag) Then Return s
+            Next
+        Next
+        Return Nothing
+    End Function
+
+    ''' <summary>The option chosen in the main window's menu bar; returns the window it opened.</summary>
+    Public Function OdMeni(Of T As Form)(ByVal Kluc As String) As T
+        Opcija(Kluc).PerformClick()
+        Osvezi()
+        Return CType(modPrv.oForm.ActiveMdiChild, T)
+    End Function
+
+    ''' <summary>A key pressed in a control, as its KeyDown handlers receive it.</summary>
+
+    Public Function Pritisni(ByVal c As Control, ByVal Kopce As Keys) As KeyEventArgs
+        Dim e As New KeyEventArgs(Kopce)
+        GetType(Control).GetMethod("OnKeyDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(c, New Object() {e})
+        Osvezi()
+        Return e
     End Function
 
     Public Sub Osvezi()
@@ -53,11 +90,15 @@ Public Module TestForma
         Return Not c.ContainsFocus
     End Function
 
-    ''' <summary>Runs the action; while a dialog is open, the one on top is handed to Odgovor to answer.</summary>
-    Public Sub SoDijalozi(ByVal Odgovor As Action(Of Form), ByVal Dejstvo As Action)
+    ''' <summary>
+    ''' Runs the action; while a dialog (or a window that Koi picks) is open, the one on top is
+    ''' handed to Odgovor to answer.
+    ''' </summary>
+    Public Sub SoDijalozi(ByVal Odgovor As Action(Of Form), ByVal Dejstvo As Action, Optional ByVal Koi As Func(Of Form, Boolean) = Nothing)
         Dim t As New Timer With {.Interval = 50}
         AddHandler t.Tick, Sub()
-                               Dim Gore As Form = Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(f) f.Modal)
+                               Dim Gore As Form = Application.OpenForms.Cast(Of Form)().LastOrDefault(If(Koi, Function(f) f.Modal))
+
                                If Gore IsNot Nothing Then Odgovor(Gore)
                            End Sub
         t.Start()
