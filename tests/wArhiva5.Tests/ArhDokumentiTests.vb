@@ -58,7 +58,7 @@ Public Class ArhDokumentiTests
     ''' <summary>The entry form as MeniAkt opens it, with the configuration's modes.</summary>
     Private Function Otvori(ByVal Mod1 As String, Optional ByVal Ftp As String = "N") As MaskArhDokumenti
         Konfig(Mod1, Ftp)
-        Return OtvoriMaska(New MaskArhDokumenti(New BazaArhDokumenti, "a-arhdokumenti"))
+        Return OtvoriOpcija(Of MaskArhDokumenti)("a-arhdokumenti")
     End Function
 
     Private Shared Sub Konfig(ByVal Mod1 As String, ByVal Ftp As String)
@@ -69,12 +69,6 @@ Public Class ArhDokumentiTests
     Private Shared Function Txt(ByVal f As Form, ByVal Ime As String) As TextBox
         Return Pole(Of TextBox)(f, Ime)
     End Function
-
-    ''' <summary>A key pressed in a control, as its KeyDown handlers receive it.</summary>
-    Private Shared Sub Pritisni(ByVal c As Control, ByVal Kopce As Keys)
-        GetType(Control).GetMethod("OnKeyDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(c, New Object() {New KeyEventArgs(Kopce)})
-        Osvezi()
-    End Sub
 
     ''' <summary>
     ''' The entry form: the year fixed, the next number and sub-number offered; a new record typed with
@@ -175,20 +169,13 @@ Public Class ArhDokumentiTests
 
     ''' <summary>Runs the action and picks a row in the frmMatic list it opens.</summary>
     Private Shared Sub Izberi(ByVal Red As Action(Of ListView), ByVal Dejstvo As Action)
-        Dim t As New Timer With {.Interval = 50}
-        AddHandler t.Tick, Sub()
-                               For Each m As Form In Application.OpenForms
-                                   If TypeOf m Is frmMatic Then
-                                       t.Stop()
-                                       Red(Pole(Of ListView)(m, "lsvMatic"))
-                                       Pritisni(m, Keys.Enter)
-                                       Exit For
-                                   End If
-                               Next
-                           End Sub
-        t.Start()
-        Dejstvo()
-        t.Dispose()
+        Dim Izbrana As Boolean = False
+        SoDijalozi(Sub(m)
+                       If TypeOf m IsNot frmMatic OrElse Izbrana Then Return
+                       Izbrana = True
+                       Red(Pole(Of ListView)(m, "lsvMatic"))
+                       Pritisni(m, Keys.Enter)
+                   End Sub, Dejstvo)
     End Sub
 
     ''' <summary>End in the number opens the pop-up panel; the picked row fills number and sub-number.</summary>
@@ -404,21 +391,16 @@ Public Class ArhDokumentiTests
         Vnesi(f, "txtArhBroj", "12")
         Vnesi(f, "txtPodBroevi", "1")
         Assert.AreEqual("701,7010,1,30,7,01/04/2087", Redici(f))
-        Dim t As New Timer With {.Interval = 50}
         Dim Dijalog As frmSelektArhDokr = Nothing
-        AddHandler t.Tick, Sub()
-                               Dijalog = Application.OpenForms.OfType(Of frmSelektArhDokr)().FirstOrDefault()
-                               If Dijalog Is Nothing Then Return
-                               t.Stop()
-                               Dim Plus As TextBox = Pole(Of TextBox)(Dijalog, "txtPlus")
-                               For Each Znak As Char In "-++"
-                                   GetType(Control).GetMethod("OnKeyPress", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Plus, New Object() {New KeyPressEventArgs(Znak)})
-                               Next
-                               Pole(Of Button)(Dijalog, "cmdObrabotka").PerformClick()
-                           End Sub
-        t.Start()
-        Pole(Of Button)(f, "cmdDajListaCFMA").PerformClick()
-        t.Dispose()
+        SoDijalozi(Sub(m)
+                       If TypeOf m IsNot frmSelektArhDokr OrElse Dijalog IsNot Nothing Then Return
+                       Dijalog = m
+                       Dim Plus As TextBox = Pole(Of TextBox)(Dijalog, "txtPlus")
+                       For Each Znak As Char In "-++"
+                           GetType(Control).GetMethod("OnKeyPress", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Plus, New Object() {New KeyPressEventArgs(Znak)})
+                       Next
+                       Pole(Of Button)(Dijalog, "cmdObrabotka").PerformClick()
+                   End Sub, Sub() Pole(Of Button)(f, "cmdDajListaCFMA").PerformClick())
         Assert.AreEqual(3, Pole(Of ListView)(Dijalog, "lsvMatic").Items.Count)
         Assert.AreEqual("701,7010,2,30,7,01/04/2087;701,7020,5,0,0,", Redici(f))
         Assert.IsTrue(f.Zacuvaj())
@@ -435,7 +417,7 @@ Public Class ArhDokumentiTests
         f.Close()
     End Sub
     Private Shared Function Polni(ByRef Poraki As String) As Form
-        Dim f = OtvoriMaska(New ObrPolniArhDokrVrski("a-polniarhsodok"))
+        Dim f = OtvoriOpcija(Of ObrPolniArhDokrVrski)("a-polniarhsodok")
         Vnesi(f, "txtDatumOd", "01.02.2087")
         Vnesi(f, "txtDatumDO", "28.02.2087")
         Poraki = Odgovori(DialogResult.OK, Sub() Pole(Of Button)(f, "cmdObrabotka").PerformClick())
@@ -446,11 +428,11 @@ Public Class ArhDokumentiTests
     ''' <summary>
     ''' The fill run: each accounting document of the period that a configuration row covers gets an
     ''' archive record (the next number, or the row's fixed number with the next sub-number), the
-    ''' sub-kind's validity and a link; the run lists them.
+    ''' sub-kind's validity (today where the sub-kind does not exist) and a link; the run lists them.
     ''' </summary>
     <Test>
     Public Sub PolnenjeOdSmetkovodstvo()
-        Sql("INSERT INTO KonfArhDokAvt (Sifra_Dok, Sif_GrOrg, Sifra_Nal, Arh_Broj, Delov_God, Sif_PodVid) VALUES (7010, '0', 0, 0, 2087, '7001'), (7020, '0', 0, 77, 2087, '7001')")
+        Sql("INSERT INTO KonfArhDokAvt (Sifra_Dok, Sif_GrOrg, Sifra_Nal, Arh_Broj, Delov_God, Sif_PodVid) VALUES (7010, '0', 0, 0, 2087, '7001'), (7020, '0', 0, 77, 2087, '7099')")
         Sql("INSERT INTO Arh_Dokumenti (Delov_God, Arh_Broj, PodBroevi) VALUES (2087, 77, 1)")
         Dim Poraki As String = ""
         Dim f = Polni(Poraki)
@@ -458,7 +440,9 @@ Public Class ArhDokumentiTests
         StringAssert.Contains("Dokument :701-7020/5Arhivski dokument : 2087-77/2", Poraki)
         Assert.AreEqual("77/2:7020-5,78/1:7010-1,79/1:7010-2,80/1:7010-3", Sql("SELECT GROUP_CONCAT(CONCAT(a.Arh_Broj, '/', a.PodBroevi, ':', v.Sifra_Dok, '-', v.Broj_Dok) ORDER BY a.Arh_Broj, a.PodBroevi) " &
             "FROM Arh_Dokumenti a JOIN Arh_DokrVrska v ON v.Delov_God = a.Delov_God AND v.Arh_Broj = a.Arh_Broj AND v.PodBroevi = a.PodBroevi WHERE a.Delov_God = 2087"))
-        Assert.AreEqual(4, Sql("SELECT COUNT(*) FROM Arh_Dokumenti WHERE Delov_God = 2087 AND Sif_PodVid = '7001' AND Vaznost_Dok = @p0 AND Sifra_Oe = 701", Date.Today.AddYears(5)))
+        Assert.AreEqual(3, Sql("SELECT COUNT(*) FROM Arh_Dokumenti WHERE Delov_God = 2087 AND Sif_PodVid = '7001' AND Vaznost_Dok = @p0 AND Sifra_Oe = 701", Date.Today.AddYears(5)))
+        Assert.AreEqual(Date.Today, Sql("SELECT Vaznost_Dok FROM Arh_Dokumenti WHERE Delov_God = 2087 AND Arh_Broj = 77 AND PodBroevi = 2 AND Sif_PodVid = '7099'"))
+
         Assert.AreEqual(250.5D, Sql("SELECT Iznos_Dok FROM Arh_Dokumenti WHERE Delov_God = 2087 AND Arh_Broj = 79"))
         f.Close()
     End Sub

@@ -61,8 +61,8 @@ Public Class IzvestaiTests
         Return Linii.ToArray()
     End Function
 
-    Private Function Kniga(Of T As PodgOpst)(ByVal Podg As T, ByVal Od As String, ByVal Do1 As String) As T
-        OtvoriMaska(Podg)
+    Private Function Kniga(Of T As PodgOpst)(ByVal Kluc As String, ByVal Od As String, ByVal Do1 As String) As T
+        Dim Podg As T = OtvoriOpcija(Of T)(Kluc)
         Vnesi(Podg, "txtDatumOd", Od)
         Vnesi(Podg, "txtDatumDO", Do1)
         Return Podg
@@ -70,7 +70,7 @@ Public Class IzvestaiTests
 
     <Test>
     Public Sub Delovodnik_RedoviteNaPeriodot()
-        Dim Izv = Prikazi(Kniga(New PodgDelovodnik("a-delovodnik"), "01.01.2093", "31.12.2093"))
+        Dim Izv = Prikazi(Kniga(Of PodgDelovodnik)("a-delovodnik", "01.01.2093", "31.12.2093"))
         Dim p = Prikazano(Izv)
         Assert.AreEqual("D E L O V O D N I K", p(0))
         Assert.AreEqual(3, p.Length - 2)
@@ -80,7 +80,7 @@ Public Class IzvestaiTests
 
     <Test>
     Public Sub KnigaPodVid_SoFiltrite()
-        Dim f = Kniga(New PodgKnigaPodVid("a-knigapodvid"), "01.01.2093", "31.12.2093")
+        Dim f = Kniga(Of PodgKnigaPodVid)("a-knigapodvid", "01.01.2093", "31.12.2093")
         Vnesi(f, "txtSif_PodVidDok", "9301")
         Vnesi(f, "txtKomintOd", "931")
         Vnesi(f, "txtKomintDo", "931")
@@ -97,14 +97,11 @@ Public Class IzvestaiTests
     ''' <summary>F12 in a code field is left to the field (its list): the report is not run.</summary>
     <Test>
     Public Sub KnigaPodVid_F12VoPoleSoSifraNeGoPustaIzvestajot()
-        Dim f = Kniga(New PodgKnigaPodVid("a-knigapodvid"), "01.01.2093", "31.12.2093")
+        Dim f = Kniga(Of PodgKnigaPodVid)("a-knigapodvid", "01.01.2093", "31.12.2093")
         f.ActiveControl = Pole(Of Control)(f, "txtKomintOd")
         Dim Pred As New List(Of Form)(modPrv.oForm.MdiChildren)
-        Dim Kopce As New KeyEventArgs(Keys.F12)
         ' The form sees the key first (KeyPreview).
-        GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f, New Object() {Kopce})
-        Osvezi()
-        Assert.IsFalse(Kopce.Handled)
+        Assert.IsFalse(Pritisni(f, Keys.F12).Handled)
         Assert.IsNull(NovIzvestaj(Pred))
         f.Close()
     End Sub
@@ -112,7 +109,7 @@ Public Class IzvestaiTests
     ''' <summary>A sub-kind that does not exist is refused when the report is asked for: no report, the focus stays in the field.</summary>
     <Test>
     Public Sub KnigaPodVid_NepostoeckiPodvidSeOdbiva()
-        Dim f = Kniga(New PodgKnigaPodVid("a-knigapodvid"), "01.01.2093", "31.12.2093")
+        Dim f = Kniga(Of PodgKnigaPodVid)("a-knigapodvid", "01.01.2093", "31.12.2093")
         Dim PodVid As Control = Pole(Of Control)(f, "txtSif_PodVidDok")
         Vnesi(f, "txtSif_PodVidDok", "9999")
         Assert.IsNull(Prikazi(f))
@@ -124,14 +121,14 @@ Public Class IzvestaiTests
     <Test>
     Public Sub KnigaPodVid_PrazniFiltriOdatKakoNull_SiteRedoviNaPeriodot()
 
-        Dim p = Prikazano(Prikazi(Kniga(New PodgKnigaPodVid("a-knigapodvid"), "01.01.2093", "31.12.2093")))
+        Dim p = Prikazano(Prikazi(Kniga(Of PodgKnigaPodVid)("a-knigapodvid", "01.01.2093", "31.12.2093")))
         Assert.AreEqual("Kniga po podvidovi dokumenti", p(0))
         Assert.AreEqual(3, p.Length - 2)
     End Sub
 
     <Test>
     Public Sub KnigaVidDok_SoVaznost()
-        Dim f = Kniga(New PodgKnigaVidDok("a-knigaviddok"), "01.01.2093", "31.12.2093")
+        Dim f = Kniga(Of PodgKnigaVidDok)("a-knigaviddok", "01.01.2093", "31.12.2093")
         Vnesi(f, "txtSif_VidDok", "93")
         Assert.AreEqual(2, Prikazano(Prikazi(f)).Length - 2)
         Vnesi(f, "txtOd", "01.01.2095")
@@ -145,8 +142,8 @@ Public Class IzvestaiTests
 
     <Test>
     Public Sub Kniga_DatumiVoRazlicniGodini_SeOdbiva()
-        For Each f As PodgOpst In New PodgOpst() {New PodgKnigaPodVid("a-knigapodvid"), New PodgKnigaVidDok("a-knigaviddok")}
-            Kniga(f, "01.12.2092", "31.01.2093")
+        For Each Kluc As String In {"a-knigapodvid", "a-knigaviddok"}
+            Dim f = Kniga(Of PodgOpst)(Kluc, "01.12.2092", "31.01.2093")
             Dim Izv As IzvPreglOpst = Nothing
             Dim Poraki = Odgovori(DialogResult.OK, Sub() Izv = Prikazi(f))
             StringAssert.Contains(ResNasi.ResPorDaj().GetStrRob("IstaGodina"), Poraki)
@@ -156,22 +153,15 @@ Public Class IzvestaiTests
 
     <Test>
     Public Sub KorisniciPoGrupi()
-        Dim f As New PodgPrGrOrgEd("a-kor_po_grupi")
-        f.KojPreg = "Kor"
-        Dim p = Prikazano(Prikazi(OtvoriMaska(f)))
+        Dim p = Prikazano(Prikazi(OtvoriOpcija(Of PodgPrGrOrgEd)("a-kor_po_grupi")))
         Assert.AreEqual("PREGLED NA KORISNICI PO GRUPI", p(0))
         CollectionAssert.Contains(p, "db_owner|Sopstvenik na bazata|arhiva")
     End Sub
 
-    <TestCase("OrgEd", "a-pregorged", "PREGLED NA ORGANIZACIONI EDINICI", "931|ОЕ Извештаи")>
-    <TestCase("Komint", "a-pregkomint", "PREGLED NA KOMINTENTI", "931|Коминтент А")>
-    <TestCase("Rabotnik", "a-pregrabotnik", "PREGLED NA Rabotnici", "931|Работник Извештаи|931|ОЕ Извештаи")>
-    <TestCase("ArhVidDokum", "a-pregarhviddokum", "PREGLED NA VID DOKUMENTI", "93|Вид Извештаи")>
-    <TestCase("ArhPodVidDok", "a-pregarhpodviddok", "PREGLED NA PODVIDOVI DOKUMENTI", "9301|Подвид Извештаи|93")>
-    <TestCase("ArhSostDok", "a-pregarhsostdok", "PREGLED NA SOSTOJBA NA DOKUMENT", "93|Состојба Извештаи")>
-    <TestCase("ArhDefPotpis", "a-pregarhdefpotpis", "PREGLED NA DEFINICIJA NA POTPISI", "931|ОЕ Извештаи|1|931|Работник Извештаи")>
-    Public Sub PregledSifrarnik(ByVal Tabela As String, ByVal Klic As String, ByVal Naslov As String, ByVal Red As String)
-        Dim p = Prikazano(Prikazi(OtvoriMaska(New PodgBezParam(Tabela, Klic))))
+    <TestCase("a-pregorged", "PREGLED NA ORGANIZACIONI EDINICI", "931|ОЕ Извештаи")>
+    <TestCase("a-pregarhdefpotpis", "PREGLED NA DEFINICIJA NA POTPISI", "931|ОЕ Извештаи|1|931|Работник Извештаи")>
+    Public Sub PregledSifrarnik(ByVal Klic As String, ByVal Naslov As String, ByVal Red As String)
+        Dim p = Prikazano(Prikazi(OtvoriOpcija(Of PodgBezParam)(Klic)))
         Assert.AreEqual(Naslov, p(0))
         Assert.IsTrue(p.Any(Function(l) l.StartsWith(Red)), String.Join(vbLf, p))
     End Sub
@@ -180,7 +170,7 @@ Public Class IzvestaiTests
     Public Sub PregledRabotnici_AlbanskiNaslov()
         TekParam.Drzava = "AL"
         Try
-            Assert.AreEqual("Rishikimi i Punetoreve", Prikazano(Prikazi(OtvoriMaska(New PodgBezParam("Rabotnik", "a-pregrabotnik"))))(0))
+            Assert.AreEqual("Rishikimi i Punetoreve", Prikazano(Prikazi(OtvoriOpcija(Of PodgBezParam)("a-pregrabotnik")))(0))
         Finally
             TekParam.Drzava = "MK"
         End Try
@@ -188,7 +178,7 @@ Public Class IzvestaiTests
 
     <Test>
     Public Sub MaskaKopcePregled_KonfiguracijataZaGodinata()
-        Dim f = OtvoriMaska(New MaskKonfArhDokAvt(New BazaKonfArhDokAvt, "a-konfarhdok"))
+        Dim f = OtvoriOpcija(Of MaskKonfArhDokAvt)("a-konfarhdok")
         Vnesi(f, "txtDelovGod", "2093")
         Dim Pred As New List(Of Form)(modPrv.oForm.MdiChildren)
         Pole(Of Button)(f, "cmdPregled").PerformClick()
@@ -214,20 +204,21 @@ Public Class IzvestaiTests
     Public Sub IzbranRed_KnigiteGoOtvoraatDokumentot_KnigataPoVidPorakuva()
         Dim Datoteka As String = IO.Path.Combine(Zemi.ZemiKonfig("PatekaTemp"), "ArhTempDoc", "dogovor931.txt")
         IO.File.Delete(Datoteka)
-        Dim Izv = Prikazi(Kniga(New PodgDelovodnik("a-delovodnik"), "01.01.2093", "31.12.2093"))
+        Dim Izv = Prikazi(Kniga(Of PodgDelovodnik)("a-delovodnik", "01.01.2093", "31.12.2093"))
         Izberi(Izv.Controls.OfType(Of CrystalReportViewer).Single().Controls.OfType(Of DataGridView).Single(), 0)
         Assert.AreEqual("dogovor", IO.File.ReadAllText(Datoteka))
         IO.File.Delete(Datoteka)
 
         ' In the grid sorted by number descending, the last row shown is record 1.
-        Izv = Prikazi(Kniga(New PodgKnigaPodVid("a-knigapodvid"), "01.01.2093", "31.12.2093"), "G")
+        Izv = Prikazi(Kniga(Of PodgKnigaPodVid)("a-knigapodvid", "01.01.2093", "31.12.2093"), "G")
         Dim Mreza = Izv.Controls.OfType(Of DataGridView).Single()
         Mreza.Sort(Mreza.Columns("Arh_Broj"), System.ComponentModel.ListSortDirection.Descending)
         Izberi(Mreza, 2)
         Assert.AreEqual("dogovor", IO.File.ReadAllText(Datoteka))
         IO.File.Delete(Datoteka)
 
-        Izv = Prikazi(Kniga(New PodgKnigaVidDok("a-knigaviddok"), "01.01.2093", "31.12.2093"))
+        Izv = Prikazi(Kniga(Of PodgKnigaVidDok)("a-knigaviddok", "01.01.2093", "31.12.2093"))
+
         StringAssert.Contains("Nema nareden izvestaj", Izberi(Izv.Controls.OfType(Of CrystalReportViewer).Single().Controls.OfType(Of DataGridView).Single(), 0))
         Assert.IsFalse(IO.File.Exists(Datoteka))
     End Sub

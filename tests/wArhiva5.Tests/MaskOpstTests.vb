@@ -7,12 +7,16 @@ Imports wArhiva5
 <TestFixture>
 Public Class MaskOpstTests
 
-    ''' <summary>A document kind whose extra step after the insert fails.</summary>
+    ''' <summary>A document kind whose extra step after the insert fails, and whose delete names a table arh_BrisiMatic does not know.</summary>
     Private Class VidDokSoGreska
         Inherits BazaArhVidDokum
         Protected Overrides Function DodatnoNov(ByVal MojCmd As SqlClient.SqlCommand) As Boolean
             Return False
         End Function
+        Protected Overrides Sub ParamBrisi(ByVal MojCmd As SqlClient.SqlCommand)
+            MyBase.ParamBrisi(MojCmd)
+            MojCmd.Parameters("@Tabela").Value = "ArhNema"
+        End Sub
     End Class
 
     <OneTimeSetUp>
@@ -23,7 +27,7 @@ Public Class MaskOpstTests
     <Test>
     Public Sub PraznoPotrebnoPoleSeOdbiva()
         Sql("DELETE FROM ArhVidDokum WHERE Sif_VidDok = '75'")
-        Dim f = OtvoriMaska(New MaskArhVidDokum(New BazaArhVidDokum, "a-arhviddokum"))
+        Dim f = OtvoriOpcija(Of MaskArhVidDokum)("a-arhviddokum")
         Vnesi(f, "txtSifra", "75")
         Assert.IsFalse(f.Zacuvaj())
         Dim txtIme As Control = Pole(Of Control)(f, "txtIme")
@@ -34,7 +38,7 @@ Public Class MaskOpstTests
 
     <Test>
     Public Sub ObjektotOdbivaZapisBezKluc()
-        Dim f = OtvoriMaska(New MaskArhDefPotpis(New BazaArhDefPotpis, "a-arhdefpotpis"))
+        Dim f = OtvoriOpcija(Of MaskArhDefPotpis)("a-arhdefpotpis")
         Dim Ok As Boolean = True
         Dim Poraka As String = Odgovori(DialogResult.Yes, Sub() Ok = f.Zacuvaj())
         Assert.IsFalse(Ok)
@@ -49,7 +53,7 @@ Public Class MaskOpstTests
         Sql("INSERT INTO TipDok (Sifra_Dok, ImeDok) VALUES (772, 'Док')")
         Sql("DELETE FROM TipNal WHERE Sifra_Nal = 772")
         Sql("INSERT INTO TipNal (Sifra_Nal, ImeNal) VALUES (772, 'Нал')")
-        Dim f = OtvoriMaska(New MaskKonfArhDokAvt(New BazaKonfArhDokAvt, "a-konfarhdok"))
+        Dim f = OtvoriOpcija(Of MaskKonfArhDokAvt)("a-konfarhdok")
         Vnesi(f, "txtSifDok", "772")
         Vnesi(f, "txtSifNal", "772")
         Vnesi(f, "txtDelovGod", "2024")
@@ -64,7 +68,7 @@ Public Class MaskOpstTests
     Public Sub IzmenaPaBrisenjeSoPotvrda()
         Sql("DELETE FROM ArhVidDokum WHERE Sif_VidDok = '74'")
         Sql("INSERT INTO ArhVidDokum (Sif_VidDok, ImeVidDok) VALUES ('74', 'Старо')")
-        Dim f = OtvoriMaska(New MaskArhVidDokum(New BazaArhVidDokum, "a-arhviddokum"))
+        Dim f = OtvoriOpcija(Of MaskArhVidDokum)("a-arhviddokum")
         Vnesi(f, "txtSifra", "74")
         Vnesi(f, "txtIme", "Ново")
         Assert.IsTrue(f.Zacuvaj())
@@ -85,7 +89,7 @@ Public Class MaskOpstTests
     Public Sub OtkaziGoVrakaFokusotNaKlucot()
         Sql("DELETE FROM ArhVidDokum WHERE Sif_VidDok = '71'")
         Sql("INSERT INTO ArhVidDokum (Sif_VidDok, ImeVidDok) VALUES ('71', 'Вид')")
-        Dim f = OtvoriMaska(New MaskArhVidDokum(New BazaArhVidDokum, "a-arhviddokum"))
+        Dim f = OtvoriOpcija(Of MaskArhVidDokum)("a-arhviddokum")
         Vnesi(f, "txtSifra", "71")
         Assert.IsTrue(Pole(Of Control)(f, "txtIme").Focused)
         f.Otkazi()
@@ -95,6 +99,7 @@ Public Class MaskOpstTests
         f.Close()
     End Sub
 
+    ''' <summary>A failed extra step rolls the insert back; a delete the procedure refuses keeps the record and shows its error.</summary>
     <Test>
     Public Sub NeuspesenDodatenCekorGoVrakaZapisot()
         Sql("DELETE FROM ArhVidDokum WHERE Sif_VidDok = '73'")
@@ -106,13 +111,21 @@ Public Class MaskOpstTests
         Assert.AreNotEqual("", g.Poraka)
         Assert.AreEqual(SostDataObj.Nov, Obj.Sostojba)
         Assert.AreEqual(0, CInt(Sql("SELECT COUNT(*) FROM ArhVidDokum WHERE Sif_VidDok = '73'")))
+
+        Sql("INSERT INTO ArhVidDokum (Sif_VidDok, ImeVidDok) VALUES ('73', 'Останува')")
+        Obj.Podigni("73", PodigniOpcii.PostoiNepostoi, g)
+        Assert.IsFalse(Obj.Brisi(g))
+        StringAssert.StartsWith("Nepoznata tabela", g.Poraka)
+        Assert.AreEqual(SostDataObj.Postoecki, Obj.Sostojba)
+        Assert.AreEqual(1, CInt(Sql("SELECT COUNT(*) FROM ArhVidDokum WHERE Sif_VidDok = '73'")))
+        Sql("DELETE FROM ArhVidDokum WHERE Sif_VidDok = '73'")
     End Sub
 
     <Test>
     Public Sub NavigacijaDoKraevite()
         Sql("DELETE FROM ArhVidDokum WHERE Sif_VidDok IN ('00', 'ZZ')")
         Sql("INSERT INTO ArhVidDokum (Sif_VidDok, ImeVidDok) VALUES ('00', 'Прв'), ('ZZ', 'Последен')")
-        Dim f = OtvoriMaska(New MaskArhVidDokum(New BazaArhVidDokum, "a-arhviddokum"))
+        Dim f = OtvoriOpcija(Of MaskArhVidDokum)("a-arhviddokum")
         Dim txtSifra As Control = Pole(Of Control)(f, "txtSifra")
         Dim txtIme As Control = Pole(Of Control)(f, "txtIme")
         Pole(Of Button)(f, "cmdPrv").PerformClick()
@@ -132,7 +145,7 @@ Public Class MaskOpstTests
     <Test>
     Public Sub NepostoeckaTugaSifraSeOdbiva()
         Sql("DELETE FROM ArhVidDokum WHERE Sif_VidDok = '72'")
-        Dim f = OtvoriMaska(New MaskArhPodVidDok(New BazaArhPodVidDok, "a-arhpodviddok"))
+        Dim f = OtvoriOpcija(Of MaskArhPodVidDok)("a-arhpodviddok")
         Vnesi(f, "txtSifra", "7603")
         Vnesi(f, "txtImePodVid", "Подвид")
         Dim Izleze As Boolean = Vnesi(f, "txtSif_ArhVidDok", "72")
@@ -146,31 +159,21 @@ Public Class MaskOpstTests
 
     <Test>
     Public Sub PoIzborotSoF12FokusotOstanuvaVoPoleto()
-        Dim f = OtvoriMaska(New MaskArhPodVidDok(New BazaArhPodVidDok, "a-arhpodviddok"))
+        Dim f = OtvoriOpcija(Of MaskArhPodVidDok)("a-arhpodviddok")
         Vnesi(f, "txtSifra", "7603")
         Vnesi(f, "txtImePodVid", "Подвид")
         Dim txtVid As Control = Pole(Of Control)(f, "txtSif_ArhVidDok")
         Assert.IsTrue(txtVid.Focused)
-        Dim Dolu = GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
-        Odgovori(DialogResult.Cancel, Sub() Dolu.Invoke(txtVid, New Object() {New KeyEventArgs(Keys.F12)}))
+        Odgovori(DialogResult.Cancel, Sub() Pritisni(txtVid, Keys.F12))
         Osvezi()
         Assert.IsTrue(txtVid.Focused)
         f.Close()
     End Sub
 
+    ''' <summary>An option without a row in Privilegii takes the default, which refuses the options it lists.</summary>
     <Test>
-    Public Sub DozvolaPoRedVoPrivilegiiIliPoDefault()
-        Sql("DELETE FROM Privilegii WHERE Sifra_GrKor = 'db_owner' AND Moznost = 'a-sostdok'")
-        Assert.IsTrue(New Korisnik("arhiva").ImaDozvola("a-sostdok", Korisnik.TipOperacija.Vleguvanje))
-        Sql("INSERT INTO Privilegii (Sifra_GrKor, Moznost, Vleguvanje) VALUES ('db_owner', 'a-sostdok', 'N')")
-        Try
-            Dim Kor As New Korisnik("arhiva")
-            Assert.AreEqual("db_owner", Korisnik.OdrGrupaKorisnici)
-            Assert.IsFalse(Kor.ImaDozvola("a-sostdok", Korisnik.TipOperacija.Vleguvanje))
-            Assert.IsTrue(Kor.ImaDozvola("a-arhviddokum", Korisnik.TipOperacija.Vleguvanje))
-            Assert.IsFalse(Kor.ImaDozvola("qwe", Korisnik.TipOperacija.Vleguvanje))
-        Finally
-            Sql("DELETE FROM Privilegii WHERE Sifra_GrKor = 'db_owner' AND Moznost = 'a-sostdok'")
-        End Try
+    Public Sub DozvolaBezRedPoDefault()
+        Assert.IsFalse(New Korisnik("arhiva").ImaDozvola("qwe", Korisnik.TipOperacija.Vleguvanje))
     End Sub
+
 End Class

@@ -27,7 +27,7 @@ Public Class MaskSifrarniciTests
 
     <Test>
     Public Sub VidoviDokumenti()
-        Dim f = OtvoriMaska(New MaskArhVidDokum(New BazaArhVidDokum, "a-arhviddokum"))
+        Dim f = OtvoriOpcija(Of MaskArhVidDokum)("a-arhviddokum")
         Vnesi(f, "txtSifra", "77")
         Vnesi(f, "txtIme", "Тест вид")
         Assert.IsTrue(f.Zacuvaj())
@@ -40,7 +40,7 @@ Public Class MaskSifrarniciTests
 
     <Test>
     Public Sub PodvidoviDokumenti()
-        Dim f = OtvoriMaska(New MaskArhPodVidDok(New BazaArhPodVidDok, "a-arhpodviddok"))
+        Dim f = OtvoriOpcija(Of MaskArhPodVidDok)("a-arhpodviddok")
         Vnesi(f, "txtSifra", "7601")
         Vnesi(f, "txtImePodVid", "Тест подвид")
         Vnesi(f, "txtSif_ArhVidDok", "76")
@@ -60,7 +60,7 @@ Public Class MaskSifrarniciTests
     <Test>
     Public Sub SostojbiDokumenti()
         Sql("DELETE FROM ArhSostDok WHERE Sif_SostDok = 77")
-        Dim f = OtvoriMaska(New MaskArhSostDokum(New BazaArhSostDokum, "a-sostdok"))
+        Dim f = OtvoriOpcija(Of MaskArhSostDokum)("a-sostdok")
         Vnesi(f, "txtSifra", "77")
         Vnesi(f, "txtIme", "Тест состојба")
         Assert.IsTrue(f.Zacuvaj())
@@ -73,7 +73,7 @@ Public Class MaskSifrarniciTests
     <Test>
     Public Sub DefinicijaPotpisi()
         Sql("DELETE FROM ArhDefPotpis WHERE Sifra_Oe = 771")
-        Dim f = OtvoriMaska(New MaskArhDefPotpis(New BazaArhDefPotpis, "a-arhdefpotpis"))
+        Dim f = OtvoriOpcija(Of MaskArhDefPotpis)("a-arhdefpotpis")
         Vnesi(f, "txtSifra_Oe", "771")
         Assert.AreEqual("Тест ОЕ", Pole(Of Label)(f, "lblImeOrg").Text)
         Vnesi(f, "txtRbr_Potpis", "2")
@@ -91,7 +91,7 @@ Public Class MaskSifrarniciTests
     <Test>
     Public Sub KonfiguracijaAvtomatskoArhiviranje()
         Sql("DELETE FROM KonfArhDokAvt WHERE Sifra_Dok = 771")
-        Dim f = OtvoriMaska(New MaskKonfArhDokAvt(New BazaKonfArhDokAvt, "a-konfarhdok"))
+        Dim f = OtvoriOpcija(Of MaskKonfArhDokAvt)("a-konfarhdok")
         Vnesi(f, "txtSifGrOe", "T7")
         Vnesi(f, "txtSifDok", "771")
         Vnesi(f, "txtDelovGod", "2024")

@@ -1,5 +1,4 @@
 Imports System.IO
-Imports System.Reflection
 Imports wArhiva5
 
 ''' <summary>
@@ -27,7 +26,7 @@ Public Class ObrabotkiTests
     Public Sub PromenaNaDelovnaGodina()
         Dim Bese As String = TekParam.DelovGod
         Try
-            Dim f = OtvoriMaska(New ObrPromDelovGod("a-promdelovgod"))
+            Dim f = OtvoriOpcija(Of ObrPromDelovGod)("a-promdelovgod")
             Assert.AreEqual(Bese, Pole(Of TextBox)(f, "txtDelovGod").Text)
             Vnesi(f, "txtDelovGod", "2031")
             Assert.AreEqual("Gotovo", Obrabotaj(f))
@@ -44,7 +43,7 @@ Public Class ObrabotkiTests
     <Test>
     Public Sub PoleVoKonfiguracijaSePokazuvaISeMenuva()
         Sql("UPDATE Konfig SET StazVoMeseci = 'N'")
-        Dim f = OtvoriMaska(New ObrKonfigIzm("a-konfigizm"))
+        Dim f = OtvoriOpcija(Of ObrKonfigIzm)("a-konfigizm")
         Vnesi(f, "txtPole", "StazVoMeseci")
         Assert.AreEqual("N", Pole(Of TextBox)(f, "txtVrednost").Text)
         Assert.IsFalse(Pole(Of Control)(f, "cboDataType").Visible)
@@ -61,7 +60,7 @@ Public Class ObrabotkiTests
     <Test>
     Public Sub NepostoeckoPoleSeDodavaSoTipotIGoleminata()
         Sql("ALTER TABLE Konfig DROP COLUMN IF EXISTS TestObrPole")
-        Dim f = OtvoriMaska(New ObrKonfigIzm("a-konfigizm"))
+        Dim f = OtvoriOpcija(Of ObrKonfigIzm)("a-konfigizm")
         Vnesi(f, "txtPole", "TestObrPole")
         Assert.AreEqual("", Pole(Of TextBox)(f, "txtVrednost").Text)
         Assert.IsTrue(Pole(Of Control)(f, "cboDataType").Visible)
@@ -86,7 +85,7 @@ Public Class ObrabotkiTests
         Sql("DELETE FROM OrgEd WHERE Sifra_Oe = 951")
         Sql("INSERT INTO OrgEd (Sifra_Oe, ImeOE) VALUES (951, @p0)", "ОЕ за Site1Sif")
         Sql("DELETE FROM Site1Sif")
-        Dim f = OtvoriMaska(New ObrPolniSite1Sif("a-site1sif"))
+        Dim f = OtvoriOpcija(Of ObrPolniSite1Sif)("a-site1sif")
         Vnesi(f, "txtZapocni", "D")
         Assert.AreEqual("Gotovo", Obrabotaj(f))
         f.Close()
@@ -96,7 +95,7 @@ Public Class ObrabotkiTests
     <Test>
     Public Sub BezDNistoNeSeIzvrsuva()
         Sql("DELETE FROM Site1Sif")
-        Dim f = OtvoriMaska(New ObrPolniSite1Sif("a-site1sif"))
+        Dim f = OtvoriOpcija(Of ObrPolniSite1Sif)("a-site1sif")
         Vnesi(f, "txtZapocni", "N")
         Assert.AreEqual("", Obrabotaj(f))
         f.Close()
@@ -105,7 +104,7 @@ Public Class ObrabotkiTests
 
     <Test>
     Public Sub SkratuvanjeNaLogot()
-        Dim f = OtvoriMaska(New ObrTruncateLog("a-truncatelog"))
+        Dim f = OtvoriOpcija(Of ObrTruncateLog)("a-truncatelog")
         Vnesi(f, "txtZapocni", "D")
         Assert.AreEqual("Gotovo", Obrabotaj(f))
         f.Close()
@@ -117,8 +116,7 @@ Public Class ObrabotkiTests
         Sql("INSERT INTO Rabotnik (Sifra_Rab, ImeRab) VALUES (951, @p0)", "Работник за влез/излез")
         Sql("DELETE FROM VlIzlRab WHERE Sifra_Rab = 951")
         Sql("INSERT INTO VlIzlRab (Sifra_Rab, Datum, Kod) VALUES (951, '2030-03-02 07:58:12', 'V'), (951, '2030-03-02 16:01:40', 'I'), (951, '2030-04-01 08:00:00', 'V')")
-        ' As MeniAktSite.PopraviVlIzl opens it.
-        Dim f = OtvoriMaska(New ObrPopraviVlIzl("a-popravivlizl"))
+        Dim f = OtvoriOpcija(Of ObrPopraviVlIzl)("a-popravivlizl")
         Vnesi(f, "txtSifra_Rab", "951")
         Assert.AreEqual("Работник за влез/излез", Pole(Of Label)(f, "lblImeRab").Text)
         Vnesi(f, "txtDatOd", "01.03.2030")
@@ -133,7 +131,7 @@ Public Class ObrabotkiTests
         Osvezi()
         Dim txtKod As TextBox = Pole(Of TextBox)(f, "txtKod")
         txtKod.Text = "Z"
-        GetType(Control).GetMethod("OnKeyDown", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(txtKod, New Object() {New KeyEventArgs(Keys.Enter)})
+        Pritisni(txtKod, Keys.Enter)
         ' The next row's code is selected, so the one key typed replaces it.
         Assert.AreEqual("I", txtKod.SelectedText)
         StringAssert.StartsWith("VNESENI SE 1 DOKUMENTI", Obrabotaj(f))
@@ -146,7 +144,7 @@ Public Class ObrabotkiTests
     Public Sub RezervnaKopijaNaBazata()
         Dim Papka As String = Path.Combine(Path.GetTempPath(), "arhiva-backup-" & Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(Papka)
-        Dim f = OtvoriMaska(New ObrBackupBaza("a-backupbaza"))
+        Dim f = OtvoriOpcija(Of ObrBackupBaza)("a-backupbaza")
         Vnesi(f, "txtPateka", Papka)
         Dim Poraki As String = Obrabotaj(f)
         f.Close()
@@ -274,35 +272,29 @@ Public Class ObrabotkiTests
         TekKorisnik = New Korisnik("arhiva")
         modPrv.oForm = New Form With {.IsMdiContainer = True}
         Dim Poraki As String = ""
-        Dim t As New Timer With {.Interval = 300}
-        AddHandler t.Tick, Sub()
-                               Dim f As ObrNovaVerzija = Application.OpenForms.OfType(Of ObrNovaVerzija)().FirstOrDefault()
-                               If f Is Nothing Then Return
-                               t.Stop()
-                               Dim Prasanje As New Timer With {.Interval = 300}
-                               AddHandler Prasanje.Tick, Sub()
-                                                             For Each p As Form In Application.OpenForms
-                                                                 If p IsNot f AndAlso p.Modal Then
-                                                                     For Each c As Control In p.Controls
-                                                                         If TypeOf c Is Label Then Poraki &= " " & c.Text
-                                                                         If TypeOf c Is TextBox Then c.Text = Now.ToString("yyyyMMdd")
-                                                                     Next
-                                                                     p.DialogResult = DialogResult.OK
-                                                                     Exit For
-                                                                 End If
-                                                             Next
-                                                         End Sub
-                               Prasanje.Start()
-                               Pole(Of Button)(f, "cmdObrabotka").PerformClick()
-                               Prasanje.Stop()
-                               File.WriteAllText(Path.Combine(Papka, "poraki.txt"), Pole(Of TextBox)(f, "TekstPoraki").Text & Poraki)
-                               If Not f.IsDisposed Then f.Close()
-                           End Sub
-        t.Start()
+        Dim f As ObrNovaVerzija = Nothing
+        ' The run is clicked from the queue, not inside the tick, so that its question is answered too.
+        Dim Odgovor = Sub(p As Form)
+                          If f Is Nothing AndAlso TypeOf p Is ObrNovaVerzija Then
+                              f = p
+                              f.BeginInvoke(New Action(Sub()
+                                                           Pole(Of Button)(f, "cmdObrabotka").PerformClick()
+                                                           File.WriteAllText(Path.Combine(Papka, "poraki.txt"), Pole(Of TextBox)(f, "TekstPoraki").Text & Poraki)
+                                                           If Not f.IsDisposed Then f.Close()
+                                                       End Sub))
+                          ElseIf p IsNot f Then
+                              For Each c As Control In p.Controls
+                                  If TypeOf c Is Label Then Poraki &= " " & c.Text
+                                  If TypeOf c Is TextBox Then c.Text = Now.ToString("yyyyMMdd")
+                              Next
+                              p.DialogResult = DialogResult.OK
+                          End If
+                      End Sub
         AddHandler modPrv.oForm.Shown, Sub()
-                                           MeniAktSite.MeniAkt("a-novaverzija")
+                                           SoDijalozi(Odgovor, Sub() MeniAktSite.MeniAkt("a-novaverzija"))
                                            If Not modPrv.oForm.IsDisposed Then modPrv.oForm.Close()
                                        End Sub
+
         Application.Run(modPrv.oForm)
     End Sub
 #End Region

@@ -28,24 +28,20 @@ Public Class SifrarniciTests
         Sql("INSERT INTO Korisnici VALUES ('tst9kor', 'tst9')")
     End Sub
 
-    ''' <summary>Shows the form as a modal dialog, as MeniAkt does, runs Dejstvo inside it, then closes it.</summary>
-    Private Shared Sub Dijalog(ByVal f As Form, ByVal Dejstvo As Action)
-        Dim t As New Timer With {.Interval = 100}
-        AddHandler t.Tick, Sub()
-                               t.Stop()
-                               Try
-                                   Dejstvo()
-                               Finally
-                                   f.Close()
-                               End Try
-                           End Sub
-        t.Start()
-        f.ShowDialog()
+    ''' <summary>The option's modal window as MeniAkt shows it: Dejstvo runs inside it, then it is closed.</summary>
+    Private Shared Sub Dijalog(Of T As Form)(ByVal Kluc As String, ByVal Dejstvo As Action(Of T))
+        Dim Videni As New HashSet(Of Form)
+        SoDijalozi(Sub(f)
+                       If TypeOf f IsNot T OrElse Not Videni.Add(f) Then Return
+                       Dejstvo(CType(f, T))
+                       If f.Visible Then f.Close()
+                   End Sub, Sub() MeniAktSite.MeniAkt(Kluc))
+        Assert.AreEqual(1, Videni.Count)
     End Sub
 
     <Test>
     Public Sub Komintenti()
-        Dim f = OtvoriMaska(New MaskKomint(New BazaKomint, "a-komint"))
+        Dim f = OtvoriOpcija(Of MaskKomint)("a-komint")
         Vnesi(f, "txtSifra", "9901")
         Vnesi(f, "txtIme", "Тест коминтент")
         Vnesi(f, "txtMesto", "Скопје")
@@ -77,7 +73,7 @@ Public Class SifrarniciTests
         Sql("INSERT INTO Rabotnik (Sifra_Rab, ImeRab, Sifraoper, Sif_Banka) VALUES (9901, @p0, 'OP9', 'B9')", "Стар")
         Dim Poraki As String = ""
         Dim f As MaskRabotnik = Nothing
-        Poraki = Odgovori(DialogResult.OK, Sub() f = OtvoriMaska(New MaskRabotnik(New BazaRabotnik, "a-rabotnici")))
+        Poraki = Odgovori(DialogResult.OK, Sub() f = OtvoriOpcija(Of MaskRabotnik)("a-rabotnici"))
         Assert.AreEqual("", Poraki)
         Assert.IsTrue(Pole(Of Boolean)(f, "bImaFirmi"))
         Vnesi(f, "txtSifra", "9901")
@@ -95,7 +91,7 @@ Public Class SifrarniciTests
 
     <Test>
     Public Sub OrganizacioniEdinici()
-        Dim f = OtvoriMaska(New MaskOrgEd(New BazaOrgEd, "a-orged"))
+        Dim f = OtvoriOpcija(Of MaskOrgEd)("a-orged")
         Vnesi(f, "txtSifra", "9901")
         Vnesi(f, "txtIme", "Тест единица")
         Vnesi(f, "txtSif_GrOrg", "G9")
@@ -119,7 +115,7 @@ Public Class SifrarniciTests
     <Test>
     Public Sub Privilegii()
         MeniDef.InicDefMenija()
-        Dim f = OtvoriMaska(New MaskPriv(New BazaPriv, "a-privil"))
+        Dim f = OtvoriOpcija(Of MaskPriv)("a-privil")
         Vnesi(f, "txtSifra", "tst9")
         Dim Mreza = Pole(Of NasLstEd)(f, "lstPriv")
         Dim Red As Integer = 1
@@ -128,9 +124,8 @@ Public Class SifrarniciTests
         End While
         Assert.AreEqual("D", Mreza.Pole("Vleguvanje", Red))
         Mreza.Focus()
-        Dim Dolu = GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
         For i As Integer = 2 To Red
-            Dolu.Invoke(Pole(Of Control)(f, "txtVleguvanje"), New Object() {New KeyEventArgs(Keys.Down)})
+            Pritisni(Pole(Of Control)(f, "txtVleguvanje"), Keys.Down)
         Next
         Vnesi(f, "txtVleguvanje", "n")
         Assert.IsTrue(f.Zacuvaj())
@@ -149,7 +144,7 @@ Public Class SifrarniciTests
     <Test>
     Public Sub PrivilegiiPoOrgEdTip()
         Sql("INSERT IGNORE INTO OrgEd (Sifra_Oe, ImeOE) VALUES (9902, @p0)", "ОЕ за привилегии")
-        Dim f = OtvoriMaska(New MaskPrivOrgTip(New BazaPrivOrgTip, "a-privorgtip"))
+        Dim f = OtvoriOpcija(Of MaskPrivOrgTip)("a-privorgtip")
         Vnesi(f, "txtSifra_GrKor", "tst9")
         Vnesi(f, "txtSifra_Oe", "9902")
         Vnesi(f, "txtSifra_Dok", "9901")
@@ -184,8 +179,7 @@ Public Class SifrarniciTests
     <Test>
     Public Sub ZaProgramata()
         Dim Korisnik As String = ""
-        Dim f As New frmAbout
-        Dijalog(f, Sub() Korisnik = Pole(Of Label)(f, "txtKorisnik").Text)
+        Dijalog(Of frmAbout)("a-about", Sub(f) Korisnik = Pole(Of Label)(f, "txtKorisnik").Text)
         Assert.AreEqual(modPrv.TekKorisnik.Ime & " (" & wArhiva5.Korisnik.OdrGrupaKorisnici & ")", Korisnik)
     End Sub
 
@@ -200,19 +194,22 @@ Public Class SifrarniciTests
         modPrv.cn = TestBaza.Otvori("tst9loz", "stara9")
         modPrv.TekKorisnik = New Korisnik("tst9loz")
         Try
-            Dim f As New PromLozinka
-            f.Show()
-            Osvezi()
-            Dim Obidi = Function(Stara As String, Nova As String, Povtori As String) As String
-                            Pole(Of TextBox)(f, "txtStara").Text = Stara
-                            Pole(Of TextBox)(f, "txtNova").Text = Nova
-                            Pole(Of TextBox)(f, "txtPovtori").Text = Povtori
-                            Return Odgovori(DialogResult.Yes, Sub() Pole(Of Button)(f, "cmdPotvrdi").PerformClick())
-                        End Function
-            Assert.That(Obidi("pogresna", "nova9", "nova9"), Does.Contain("Старата лозинка"))
-            Assert.That(Obidi("stara9", "nova9", "nova8"), Does.Contain("повторената"))
-            Assert.That(Obidi("stara9", "nova9", "nova9"), Does.Contain("променета"))
-            Assert.IsTrue(f.IsDisposed)
+            Dim Poraki As New List(Of String)
+            Dim Zatvorena As Boolean = False
+            Dijalog(Of PromLozinka)("a-password",
+                Sub(f)
+                    For Each Obid As String() In {({"pogresna", "nova9", "nova9"}), ({"stara9", "nova9", "nova8"}), ({"stara9", "nova9", "nova9"})}
+                        Pole(Of TextBox)(f, "txtStara").Text = Obid(0)
+                        Pole(Of TextBox)(f, "txtNova").Text = Obid(1)
+                        Pole(Of TextBox)(f, "txtPovtori").Text = Obid(2)
+                        Poraki.Add(Odgovori(DialogResult.Yes, Sub() Pole(Of Button)(f, "cmdPotvrdi").PerformClick()))
+                    Next
+                    Zatvorena = Not f.Visible
+                End Sub)
+            Assert.That(Poraki(0), Does.Contain("Старата лозинка"))
+            Assert.That(Poraki(1), Does.Contain("повторената"))
+            Assert.That(Poraki(2), Does.Contain("променета"))
+            Assert.IsTrue(Zatvorena)
             TestBaza.Otvori("tst9loz", "nova9").Close()
             Assert.Throws(Of SqlClient.SqlException)(Sub() TestBaza.Otvori("tst9loz", "stara9"))
         Finally
@@ -227,18 +224,17 @@ Public Class SifrarniciTests
     Public Sub TekovniOpcii()
         Dim Jazik As String = Zemi.JazikIzv
         Try
-            Dim f As New PromTekOpcii
-            Dijalog(f, Sub()
-                           Vnesi(f, "txtJazikIzv", "al")
-                           Pole(Of Button)(f, "cmdPotvrdi").PerformClick()
-                       End Sub)
+            Dijalog(Of PromTekOpcii)("a-tekopc", Sub(f)
+                                                     Vnesi(f, "txtJazikIzv", "al")
+                                                     Pole(Of Button)(f, "cmdPotvrdi").PerformClick()
+                                                 End Sub)
             Assert.AreEqual("AL", Zemi.JazikIzv)
         Finally
-            Dim f As New PromTekOpcii
-            Dijalog(f, Sub()
-                           Vnesi(f, "txtJazikIzv", Jazik)
-                           Pole(Of Button)(f, "cmdPotvrdi").PerformClick()
-                       End Sub)
+            Dijalog(Of PromTekOpcii)("a-tekopc", Sub(f)
+                                                     Vnesi(f, "txtJazikIzv", Jazik)
+                                                     Pole(Of Button)(f, "cmdPotvrdi").PerformClick()
+                                                 End Sub)
         End Try
+
     End Sub
 End Class

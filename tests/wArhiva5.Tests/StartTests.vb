@@ -18,31 +18,20 @@ Public Class StartTests
         Dim Pocetok As Date = Now
         Dim Odgovoren As Form = Nothing
         Dim Isteklo As Boolean = False
-        Dim t As New Timer With {.Interval = 150}
-        AddHandler t.Tick, Sub()
-                               Dim Gore As Form = Nothing
-                               For Each f As Form In Application.OpenForms
-                                   If f.Visible Then Gore = f
-                               Next
-                               If Odgovoren IsNot Nothing AndAlso Not Odgovoren.Visible Then Odgovoren = Nothing
-                               If (Now - Pocetok).TotalSeconds > 30 Then
-                                   t.Stop()
-                                   Isteklo = True
-                                   For i As Integer = Application.OpenForms.Count - 1 To 0 Step -1
-                                       Application.OpenForms(i).Close()
-                                   Next
-                               ElseIf Red.Count > 0 AndAlso Gore IsNot Nothing AndAlso Gore.GetType() Is Red.Peek().Item1 AndAlso Gore IsNot Odgovoren Then
-                                   Odgovoren = Gore
-                                   Red.Dequeue().Item2.Invoke(Gore)
-                               End If
-                           End Sub
-        t.Start()
-        Try
-            Povik()
-        Finally
-            t.Stop()
-        End Try
+        SoDijalozi(Sub(Gore)
+                       If Odgovoren IsNot Nothing AndAlso Not Odgovoren.Visible Then Odgovoren = Nothing
+                       If (Now - Pocetok).TotalSeconds > 30 Then
+                           Isteklo = True
+                           For i As Integer = Application.OpenForms.Count - 1 To 0 Step -1
+                               Application.OpenForms(i).Close()
+                           Next
+                       ElseIf Red.Count > 0 AndAlso Gore.GetType() Is Red.Peek().Item1 AndAlso Gore IsNot Odgovoren Then
+                           Odgovoren = Gore
+                           Red.Dequeue().Item2.Invoke(Gore)
+                       End If
+                   End Sub, Povik, Function(f) f.Visible)
         Assert.IsFalse(Isteklo, "timed out")
+
         Assert.AreEqual(0, Red.Count, "a window did not come up")
     End Sub
 

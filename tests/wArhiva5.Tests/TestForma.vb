@@ -19,17 +19,10 @@ Public Module TestForma
         End If
     End Sub
 
-    Public Function OtvoriMaska(Of T As Form)(ByVal Forma As T) As T
-        Forma.MdiParent = modPrv.oForm
-        Forma.Show()
-        Forma.Activate()
-        Osvezi()
-        Return Forma
-    End Function
 
     ''' <summary>The option's window as the program opens it: MeniAktSite.MeniAkt with its key.</summary>
 
-    Public Function Otvori(Of T As Form)(ByVal Kluc As String) As T
+    Public Function OtvoriOpcija(Of T As Form)(ByVal Kluc As String) As T
         Dim Forma As Form = MeniAktSite.MeniAkt(Kluc)
         Osvezi()
         Return CType(Forma, T)
