@@ -42,9 +42,9 @@ CREATE TABLE ArhDefPotpis (Sifra_Oe smallint, Rbr_Potpis smallint, Sifra_rab int
 -- Automatic archiving: 0 / '0' = not set (Delov_God 0: the document's year; Arh_Broj 0: next number).
 CREATE TABLE KonfArhDokAvt (Sifra_Dok int, Sif_GrOrg varchar(6), Sifra_Nal int, Arh_Broj int,
   Delov_God int, Sif_PodVid char(4), PRIMARY KEY (Sifra_Dok, Sif_GrOrg, Sifra_Nal, Arh_Broj, Delov_God));
--- Archive number (text, as typed) a user group may use in a year, per org. unit.
+-- Archive number (text, as typed) a user group may use in a year, per org. unit, with its operator.
 CREATE TABLE KonfArhDozvBr (Sifra_GrKor varchar(12), Sifra_Oe smallint, Delov_God varchar(4),
-  Arh_Broj varchar(10), PRIMARY KEY (Sifra_GrKor, Sifra_Oe));
+  Arh_Broj varchar(10), Sifraoper varchar(10), PRIMARY KEY (Sifra_GrKor, Sifra_Oe));
 
 -- Archive documents, their one picture, their attached files and their links to accounting documents.
 CREATE TABLE Arh_Dokumenti (Delov_God int, Arh_Broj int, PodBroevi int, Predmet varchar(200),

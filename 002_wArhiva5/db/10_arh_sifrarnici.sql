@@ -87,15 +87,15 @@ CREATE PROCEDURE arh_BrisiKonfArh(IN p_Sifra_Dok int, IN p_Sif_GrOrg varchar(6),
     AND Sifra_Nal = p_Sifra_Nal AND Arh_Broj = p_Arh_Broj AND Delov_God = p_Delov_God$$
 
 CREATE PROCEDURE arh_PodigniKonfArhDozvBr(IN p_Sifra_GrKor varchar(12), IN p_Sifra_Oe smallint)
-  SELECT Sifra_GrKor, Sifra_Oe, Delov_God, Arh_Broj FROM KonfArhDozvBr
+  SELECT Sifra_GrKor, Sifra_Oe, Delov_God, Arh_Broj, Sifraoper FROM KonfArhDozvBr
   WHERE Sifra_GrKor = p_Sifra_GrKor AND Sifra_Oe = p_Sifra_Oe$$
 CREATE PROCEDURE arh_ZacuvajKonfArhDozvBr(IN p_Sifra_GrKor varchar(12), IN p_Sifra_Oe smallint,
-  IN p_Delov_God varchar(4), IN p_Arh_Broj varchar(10))
-  INSERT INTO KonfArhDozvBr (Sifra_GrKor, Sifra_Oe, Delov_God, Arh_Broj)
-  VALUES (p_Sifra_GrKor, p_Sifra_Oe, p_Delov_God, p_Arh_Broj)$$
+  IN p_Delov_God varchar(4), IN p_Arh_Broj varchar(10), IN p_Sifraoper varchar(10))
+  INSERT INTO KonfArhDozvBr (Sifra_GrKor, Sifra_Oe, Delov_God, Arh_Broj, Sifraoper)
+  VALUES (p_Sifra_GrKor, p_Sifra_Oe, p_Delov_God, p_Arh_Broj, p_Sifraoper)$$
 CREATE PROCEDURE arh_IzmeniKonfArhDozvBr(IN p_Sifra_GrKor varchar(12), IN p_Sifra_Oe smallint,
-  IN p_Delov_God varchar(4), IN p_Arh_Broj varchar(10))
-  UPDATE KonfArhDozvBr SET Delov_God = p_Delov_God, Arh_Broj = p_Arh_Broj
+  IN p_Delov_God varchar(4), IN p_Arh_Broj varchar(10), IN p_Sifraoper varchar(10))
+  UPDATE KonfArhDozvBr SET Delov_God = p_Delov_God, Arh_Broj = p_Arh_Broj, Sifraoper = p_Sifraoper
   WHERE Sifra_GrKor = p_Sifra_GrKor AND Sifra_Oe = p_Sifra_Oe$$
 CREATE PROCEDURE arh_BrisiKonfArhDozvBr(IN p_Sifra_GrKor varchar(12), IN p_Sifra_Oe smallint)
   DELETE FROM KonfArhDozvBr WHERE Sifra_GrKor = p_Sifra_GrKor AND Sifra_Oe = p_Sifra_Oe$$

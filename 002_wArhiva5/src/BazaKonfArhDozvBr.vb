@@ -21,6 +21,7 @@ Public Class BazaKonfArhDozvBr
         bSifra_Oe = ""
         bDelov_God = ""
         bArh_Broj = ""
+        bSifraoper = ""
     End Sub
 
     Public Overrides Sub DrugoReset()
@@ -56,13 +57,14 @@ Public Class BazaKonfArhDozvBr
     Protected Sub ParamOpst(ByVal MojCmd As SqlClient.SqlCommand)
         With MojCmd
             .Parameters.Clear()
-            ' Only the unit is converted, to Int16. The group, year and number go as strings, so
-            ' SqlParameter infers a string type and the procedure must accept or convert it. An
-            ' empty field is sent as ''.
+            ' Only the unit is converted, to Int16. The group, year, number and operator go as
+            ' strings, so SqlParameter infers a string type and the procedure must accept or convert
+            ' it. An empty field is sent as ''.
             .Parameters.Add(New SqlClient.SqlParameter("@Sifra_GrKor", bSifra_GrKor))
             .Parameters.Add(New SqlClient.SqlParameter("@Sifra_Oe", Konv.TxtVoInt16(bSifra_Oe)))
             .Parameters.Add(New SqlClient.SqlParameter("@Delov_God", bDelov_God))
             .Parameters.Add(New SqlClient.SqlParameter("@Arh_Broj", bArh_Broj))
+            .Parameters.Add(New SqlClient.SqlParameter("@Sifraoper", bSifraoper))
         End With
     End Sub
 
@@ -115,6 +117,7 @@ Public Class BazaKonfArhDozvBr
             If bDelov_God.Trim = "" Then bDelov_God = ""
             bArh_Broj = Konv.ObjVoStr(sqlRead.Item("arh_broj"))
             If bArh_Broj.Trim = "" Then bArh_Broj = ""
+            bSifraoper = Konv.ObjVoStr(sqlRead.Item("sifraoper"))
         Catch E As Exception
             MsgBox(E.Message & E.Source & E.GetBaseException.ToString)
         End Try
@@ -203,6 +206,16 @@ Public Class BazaKonfArhDozvBr
         End Get
         Set(ByVal Value As String)
             bArh_Broj = Value.Trim
+            ObrabCepnat(True)
+        End Set
+    End Property
+    Private bSifraoper As String
+    Public Property Sifraoper() As String
+        Get
+            Return bSifraoper
+        End Get
+        Set(ByVal Value As String)
+            bSifraoper = Value.Trim
             ObrabCepnat(True)
         End Set
     End Property

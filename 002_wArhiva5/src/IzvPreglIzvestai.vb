@@ -89,26 +89,31 @@ Public Class IzvPreglIzvestai
             Dim NslK4 As New ParameterDiscreteValue
             Dim NslK5 As New ParameterDiscreteValue
 
-            ' Each value is added to pvCollection just before its field is applied, so keep every
-            ' add-then-apply pair together and in this order.
+            ' The collection is cleared before each value is added, so every field gets only its own
+            ' value.
             NslK1.Value = Nsl1
+            Me.pvCollection.Clear()
             Me.pvCollection.Add(NslK1)
             ' The field name must match a parameter defined in the loaded report.
             Me.oRpt.DataDefinition.ParameterFields("NslKol1").ApplyCurrentValues(pvCollection)
 
             NslK2.Value = Nsl2
+            Me.pvCollection.Clear()
             Me.pvCollection.Add(NslK2)
             Me.oRpt.DataDefinition.ParameterFields("NslKol2").ApplyCurrentValues(pvCollection)
 
             NslK3.Value = Nsl3
+            Me.pvCollection.Clear()
             Me.pvCollection.Add(NslK3)
             Me.oRpt.DataDefinition.ParameterFields("NslKol3").ApplyCurrentValues(pvCollection)
 
             NslK4.Value = Nsl4
+            Me.pvCollection.Clear()
             Me.pvCollection.Add(NslK4)
             Me.oRpt.DataDefinition.ParameterFields("NslKol4").ApplyCurrentValues(pvCollection)
 
             NslK5.Value = Nsl5
+            Me.pvCollection.Clear()
             Me.pvCollection.Add(NslK5)
             Me.oRpt.DataDefinition.ParameterFields("NslKol5").ApplyCurrentValues(pvCollection)
         End If
@@ -121,6 +126,7 @@ Public Class IzvPreglIzvestai
         If sOutput = "E" Or sOutput = "P" Or sOutput = "G" Or sOutput = "XLS" Then
             Dim WDejnost As New ParameterDiscreteValue
             WDejnost.Value = Dejnost
+            Me.pvCollection.Clear()
             Me.pvCollection.Add(WDejnost)
             Me.oRpt.DataDefinition.ParameterFields("Dejnost").ApplyCurrentValues(pvCollection)
 
@@ -152,22 +158,31 @@ Public Class IzvPreglIzvestai
             WbrZdrLeg.Value = brZdrLeg
             WEMBG.Value = EMBG
             WBrBoda.Value = BrBoda
+            Me.pvCollection.Clear()
             Me.pvCollection.Add(WNazivObvrznik)
             Me.oRpt.DataDefinition.ParameterFields("NazivObvrznik").ApplyCurrentValues(pvCollection)
+            Me.pvCollection.Clear()
             Me.pvCollection.Add(WAdresa)
             Me.oRpt.DataDefinition.ParameterFields("Adresa").ApplyCurrentValues(pvCollection)
+            Me.pvCollection.Clear()
             Me.pvCollection.Add(WRegBroj)
             Me.oRpt.DataDefinition.ParameterFields("RegBroj").ApplyCurrentValues(pvCollection)
+            Me.pvCollection.Clear()
             Me.pvCollection.Add(WSifraDejnost)
             Me.oRpt.DataDefinition.ParameterFields("SifraDejnost").ApplyCurrentValues(pvCollection)
+            Me.pvCollection.Clear()
             Me.pvCollection.Add(WPrezIme)
             Me.oRpt.DataDefinition.ParameterFields("PrezIme").ApplyCurrentValues(pvCollection)
+            Me.pvCollection.Clear()
             Me.pvCollection.Add(WAdresaRab)
             Me.oRpt.DataDefinition.ParameterFields("AdresaRab").ApplyCurrentValues(pvCollection)
+            Me.pvCollection.Clear()
             Me.pvCollection.Add(WbrZdrLeg)
             Me.oRpt.DataDefinition.ParameterFields("brZdrLeg").ApplyCurrentValues(pvCollection)
+            Me.pvCollection.Clear()
             Me.pvCollection.Add(WEMBG)
             Me.oRpt.DataDefinition.ParameterFields("EMBG").ApplyCurrentValues(pvCollection)
+            Me.pvCollection.Clear()
             Me.pvCollection.Add(WBrBoda)
             Me.oRpt.DataDefinition.ParameterFields("BrBoda").ApplyCurrentValues(pvCollection)
         End If
@@ -180,6 +195,7 @@ Public Class IzvPreglIzvestai
         If sOutput = "E" Or sOutput = "P" Or sOutput = "G" Or sOutput = "XLS" Then
             Dim WImaRab As New ParameterDiscreteValue
             WImaRab.Value = ImaRab
+            Me.pvCollection.Clear()
             Me.pvCollection.Add(WImaRab)
             Me.oRpt.DataDefinition.ParameterFields("ImaRab").ApplyCurrentValues(pvCollection)
         End If

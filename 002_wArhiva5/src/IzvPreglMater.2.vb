@@ -82,53 +82,64 @@ Partial  Public Class IzvPreglMater
             crBarKod = New ParameterDiscreteValue
 
             crDVPBroj.Value = BrojDok
+            pvCollection.Clear()
             pvCollection.Add(crDVPBroj)
             oRpt.DataDefinition.ParameterFields("OrgEd").ApplyCurrentValues(pvCollection)
 
             crFirma.Value = sTar
+            pvCollection.Clear()
             pvCollection.Add(crFirma)
             oRpt.DataDefinition.ParameterFields("TAR1").ApplyCurrentValues(pvCollection)
 
             crImeVal.Value = ImeVal
+            pvCollection.Clear()
             pvCollection.Add(crImeVal)
             oRpt.DataDefinition.ParameterFields("ImeVal").ApplyCurrentValues(pvCollection)
 
             crKoleti.Value = Koleti
+            pvCollection.Clear()
             pvCollection.Add(crKoleti)
             oRpt.DataDefinition.ParameterFields("Koleti").ApplyCurrentValues(pvCollection)
 
             crValuta.Value = Bruto
+            pvCollection.Clear()
             pvCollection.Add(crValuta)
             oRpt.DataDefinition.ParameterFields("Bruto").ApplyCurrentValues(pvCollection)
 
             crNeto.Value = Neto
+            pvCollection.Clear()
             pvCollection.Add(crNeto)
             oRpt.DataDefinition.ParameterFields("Neto").ApplyCurrentValues(pvCollection)
 
             crSmetka.Value = Swift
+            pvCollection.Clear()
             pvCollection.Add(crSmetka)
             oRpt.DataDefinition.ParameterFields("Swift").ApplyCurrentValues(pvCollection)
 
             crVozilo.Value = Vozilo
+            pvCollection.Clear()
             pvCollection.Add(crVozilo)
             oRpt.DataDefinition.ParameterFields("Vozilo").ApplyCurrentValues(pvCollection)
 
             crIznosSoBukvi.Value = sIznosSoBukvi
+            pvCollection.Clear()
             pvCollection.Add(crIznosSoBukvi)
             oRpt.DataDefinition.ParameterFields("IznosSoBukvi").ApplyCurrentValues(pvCollection)
 
             crPaleti.Value = Paleti
+            pvCollection.Clear()
             pvCollection.Add(crPaleti)
             oRpt.DataDefinition.ParameterFields("Paleti").ApplyCurrentValues(pvCollection)
 
             crBarKod.Value = PrikBarKod 
+            pvCollection.Clear()
             pvCollection.Add(crBarKod)
             oRpt.DataDefinition.ParameterFields("PrikBarKod").ApplyCurrentValues(pvCollection)
 
 
             ' crFirma and crSmetka get new objects instead of a new Value. The earlier objects are
-            ' already in pvCollection with sTar and Swift, and changing their Value would change
-            ' those entries too.
+            ' already applied to sTar and Swift, and changing their Value would change those
+            ' entries too.
             crFirma = New ParameterDiscreteValue
             crBanka = New ParameterDiscreteValue
             crAdresa = New ParameterDiscreteValue
@@ -148,30 +159,38 @@ Partial  Public Class IzvPreglMater
             crTekst7 = New ParameterDiscreteValue
 
             crFirma.Value = ImePret
+            pvCollection.Clear()
             pvCollection.Add(crFirma)
             oRpt.DataDefinition.ParameterFields("ImePret").ApplyCurrentValues(pvCollection)
             crAdresa.Value = Adresa
+            pvCollection.Clear()
             pvCollection.Add(crAdresa)
             oRpt.DataDefinition.ParameterFields("Adresa").ApplyCurrentValues(pvCollection)
             crMesto.Value = Mesto
+            pvCollection.Clear()
             pvCollection.Add(crMesto)
             oRpt.DataDefinition.ParameterFields("SMesto").ApplyCurrentValues(pvCollection)
             crSmetka.Value = Smetka
+            pvCollection.Clear()
             pvCollection.Add(crSmetka)
             oRpt.DataDefinition.ParameterFields("Smetka").ApplyCurrentValues(pvCollection)
             crBanka.Value = Banka
+            pvCollection.Clear()
             pvCollection.Add(crBanka)
             oRpt.DataDefinition.ParameterFields("Banka").ApplyCurrentValues(pvCollection)
             crDDVBroj.Value = DDVBroj
+            pvCollection.Clear()
             pvCollection.Add(crDDVBroj)
             oRpt.DataDefinition.ParameterFields("DDVBroj").ApplyCurrentValues(pvCollection)
             crTelefon.Value = Telefon
+            pvCollection.Clear()
             pvCollection.Add(crTelefon)
             oRpt.DataDefinition.ParameterFields("Telefon").ApplyCurrentValues(pvCollection)
             CrEMail.Value = EMail
+            pvCollection.Clear()
             pvCollection.Add(CrEMail)
             oRpt.DataDefinition.ParameterFields("EMail").ApplyCurrentValues(pvCollection)
-            ' Lengths are taken from the trimmed texts, while Mid below cuts the untrimmed ones.
+            ' Lengths are taken from the trimmed texts, and Mid below cuts the trimmed ones.
             BrRedoviVo2 = Len(Tekst2.Trim)
             BrRedoviVo3 = Len(Tekst3.Trim)
             sTekst2 = ""
@@ -184,8 +203,8 @@ Partial  Public Class IzvPreglMater
             ' and takes 125 characters. Texts of 250 or fewer leave Tekst2a empty.
             If BrRedoviVo2 > 250 Then
                 BrRedovi = ObjVoInt(Round(BrRedoviVo2 / 2))
-                sTekst2 = Mid(Tekst2, 1, BrRedovi)
-                sTekst2a = Mid(Tekst2, BrRedovi + 1, BrRedoviVo2 - BrRedovi)
+                sTekst2 = Mid(Tekst2.Trim, 1, BrRedovi)
+                sTekst2a = Mid(Tekst2.Trim, BrRedovi + 1, BrRedoviVo2 - BrRedovi)
             Else
                 sTekst2 = Tekst2
                 sTekst2a = ""
@@ -194,8 +213,8 @@ Partial  Public Class IzvPreglMater
             ' last 151 characters.
             If BrRedoviVo3 > 250 Then
                 BrRedovi2 = ObjVoInt(Round(BrRedoviVo3 / 2))
-                sTekst3 = Mid(Tekst3, 1, BrRedovi2)
-                sTekst3a = Mid(Tekst3, BrRedovi2 + 1, BrRedoviVo3 - BrRedovi2)
+                sTekst3 = Mid(Tekst3.Trim, 1, BrRedovi2)
+                sTekst3a = Mid(Tekst3.Trim, BrRedovi2 + 1, BrRedoviVo3 - BrRedovi2)
             Else
                 sTekst3 = Tekst3
                 sTekst3a = ""
@@ -213,36 +232,44 @@ Partial  Public Class IzvPreglMater
             fieldDef.Text = KreirajRTF(TekstPred)
 
 
-            crTekst2.Value = Tekst2
+            crTekst2.Value = sTekst2
+            pvCollection.Clear()
             pvCollection.Add(crTekst2)
             oRpt.DataDefinition.ParameterFields("Tekst2").ApplyCurrentValues(pvCollection)
 
 
             crTekst2a.Value = sTekst2a
+            pvCollection.Clear()
             pvCollection.Add(crTekst2a)
             oRpt.DataDefinition.ParameterFields("Tekst2a").ApplyCurrentValues(pvCollection)
 
-            crTekst3.Value = Tekst3
+            crTekst3.Value = sTekst3
+            pvCollection.Clear()
             pvCollection.Add(crTekst3)
             oRpt.DataDefinition.ParameterFields("Tekst3").ApplyCurrentValues(pvCollection)
 
             crTekst3a.Value = sTekst3a
+            pvCollection.Clear()
             pvCollection.Add(crTekst3a)
             oRpt.DataDefinition.ParameterFields("Tekst3a").ApplyCurrentValues(pvCollection)
 
             crTekst4.Value = Tekst4
+            pvCollection.Clear()
             pvCollection.Add(crTekst4)
             oRpt.DataDefinition.ParameterFields("Tekst4").ApplyCurrentValues(pvCollection)
 
             crTekst5.Value = Tekst5
+            pvCollection.Clear()
             pvCollection.Add(crTekst5)
             oRpt.DataDefinition.ParameterFields("Tekst5").ApplyCurrentValues(pvCollection)
 
             crTekst6.Value = Tekst6
+            pvCollection.Clear()
             pvCollection.Add(crTekst6)
             oRpt.DataDefinition.ParameterFields("Tekst6").ApplyCurrentValues(pvCollection)
 
             crTekst7.Value = Tekst7
+            pvCollection.Clear()
             pvCollection.Add(crTekst7)
             oRpt.DataDefinition.ParameterFields("Tekst7").ApplyCurrentValues(pvCollection)
 
@@ -336,35 +363,43 @@ Partial  Public Class IzvPreglMater
             oRpt.DataDefinition.ParameterFields("ImeCena1").ApplyCurrentValues(pvCollection)
 
             crImeCena2.Value = sImeCena2
+            pvCollection.Clear()
             pvCollection.Add(crImeCena2)
             oRpt.DataDefinition.ParameterFields("ImeCena2").ApplyCurrentValues(pvCollection)
 
             crDanokCena1.Value = sDalieSoDanok1
+            pvCollection.Clear()
             pvCollection.Add(crDanokCena1)
             oRpt.DataDefinition.ParameterFields("DanokCena1").ApplyCurrentValues(pvCollection)
 
             crDanokCena2.Value = sDalieSoDanok2
+            pvCollection.Clear()
             pvCollection.Add(crDanokCena2)
             oRpt.DataDefinition.ParameterFields("DanokCena2").ApplyCurrentValues(pvCollection)
 
             crANal.Value = BrojDok
+            pvCollection.Clear()
             pvCollection.Add(crANal)
             oRpt.DataDefinition.ParameterFields("OrgEd").ApplyCurrentValues(pvCollection)
 
             ' The BrNal parameter receives sMarza as passed.
             crBrNal.Value = sMarza 
+            pvCollection.Clear()
             pvCollection.Add(crBrNal)
             oRpt.DataDefinition.ParameterFields("BrNal").ApplyCurrentValues(pvCollection)
 
             crTar.Value = sTar
+            pvCollection.Clear()
             pvCollection.Add(crTar)
             oRpt.DataDefinition.ParameterFields("TAR1").ApplyCurrentValues(pvCollection)
 
             crDaliIspr.Value = DaliIspr
+            pvCollection.Clear()
             pvCollection.Add(crDaliIspr)
             oRpt.DataDefinition.ParameterFields("DaliIspr").ApplyCurrentValues(pvCollection)
 
             crOrgEdPoNabavni.Value = OrgEdPoNabavni
+            pvCollection.Clear()
             pvCollection.Add(crOrgEdPoNabavni)
             oRpt.DataDefinition.ParameterFields("OrgEdPoNabavni").ApplyCurrentValues(pvCollection)
 
@@ -374,15 +409,18 @@ Partial  Public Class IzvPreglMater
             Select Case KojObrazec
                 Case TipObrazec.Priemnica, TipObrazec.Trebuvanje    'prietnica samo podgotovka
                     crPrikPodg.Value = PrikPodg
+                    pvCollection.Clear()
                     pvCollection.Add(crPrikPodg)
                     oRpt.DataDefinition.ParameterFields("PrikPodg").ApplyCurrentValues(pvCollection)
 
                     crTrebCenaSoDanok.Value = TrebCenaSoDanok
+                    pvCollection.Clear()
                     pvCollection.Add(crTrebCenaSoDanok)
                     oRpt.DataDefinition.ParameterFields("TrebCenaSoDanok").ApplyCurrentValues(pvCollection)
 
                 Case TipObrazec.PLT
                     crDDVBroj.Value = DDVBroj
+                    pvCollection.Clear()
                     pvCollection.Add(crDDVBroj)
                     oRpt.DataDefinition.ParameterFields("DDVBroj").ApplyCurrentValues(pvCollection)
 
@@ -398,6 +436,7 @@ Partial  Public Class IzvPreglMater
             fieldDef.Text = KreirajRTF(SlobTekst)
 
             crDaliPrenosnica.Value = DaliPrenosnica
+            pvCollection.Clear()
             pvCollection.Add(crDaliPrenosnica)
             oRpt.DataDefinition.ParameterFields("DaliPrenosnica").ApplyCurrentValues(pvCollection)
 
@@ -410,10 +449,12 @@ Partial  Public Class IzvPreglMater
             oRpt.DataDefinition.ParameterFields("Kasa").ApplyCurrentValues(pvCollection)
 
             crKasaPoDDV.Value = KasaPoDDV
+            pvCollection.Clear()
             pvCollection.Add(crKasaPoDDV)
             oRpt.DataDefinition.ParameterFields("KasaPoDDV").ApplyCurrentValues(pvCollection)
 
             crToc200.Value = dToc200
+            pvCollection.Clear()
             pvCollection.Add(crToc200)
             oRpt.DataDefinition.ParameterFields("Toc200").ApplyCurrentValues(pvCollection)
 

@@ -22,38 +22,44 @@ Partial Public Class IzvPreglMater
             Dim pvPrikBarKod As New ParameterDiscreteValue
             Dim pvRazdrobi As New ParameterDiscreteValue
             pvBrDok.Value = BrojDok
+            pvCollection.Clear()
             pvCollection.Add(pvBrDok)
-            ' pvCollection is not cleared between these string parameters, so each
-            ' ApplyCurrentValues here receives every value added so far in this call, not only the
-            ' one just added. The report-side names also differ from the argument names: BrojDok
-            ' goes to "OrgEd", sMarza to "BrNal", sTar to "TAR1" and later Mesto to "SMesto".
+            ' The report-side names differ from the argument names: BrojDok goes to "OrgEd",
+            ' sMarza to "BrNal", sTar to "TAR1" and later Mesto to "SMesto".
             oRpt.DataDefinition.ParameterFields("OrgEd").ApplyCurrentValues(pvCollection)
 
             pvMarza.Value = sMarza
+            pvCollection.Clear()
             pvCollection.Add(pvMarza)
             oRpt.DataDefinition.ParameterFields("BrNal").ApplyCurrentValues(pvCollection)
 
             pvTar.Value = sTar
+            pvCollection.Clear()
             pvCollection.Add(pvTar)
             oRpt.DataDefinition.ParameterFields("TAR1").ApplyCurrentValues(pvCollection)
 
             pvPatnik.Value = Patnik
+            pvCollection.Clear()
             pvCollection.Add(pvPatnik)
             oRpt.DataDefinition.ParameterFields("Patnik").ApplyCurrentValues(pvCollection)
 
             pvOpis3.Value = Opis3
+            pvCollection.Clear()
             pvCollection.Add(pvOpis3)
             oRpt.DataDefinition.ParameterFields("Opis3").ApplyCurrentValues(pvCollection)
 
             pvOpis4.Value = Opis4
+            pvCollection.Clear()
             pvCollection.Add(pvOpis4)
             oRpt.DataDefinition.ParameterFields("Opis4").ApplyCurrentValues(pvCollection)
 
             pvPrikPodg.Value = PrikPodg
+            pvCollection.Clear()
             pvCollection.Add(pvPrikPodg)
             oRpt.DataDefinition.ParameterFields("PrikPodg").ApplyCurrentValues(pvCollection)
 
             pvPrikBarKod.Value = PrikBarKod
+            pvCollection.Clear()
             pvCollection.Add(pvPrikBarKod)
             oRpt.DataDefinition.ParameterFields("PrikBarKod").ApplyCurrentValues(pvCollection)
 
@@ -88,8 +94,8 @@ Partial Public Class IzvPreglMater
             ' or under 250, the whole text goes to Tekst2 and Tekst2a is empty.
             If iLen2 > 250 Then
                 iHalf = Konv.ObjVoInt(Math.Round(iLen2 / 2))
-                Tek2 = Mid(Tekst2, 1, iHalf)
-                Tek2a = Mid(Tekst2, iHalf + 1, iLen2 - iHalf)
+                Tek2 = Mid(Tekst2.Trim, 1, iHalf)
+                Tek2a = Mid(Tekst2.Trim, iHalf + 1, iLen2 - iHalf)
             Else
                 Tek2 = Tekst2
                 Tek2a = ""
@@ -99,8 +105,8 @@ Partial Public Class IzvPreglMater
             ' never split.
             If iLen3 > 250 Then
                 iHalf2 = Konv.ObjVoInt(Math.Round(iLen3 / 2))
-                Tek3 = Mid(Tekst3, 1, iHalf2)
-                Tek3a = Mid(Tekst3, iHalf2 + 1, iLen3 - iHalf2)
+                Tek3 = Mid(Tekst3.Trim, 1, iHalf2)
+                Tek3a = Mid(Tekst3.Trim, iHalf2 + 1, iLen3 - iHalf2)
             Else
                 Tek3 = Tekst3
                 Tek3a = ""
@@ -124,80 +130,97 @@ Partial Public Class IzvPreglMater
             End If
 
             pvImePret.Value = ImePret
+            pvCollection.Clear()
             pvCollection.Add(pvImePret)
             oRpt.DataDefinition.ParameterFields("ImePret").ApplyCurrentValues(pvCollection)
 
             pvAdresa.Value = Adresa
+            pvCollection.Clear()
             pvCollection.Add(pvAdresa)
             oRpt.DataDefinition.ParameterFields("Adresa").ApplyCurrentValues(pvCollection)
 
             pvMesto.Value = Mesto
+            pvCollection.Clear()
             pvCollection.Add(pvMesto)
             oRpt.DataDefinition.ParameterFields("SMesto").ApplyCurrentValues(pvCollection)
 
             pvSmetka.Value = Smetka
+            pvCollection.Clear()
             pvCollection.Add(pvSmetka)
             oRpt.DataDefinition.ParameterFields("Smetka").ApplyCurrentValues(pvCollection)
 
             pvBanka.Value = Banka
+            pvCollection.Clear()
             pvCollection.Add(pvBanka)
             oRpt.DataDefinition.ParameterFields("Banka").ApplyCurrentValues(pvCollection)
 
             pvDDVBroj.Value = DDVBroj
+            pvCollection.Clear()
             pvCollection.Add(pvDDVBroj)
             oRpt.DataDefinition.ParameterFields("DDVBroj").ApplyCurrentValues(pvCollection)
 
             pvTelefon.Value = Telefon
+            pvCollection.Clear()
             pvCollection.Add(pvTelefon)
             oRpt.DataDefinition.ParameterFields("Telefon").ApplyCurrentValues(pvCollection)
 
             pvEMail.Value = EMail
+            pvCollection.Clear()
             pvCollection.Add(pvEMail)
             oRpt.DataDefinition.ParameterFields("EMail").ApplyCurrentValues(pvCollection)
 
             pvTekst2.Value = Tek2
+            pvCollection.Clear()
             pvCollection.Add(pvTekst2)
             oRpt.DataDefinition.ParameterFields("Tekst2").ApplyCurrentValues(pvCollection)
 
             pvTekst2a.Value = Tek2a
+            pvCollection.Clear()
             pvCollection.Add(pvTekst2a)
             oRpt.DataDefinition.ParameterFields("Tekst2a").ApplyCurrentValues(pvCollection)
 
             pvTekst3.Value = Tek3
+            pvCollection.Clear()
             pvCollection.Add(pvTekst3)
             oRpt.DataDefinition.ParameterFields("Tekst3").ApplyCurrentValues(pvCollection)
 
             pvTekst3a.Value = Tek3a
+            pvCollection.Clear()
             pvCollection.Add(pvTekst3a)
             oRpt.DataDefinition.ParameterFields("Tekst3a").ApplyCurrentValues(pvCollection)
 
             pvTekst4.Value = Tekst4
+            pvCollection.Clear()
             pvCollection.Add(pvTekst4)
             oRpt.DataDefinition.ParameterFields("Tekst4").ApplyCurrentValues(pvCollection)
 
             pvTekst5.Value = Tekst5
+            pvCollection.Clear()
             pvCollection.Add(pvTekst5)
             oRpt.DataDefinition.ParameterFields("Tekst5").ApplyCurrentValues(pvCollection)
 
             pvTekst6.Value = Tekst6
+            pvCollection.Clear()
             pvCollection.Add(pvTekst6)
             oRpt.DataDefinition.ParameterFields("Tekst6").ApplyCurrentValues(pvCollection)
 
             pvTekst7.Value = Tekst7
+            pvCollection.Clear()
             pvCollection.Add(pvTekst7)
             oRpt.DataDefinition.ParameterFields("Tekst7").ApplyCurrentValues(pvCollection)
 
             pvIznosSoBukvi.Value = sIznosSoBukvi
+            pvCollection.Clear()
             pvCollection.Add(pvIznosSoBukvi)
             oRpt.DataDefinition.ParameterFields("IznosSoBukvi").ApplyCurrentValues(pvCollection)
 
             pvRazdrobi.Value = Razdrobi
+            pvCollection.Clear()
             pvCollection.Add(pvRazdrobi)
             oRpt.DataDefinition.ParameterFields("Razdrobi").ApplyCurrentValues(pvCollection)
 
             ' The collection is cleared before the three Decimal parameters, so none of the
-            ' accumulated string values reaches them. These three still accumulate among
-            ' themselves, so any new numeric parameter must be added after this Clear.
+            ' string values reaches them.
             pvCollection.Clear()
 
             pvKasa1.Value = Kasa
@@ -205,10 +228,12 @@ Partial Public Class IzvPreglMater
             oRpt.DataDefinition.ParameterFields("Kasa").ApplyCurrentValues(pvCollection)
 
             pvKasa2.Value = KasaPoDDV
+            pvCollection.Clear()
             pvCollection.Add(pvKasa2)
             oRpt.DataDefinition.ParameterFields("KasaPoDDV").ApplyCurrentValues(pvCollection)
 
             pvToc200.Value = dToc200
+            pvCollection.Clear()
             pvCollection.Add(pvToc200)
             oRpt.DataDefinition.ParameterFields("Toc200").ApplyCurrentValues(pvCollection)
 
@@ -242,8 +267,7 @@ Partial Public Class IzvPreglMater
     End Sub
 
     ''' <summary>
-    ''' The two string parameters share the accumulated collection. It is cleared before "Kasa" and
-    ''' "KasaPoDDV", so the Decimal parameters never receive the string values.
+    ''' The collection is cleared before each parameter, so each gets only its own value.
     ''' </summary>
     Public Sub NarPList(ByVal BrNar As String, ByVal SlobTekst As String, ByVal Kasa As Decimal, ByVal KasaPoDDv As Decimal)
         If sOutput = "E" Or sOutput = "P" Or sOutput = "G" Or sOutput = "XLS" Then
@@ -252,9 +276,11 @@ Partial Public Class IzvPreglMater
             Dim pvKasa2 As New ParameterDiscreteValue
             Dim pvBrNar As New ParameterDiscreteValue
             pvSlobTek.Value = SlobTekst
+            pvCollection.Clear()
             pvCollection.Add(pvSlobTek)
             oRpt.DataDefinition.ParameterFields("SlobTekst").ApplyCurrentValues(pvCollection)
             pvBrNar.Value = BrNar
+            pvCollection.Clear()
             pvCollection.Add(pvBrNar)
             oRpt.DataDefinition.ParameterFields("OrgEd").ApplyCurrentValues(pvCollection)
             pvCollection.Clear()
@@ -262,6 +288,7 @@ Partial Public Class IzvPreglMater
             pvCollection.Add(pvKasa1)
             oRpt.DataDefinition.ParameterFields("Kasa").ApplyCurrentValues(pvCollection)
             pvKasa2.Value = KasaPoDDv
+            pvCollection.Clear()
             pvCollection.Add(pvKasa2)
             oRpt.DataDefinition.ParameterFields("KasaPoDDV").ApplyCurrentValues(pvCollection)
         End If
@@ -346,9 +373,7 @@ Partial Public Class IzvPreglMater
     End Sub
 
     ''' <summary>
-    ''' All three values are strings applied through the shared collection without a Clear.
-    ''' "SoRazliki" therefore receives the Danok value as well, and "PrikPod1" receives both earlier
-    ''' values.
+    ''' All three values are strings, each applied alone through the cleared shared collection.
     ''' </summary>
     Public Sub PromTar(ByVal Danok As String, ByVal Razliki As String, ByVal PrikPod1 As String)
         If sOutput = "E" Or sOutput = "P" Or sOutput = "G" Or sOutput = "XLS" Then
@@ -356,20 +381,23 @@ Partial Public Class IzvPreglMater
             Dim pvDanok2 As New ParameterDiscreteValue
             Dim pvPrikPod As New ParameterDiscreteValue
             pvDanok1.Value = Danok
+            pvCollection.Clear()
             pvCollection.Add(pvDanok1)
             oRpt.DataDefinition.ParameterFields("SoDanok").ApplyCurrentValues(pvCollection)
             pvDanok2.Value = Razliki
+            pvCollection.Clear()
             pvCollection.Add(pvDanok2)
             oRpt.DataDefinition.ParameterFields("SoRazliki").ApplyCurrentValues(pvCollection)
             pvPrikPod.Value = PrikPod1
+            pvCollection.Clear()
             pvCollection.Add(pvPrikPod)
             oRpt.DataDefinition.ParameterFields("PrikPod1").ApplyCurrentValues(pvCollection)
         End If
     End Sub
 
     ''' <summary>
-    ''' The four string parameters accumulate in the shared collection in this order, so "GroupBy",
-    ''' applied last, receives all four values.
+    ''' The four string parameters are applied in this order, each alone through the cleared shared
+    ''' collection.
     ''' </summary>
     Public Sub CenovnikAvto(ByVal Danok As String, ByVal sKojaCena As String, ByVal DalieSoDanok As String, ByVal sGrpBy As String)
         If sOutput = "E" Or sOutput = "P" Or sOutput = "G" Or sOutput = "XLS" Then
@@ -378,15 +406,19 @@ Partial Public Class IzvPreglMater
             Dim pvKoiCeni As New ParameterDiscreteValue
             Dim pvGrp As New ParameterDiscreteValue
             pvDanok1.Value = Danok
+            pvCollection.Clear()
             pvCollection.Add(pvDanok1)
             oRpt.DataDefinition.ParameterFields("PrikSoDanok").ApplyCurrentValues(pvCollection)
             pvKoiCeni.Value = sKojaCena
+            pvCollection.Clear()
             pvCollection.Add(pvKoiCeni)
             oRpt.DataDefinition.ParameterFields("KojaCena").ApplyCurrentValues(pvCollection)
             pvDanok2.Value = DalieSoDanok
+            pvCollection.Clear()
             pvCollection.Add(pvDanok2)
             oRpt.DataDefinition.ParameterFields("DalieSoDanok").ApplyCurrentValues(pvCollection)
             pvGrp.Value = sGrpBy
+            pvCollection.Clear()
             pvCollection.Add(pvGrp)
             oRpt.DataDefinition.ParameterFields("GroupBy").ApplyCurrentValues(pvCollection)
         End If
@@ -412,45 +444,58 @@ Partial Public Class IzvPreglMater
             If KolicOd = "" Then KolicOd = "-9999999999999999999.99"
             If KolicDo = "" Then KolicDo = "9999999999999999999.99"
             pvDanok1.Value = Danok
+            pvCollection.Clear()
             pvCollection.Add(pvDanok1)
             oRpt.DataDefinition.ParameterFields("SoDanok").ApplyCurrentValues(pvCollection)
             pvPrikStavki.Value = Stavki
+            pvCollection.Clear()
             pvCollection.Add(pvPrikStavki)
             oRpt.DataDefinition.ParameterFields("Stavki").ApplyCurrentValues(pvCollection)
             pvPrikPakuv.Value = sPrikPakuv
+            pvCollection.Clear()
             pvCollection.Add(pvPrikPakuv)
             oRpt.DataDefinition.ParameterFields("PrikPakuv").ApplyCurrentValues(pvCollection)
             pvPrikTezina.Value = sPrikTezina
+            pvCollection.Clear()
             pvCollection.Add(pvPrikTezina)
             oRpt.DataDefinition.ParameterFields("PrikTezina").ApplyCurrentValues(pvCollection)
             pvKojaCena.Value = sKojaCena
+            pvCollection.Clear()
             pvCollection.Add(pvKojaCena)
             oRpt.DataDefinition.ParameterFields("KojaCena").ApplyCurrentValues(pvCollection)
             pvDanok2.Value = DalieSoDanok
+            pvCollection.Clear()
             pvCollection.Add(pvDanok2)
             oRpt.DataDefinition.ParameterFields("DalieSoDanok").ApplyCurrentValues(pvCollection)
             pvPrikVredn.Value = sPrikVredn
+            pvCollection.Clear()
             pvCollection.Add(pvPrikVredn)
             oRpt.DataDefinition.ParameterFields("PrikVredn").ApplyCurrentValues(pvCollection)
             pvPrikPoEdMera.Value = PrikPoEdMera
+            pvCollection.Clear()
             pvCollection.Add(pvPrikPoEdMera)
             oRpt.DataDefinition.ParameterFields("PrikPoEdMera").ApplyCurrentValues(pvCollection)
             pvPrikUL.Value = PrikUL
+            pvCollection.Clear()
             pvCollection.Add(pvPrikUL)
             oRpt.DataDefinition.ParameterFields("PrikUL").ApplyCurrentValues(pvCollection)
             pvPrikLok.Value = PrikLok
+            pvCollection.Clear()
             pvCollection.Add(pvPrikLok)
             oRpt.DataDefinition.ParameterFields("PrikLok").ApplyCurrentValues(pvCollection)
             pvPrikImeArt2.Value = PrikImeArt2
+            pvCollection.Clear()
             pvCollection.Add(pvPrikImeArt2)
             oRpt.DataDefinition.ParameterFields("PrikImeArt2").ApplyCurrentValues(pvCollection)
             pvGrp.Value = sGrpBy
+            pvCollection.Clear()
             pvCollection.Add(pvGrp)
             ' This report's grouping parameter is named "GrpBy", whereas the price list report
             ' uses "GroupBy". Each name must match its own report.
             oRpt.DataDefinition.ParameterFields("GrpBy").ApplyCurrentValues(pvCollection)
 
             pvPrikAltSifra.Value = PrikAltSifra
+            pvCollection.Clear()
             pvCollection.Add(pvPrikAltSifra)
             oRpt.DataDefinition.ParameterFields("PrikAltSifra").ApplyCurrentValues(pvCollection)
 

@@ -37,51 +37,63 @@ Partial Public Class IzvPreglMater
             End If
 
             SoDanokParam.Value = SoDanok
+            pvCollection.Clear()
             pvCollection.Add(SoDanokParam)
             oRpt.DataDefinition.ParameterFields("SoDanok").ApplyCurrentValues(pvCollection)
 
             SoStavParam.Value = SoStavki
+            pvCollection.Clear()
             pvCollection.Add(SoStavParam)
             oRpt.DataDefinition.ParameterFields("SoStavki").ApplyCurrentValues(pvCollection)
 
             PrikPakuvParam.Value = sPrikPakuv
+            pvCollection.Clear()
             pvCollection.Add(PrikPakuvParam)
             oRpt.DataDefinition.ParameterFields("PrikPakuv").ApplyCurrentValues(pvCollection)
 
             PrikTezinaParam.Value = sPrikTezina
+            pvCollection.Clear()
             pvCollection.Add(PrikTezinaParam)
             oRpt.DataDefinition.ParameterFields("PrikTezina").ApplyCurrentValues(pvCollection)
 
             KojaCenaParam.Value = sKojaCena
+            pvCollection.Clear()
             pvCollection.Add(KojaCenaParam)
             oRpt.DataDefinition.ParameterFields("KojaCena").ApplyCurrentValues(pvCollection)
 
             DalieSoDanokParam.Value = DalieSoDanok
+            pvCollection.Clear()
             pvCollection.Add(DalieSoDanokParam)
             oRpt.DataDefinition.ParameterFields("DalieSoDanok").ApplyCurrentValues(pvCollection)
 
             PodredParam.Value = Podred
+            pvCollection.Clear()
             pvCollection.Add(PodredParam)
             oRpt.DataDefinition.ParameterFields("Podred").ApplyCurrentValues(pvCollection)
 
             PrikPoEdMeraParam.Value = PrikPoEdMera
+            pvCollection.Clear()
             pvCollection.Add(PrikPoEdMeraParam)
             oRpt.DataDefinition.ParameterFields("PrikPoEdMera").ApplyCurrentValues(pvCollection)
 
             PrikULParam.Value = PrikUL
+            pvCollection.Clear()
             pvCollection.Add(PrikULParam)
             oRpt.DataDefinition.ParameterFields("PrikUL").ApplyCurrentValues(pvCollection)
 
             PrikVreddnParam.Value = PrikVredn
+            pvCollection.Clear()
             pvCollection.Add(PrikVreddnParam)
             oRpt.DataDefinition.ParameterFields("PrikVredn").ApplyCurrentValues(pvCollection)
 
             PrikLokParam.Value = sPrikLok
+            pvCollection.Clear()
             pvCollection.Add(PrikLokParam)
             oRpt.DataDefinition.ParameterFields("PrikLok").ApplyCurrentValues(pvCollection)
 
 
             PrikImeArt2Param.Value = PrikImeArt2
+            pvCollection.Clear()
             pvCollection.Add(PrikImeArt2Param)
             oRpt.DataDefinition.ParameterFields("PrikImeArt2").ApplyCurrentValues(pvCollection)
 
@@ -144,60 +156,74 @@ Partial Public Class IzvPreglMater
             End If
 
             SoDanokParam.Value = SoDanok
+            pvCollection.Clear()
             pvCollection.Add(SoDanokParam)
             oRpt.DataDefinition.ParameterFields("SoDanok").ApplyCurrentValues(pvCollection)
 
             SoStavParam.Value = SoStavki
+            pvCollection.Clear()
             pvCollection.Add(SoStavParam)
             oRpt.DataDefinition.ParameterFields("SoStavki").ApplyCurrentValues(pvCollection)
 
             PrikPakuvParam.Value = sPrikPakuv
+            pvCollection.Clear()
             pvCollection.Add(PrikPakuvParam)
             oRpt.DataDefinition.ParameterFields("PrikPakuv").ApplyCurrentValues(pvCollection)
 
             PrikTezinaParam.Value = sPrikTezina
+            pvCollection.Clear()
             pvCollection.Add(PrikTezinaParam)
             oRpt.DataDefinition.ParameterFields("PrikTezina").ApplyCurrentValues(pvCollection)
 
             KojaCenaParam.Value = sKojaCena
+            pvCollection.Clear()
             pvCollection.Add(KojaCenaParam)
             oRpt.DataDefinition.ParameterFields("KojaCena").ApplyCurrentValues(pvCollection)
 
             DalieSoDanokParam.Value = DalieSoDanok
+            pvCollection.Clear()
             pvCollection.Add(DalieSoDanokParam)
             oRpt.DataDefinition.ParameterFields("DalieSoDanok").ApplyCurrentValues(pvCollection)
 
             PodredParam.Value = Podred
+            pvCollection.Clear()
             pvCollection.Add(PodredParam)
             oRpt.DataDefinition.ParameterFields("Podred").ApplyCurrentValues(pvCollection)
 
             PrikPoEdMeraParam.Value = PrikPoEdMera
+            pvCollection.Clear()
             pvCollection.Add(PrikPoEdMeraParam)
             oRpt.DataDefinition.ParameterFields("PrikPoEdMera").ApplyCurrentValues(pvCollection)
 
             PrikULParam.Value = PrikUL
+            pvCollection.Clear()
             pvCollection.Add(PrikULParam)
             oRpt.DataDefinition.ParameterFields("PrikUL").ApplyCurrentValues(pvCollection)
 
             PrikVreddnParam.Value = PrikVredn
+            pvCollection.Clear()
             pvCollection.Add(PrikVreddnParam)
             oRpt.DataDefinition.ParameterFields("PrikVredn").ApplyCurrentValues(pvCollection)
 
             PrikLokParam.Value = sPrikLok
+            pvCollection.Clear()
             pvCollection.Add(PrikLokParam)
             oRpt.DataDefinition.ParameterFields("PrikLok").ApplyCurrentValues(pvCollection)
 
 
             PrikImeArt2Param.Value = PrikImeArt2
+            pvCollection.Clear()
             pvCollection.Add(PrikImeArt2Param)
             oRpt.DataDefinition.ParameterFields("PrikImeArt2").ApplyCurrentValues(pvCollection)
 
             ' sPocSo feeds the report parameter named SoGrPodg.
             PodGrupParam.Value = sPocSo
+            pvCollection.Clear()
             pvCollection.Add(PodGrupParam)
             oRpt.DataDefinition.ParameterFields("SoGrPodg").ApplyCurrentValues(pvCollection)
 
             PrikZaedno.Value = sPrikZaedno
+            pvCollection.Clear()
             pvCollection.Add(PrikZaedno)
             oRpt.DataDefinition.ParameterFields("PrikZaedno").ApplyCurrentValues(pvCollection)
 
@@ -223,10 +249,12 @@ Partial Public Class IzvPreglMater
             Dim DaliSubParam As New CrystalDecisions.Shared.ParameterDiscreteValue
 
             DaliSubParam.Value = Danok
+            pvCollection.Clear()
             pvCollection.Add(DaliSubParam)
             oRpt.DataDefinition.ParameterFields("SoDanok").ApplyCurrentValues(pvCollection)
 
             KojaCenaParam.Value = Cena
+            pvCollection.Clear()
             pvCollection.Add(KojaCenaParam)
             oRpt.DataDefinition.ParameterFields("Stavki").ApplyCurrentValues(pvCollection)
 
@@ -242,6 +270,7 @@ Partial Public Class IzvPreglMater
             Dim ImaOrgEdParam As New CrystalDecisions.Shared.ParameterDiscreteValue
 
             ImaOrgEdParam.Value = ImaOrgEd
+            pvCollection.Clear()
             pvCollection.Add(ImaOrgEdParam)
             oRpt.DataDefinition.ParameterFields("ImaOrgEd").ApplyCurrentValues(pvCollection)
 
@@ -258,10 +287,12 @@ Partial Public Class IzvPreglMater
             Dim KojaCenaParam As New CrystalDecisions.Shared.ParameterDiscreteValue
 
             KojaCenaParam.Value = Cena
+            pvCollection.Clear()
             pvCollection.Add(KojaCenaParam)
             oRpt.DataDefinition.ParameterFields("KojaCena").ApplyCurrentValues(pvCollection)
 
             ZalStavParam.Value = Stavki
+            pvCollection.Clear()
             pvCollection.Add(ZalStavParam)
             oRpt.DataDefinition.ParameterFields("Stavki").ApplyCurrentValues(pvCollection)
 
@@ -275,6 +306,7 @@ Partial Public Class IzvPreglMater
 
             Dim ZalStavParam As New CrystalDecisions.Shared.ParameterDiscreteValue
             ZalStavParam.Value = Stavki
+            pvCollection.Clear()
             pvCollection.Add(ZalStavParam)
             oRpt.DataDefinition.ParameterFields("Stavki").ApplyCurrentValues(pvCollection)
 
@@ -301,46 +333,56 @@ Partial Public Class IzvPreglMater
 
 
             DaliSubParam.Value = Danok
+            pvCollection.Clear()
             pvCollection.Add(DaliSubParam)
             oRpt.DataDefinition.ParameterFields("danok").ApplyCurrentValues(pvCollection)
 
             ZalStavParam.Value = Stavki
+            pvCollection.Clear()
             pvCollection.Add(ZalStavParam)
             oRpt.DataDefinition.ParameterFields("DaliSub").ApplyCurrentValues(pvCollection)
 
             OrgEdParam.Value = OrgEd
+            pvCollection.Clear()
             pvCollection.Add(OrgEdParam)
             oRpt.DataDefinition.ParameterFields("OrgEd").ApplyCurrentValues(pvCollection)
 
             BrNalParam.Value = BrNal
+            pvCollection.Clear()
             pvCollection.Add(BrNalParam)
             oRpt.DataDefinition.ParameterFields("BrNal").ApplyCurrentValues(pvCollection)
 
             PrikPoPodgParam.Value = PrikPoPodg
+            pvCollection.Clear()
             pvCollection.Add(PrikPoPodgParam)
             oRpt.DataDefinition.ParameterFields("PrikPoPodg").ApplyCurrentValues(pvCollection)
 
 
             PrikDatDospParam.Value = PrikDatDosp
+            pvCollection.Clear()
             pvCollection.Add(PrikDatDospParam)
             oRpt.DataDefinition.ParameterFields("PrikDatDosp").ApplyCurrentValues(pvCollection)
 
             GroupByParam.Value = GroupBy
+            pvCollection.Clear()
             pvCollection.Add(GroupByParam)
             oRpt.DataDefinition.ParameterFields("GroupBy").ApplyCurrentValues(pvCollection)
 
             SamoFiscParam.Value = SamoFisc
+            pvCollection.Clear()
             pvCollection.Add(SamoFiscParam)
             oRpt.DataDefinition.ParameterFields("SamoFisc").ApplyCurrentValues(pvCollection)
 
 
             PodrParam.Value = Podr
+            pvCollection.Clear()
             pvCollection.Add(PodrParam)
             oRpt.DataDefinition.ParameterFields("Podr").ApplyCurrentValues(pvCollection)
 
 
             ' sFinRazl feeds the report parameter named PrikFinRazl.
             FinRazlParam.Value = sFinRazl
+            pvCollection.Clear()
             pvCollection.Add(FinRazlParam)
             oRpt.DataDefinition.ParameterFields("PrikFinRazl").ApplyCurrentValues(pvCollection)
 
@@ -417,36 +459,44 @@ Partial Public Class IzvPreglMater
             Dim PoEdMeraParam As New CrystalDecisions.Shared.ParameterDiscreteValue
 
             DaliSubParam.Value = Danok
+            pvCollection.Clear()
             pvCollection.Add(DaliSubParam)
             oRpt.DataDefinition.ParameterFields("danok").ApplyCurrentValues(pvCollection)
 
             ZalStavParam.Value = Stavki
+            pvCollection.Clear()
             pvCollection.Add(ZalStavParam)
             oRpt.DataDefinition.ParameterFields("DaliSub").ApplyCurrentValues(pvCollection)
 
             OrgEdParam.Value = OrgEd
+            pvCollection.Clear()
             pvCollection.Add(OrgEdParam)
             oRpt.DataDefinition.ParameterFields("OrgEd").ApplyCurrentValues(pvCollection)
 
             BrNalParam.Value = BrNal
+            pvCollection.Clear()
             pvCollection.Add(BrNalParam)
             oRpt.DataDefinition.ParameterFields("BrNal").ApplyCurrentValues(pvCollection)
 
 
             PrikPoPodgParam.Value = PrikPoPodg
+            pvCollection.Clear()
             pvCollection.Add(PrikPoPodgParam)
             oRpt.DataDefinition.ParameterFields("PrikPoPodg").ApplyCurrentValues(pvCollection)
 
             PrikKolicParam.Value = PrikKolic
+            pvCollection.Clear()
             pvCollection.Add(PrikKolicParam)
             oRpt.DataDefinition.ParameterFields("PrikKolic").ApplyCurrentValues(pvCollection)
 
             PrikZbPoArtParam.Value = PrikZbPoArt
+            pvCollection.Clear()
             pvCollection.Add(PrikZbPoArtParam)
             oRpt.DataDefinition.ParameterFields("PrikZbPoArt").ApplyCurrentValues(pvCollection)
 
             ' PoEdMera feeds the report parameter named PrikPoEdMera.
             PoEdMeraParam.Value = PoEdMera
+            pvCollection.Clear()
             pvCollection.Add(PoEdMeraParam)
             oRpt.DataDefinition.ParameterFields("PrikPoEdMera").ApplyCurrentValues(pvCollection)
 
@@ -455,10 +505,12 @@ Partial Public Class IzvPreglMater
             If KojRep = KakovReport.PoArtikl Then
                 If PodrPoReg = DaNe.Da Then
                     PodrPoRegParam.Value = "R"
+                    pvCollection.Clear()
                     pvCollection.Add(PodrPoRegParam)
                     oRpt.DataDefinition.ParameterFields("PodrPoReg").ApplyCurrentValues(pvCollection)
                 Else
                     PodrPoRegParam.Value = "O"
+                    pvCollection.Clear()
                     pvCollection.Add(PodrPoRegParam)
                     oRpt.DataDefinition.ParameterFields("PodrPoReg").ApplyCurrentValues(pvCollection)
                 End If
@@ -480,27 +532,33 @@ Partial Public Class IzvPreglMater
             Dim PrikSubRepParam As New CrystalDecisions.Shared.ParameterDiscreteValue
 
             DaliSubParam.Value = Danok
+            pvCollection.Clear()
             pvCollection.Add(DaliSubParam)
             oRpt.DataDefinition.ParameterFields("danok").ApplyCurrentValues(pvCollection)
 
 
             ZalStavParam.Value = Stavki
+            pvCollection.Clear()
             pvCollection.Add(ZalStavParam)
             oRpt.DataDefinition.ParameterFields("DaliSub").ApplyCurrentValues(pvCollection)
 
             OrgEdParam.Value = OrgEd
+            pvCollection.Clear()
             pvCollection.Add(OrgEdParam)
             oRpt.DataDefinition.ParameterFields("OrgEd").ApplyCurrentValues(pvCollection)
 
             BrNalParam.Value = BrNal
+            pvCollection.Clear()
             pvCollection.Add(BrNalParam)
             oRpt.DataDefinition.ParameterFields("BrNal").ApplyCurrentValues(pvCollection)
 
             PrikPoPodgParam.Value = PrikPoPodg
+            pvCollection.Clear()
             pvCollection.Add(PrikPoPodgParam)
             oRpt.DataDefinition.ParameterFields("PrikPoPodg").ApplyCurrentValues(pvCollection)
 
             PrikSubRepParam.Value = PrikSubRep
+            pvCollection.Clear()
             pvCollection.Add(PrikSubRepParam)
             oRpt.DataDefinition.ParameterFields("PrikSubRep").ApplyCurrentValues(pvCollection)
         End If

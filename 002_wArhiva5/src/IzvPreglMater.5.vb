@@ -17,41 +17,49 @@ Partial Public Class IzvPreglMater
         If sOutput = "E" Or sOutput = "P" Or sOutput = "G" Or sOutput = "XLS" Then
             Dim crParameterDiscreteValueOrgEd As New ParameterDiscreteValue
             crParameterDiscreteValueOrgEd.Value = OrgEd
+            pvCollection.Clear()
             pvCollection.Add(crParameterDiscreteValueOrgEd)
             oRpt.DataDefinition.ParameterFields("OrgEd").ApplyCurrentValues(pvCollection)
 
             Dim crParameterDiscreteValueBrNal As New ParameterDiscreteValue
             crParameterDiscreteValueBrNal.Value = BrNal
+            pvCollection.Clear()
             pvCollection.Add(crParameterDiscreteValueBrNal)
             oRpt.DataDefinition.ParameterFields("BrNal").ApplyCurrentValues(pvCollection)
 
             Dim crParameterDiscreteValueSoRabat As New ParameterDiscreteValue
             crParameterDiscreteValueSoRabat.Value = SoRabat
+            pvCollection.Clear()
             pvCollection.Add(crParameterDiscreteValueSoRabat)
             oRpt.DataDefinition.ParameterFields("SoRabat").ApplyCurrentValues(pvCollection)
 
             Dim crParameterDiscreteValueSoStavki As New ParameterDiscreteValue
             crParameterDiscreteValueSoStavki.Value = SoStavki
+            pvCollection.Clear()
             pvCollection.Add(crParameterDiscreteValueSoStavki)
             oRpt.DataDefinition.ParameterFields("SoStavki").ApplyCurrentValues(pvCollection)
 
             Dim crParameterDiscreteValueSoNabVred As New ParameterDiscreteValue
             crParameterDiscreteValueSoNabVred.Value = SoNabVred
+            pvCollection.Clear()
             pvCollection.Add(crParameterDiscreteValueSoNabVred)
             oRpt.DataDefinition.ParameterFields("SoNabVred").ApplyCurrentValues(pvCollection)
 
             Dim crParameterDiscreteValueSoMagVred As New ParameterDiscreteValue
             crParameterDiscreteValueSoMagVred.Value = SoMagVred
+            pvCollection.Clear()
             pvCollection.Add(crParameterDiscreteValueSoMagVred)
             oRpt.DataDefinition.ParameterFields("SoMagVred").ApplyCurrentValues(pvCollection)
 
             Dim crParameterDiscreteValueCeniSoDanok As New ParameterDiscreteValue
             crParameterDiscreteValueCeniSoDanok.Value = CeniSoDanok
+            pvCollection.Clear()
             pvCollection.Add(crParameterDiscreteValueCeniSoDanok)
             oRpt.DataDefinition.ParameterFields("CeniSoDanok").ApplyCurrentValues(pvCollection)
 
             Dim crParameterDiscreteValuePodr As New ParameterDiscreteValue
             crParameterDiscreteValuePodr.Value = Podr
+            pvCollection.Clear()
             pvCollection.Add(crParameterDiscreteValuePodr)
             oRpt.DataDefinition.ParameterFields("Podr").ApplyCurrentValues(pvCollection)
         End If
@@ -65,6 +73,7 @@ Partial Public Class IzvPreglMater
         If sOutput = "E" Or sOutput = "P" Or sOutput = "G" Or sOutput = "XLS" Then
             Dim crParameterDiscreteValueSoStavki As New ParameterDiscreteValue
             crParameterDiscreteValueSoStavki.Value = SoStavki
+            pvCollection.Clear()
             pvCollection.Add(crParameterDiscreteValueSoStavki)
             oRpt.DataDefinition.ParameterFields("SoStavki").ApplyCurrentValues(pvCollection)
         End If
@@ -104,56 +113,69 @@ Partial Public Class IzvPreglMater
             If KolicDo = "" Then KolicDo = "9999999999999999999.99"
 
             crParameterDiscreteValueSoDanok.Value = sSoDanok
+            pvCollection.Clear()
             pvCollection.Add(crParameterDiscreteValueSoDanok)
             oRpt.DataDefinition.ParameterFields("SoDanok").ApplyCurrentValues(pvCollection)
 
             crParameterDiscreteValueStavki.Value = Stavki
+            pvCollection.Clear()
             pvCollection.Add(crParameterDiscreteValueStavki)
             oRpt.DataDefinition.ParameterFields("Stavki").ApplyCurrentValues(pvCollection)
 
             crParameterDiscreteValueKojaCena.Value = KojaCena
+            pvCollection.Clear()
             pvCollection.Add(crParameterDiscreteValueKojaCena)
             oRpt.DataDefinition.ParameterFields("KojaCena").ApplyCurrentValues(pvCollection)
 
             crParameterDiscreteValuePrikUL.Value = PrikUL
+            pvCollection.Clear()
             pvCollection.Add(crParameterDiscreteValuePrikUL)
             ' The report parameter is spelled "PrikUl".
             oRpt.DataDefinition.ParameterFields("PrikUl").ApplyCurrentValues(pvCollection)
 
             crParameterDiscreteValuePodreduvanje.Value = Podreduvanje
+            pvCollection.Clear()
             pvCollection.Add(crParameterDiscreteValuePodreduvanje)
             ' The report parameter for Podreduvanje is named "Podred".
             oRpt.DataDefinition.ParameterFields("Podred").ApplyCurrentValues(pvCollection)
 
             crParameterDiscreteValuePrikPakuv.Value = sPrikPakuv
+            pvCollection.Clear()
             pvCollection.Add(crParameterDiscreteValuePrikPakuv)
             oRpt.DataDefinition.ParameterFields("PrikPakuv").ApplyCurrentValues(pvCollection)
 
             crParameterDiscreteValuePrikTezina.Value = sPrikTezina
+            pvCollection.Clear()
             pvCollection.Add(crParameterDiscreteValuePrikTezina)
             oRpt.DataDefinition.ParameterFields("PrikTezina").ApplyCurrentValues(pvCollection)
 
             crParameterDiscreteValuePrikVredn.Value = sPrikVredn
+            pvCollection.Clear()
             pvCollection.Add(crParameterDiscreteValuePrikVredn)
             oRpt.DataDefinition.ParameterFields("PrikVredn").ApplyCurrentValues(pvCollection)
 
             crParameterDiscreteValuePrikLok.Value = sPrikLok
+            pvCollection.Clear()
             pvCollection.Add(crParameterDiscreteValuePrikLok)
             oRpt.DataDefinition.ParameterFields("PrikLok").ApplyCurrentValues(pvCollection)
 
             crParameterDiscreteValuePrikPoEdMera.Value = PrikPoEdMera
+            pvCollection.Clear()
             pvCollection.Add(crParameterDiscreteValuePrikPoEdMera)
             oRpt.DataDefinition.ParameterFields("PrikPoEdMera").ApplyCurrentValues(pvCollection)
 
             crParameterDiscreteValuePrikImeArt2.Value = PrikImeArt2
+            pvCollection.Clear()
             pvCollection.Add(crParameterDiscreteValuePrikImeArt2)
             oRpt.DataDefinition.ParameterFields("PrikImeArt2").ApplyCurrentValues(pvCollection)
 
             crParameterDiscreteValueDalieSoDanok.Value = DalieSoDanok
+            pvCollection.Clear()
             pvCollection.Add(crParameterDiscreteValueDalieSoDanok)
             oRpt.DataDefinition.ParameterFields("DalieSoDanok").ApplyCurrentValues(pvCollection)
 
             crParameterDiscreteValuePrikAltSifra.Value = PrikAltSifra
+            pvCollection.Clear()
             pvCollection.Add(crParameterDiscreteValuePrikAltSifra)
 
             oRpt.DataDefinition.ParameterFields("PrikAltSifra").ApplyCurrentValues(pvCollection)
@@ -204,50 +226,62 @@ Partial Public Class IzvPreglMater
             Dim crParameterDiscreteValueKojaNarac As New ParameterDiscreteValue
 
             crParameterDiscreteValueStavki.Value = Stavki
+            pvCollection.Clear()
             pvCollection.Add(crParameterDiscreteValueStavki)
             oRpt.DataDefinition.ParameterFields("Stavki").ApplyCurrentValues(pvCollection)
 
             crParameterDiscreteValueKojaCena.Value = KojaCena
+            pvCollection.Clear()
             pvCollection.Add(crParameterDiscreteValueKojaCena)
             oRpt.DataDefinition.ParameterFields("KojaCena").ApplyCurrentValues(pvCollection)
 
             crParameterDiscreteValuePrikUL.Value = PrikUL
+            pvCollection.Clear()
             pvCollection.Add(crParameterDiscreteValuePrikUL)
             oRpt.DataDefinition.ParameterFields("PrikUl").ApplyCurrentValues(pvCollection)
 
             crParameterDiscreteValuePodreduvanje.Value = Podreduvanje
+            pvCollection.Clear()
             pvCollection.Add(crParameterDiscreteValuePodreduvanje)
             oRpt.DataDefinition.ParameterFields("Podred").ApplyCurrentValues(pvCollection)
 
             crParameterDiscreteValuePrikPakuv.Value = sPrikPakuv
+            pvCollection.Clear()
             pvCollection.Add(crParameterDiscreteValuePrikPakuv)
             oRpt.DataDefinition.ParameterFields("PrikPakuv").ApplyCurrentValues(pvCollection)
 
             crParameterDiscreteValuePrikTezina.Value = sPrikTezina
+            pvCollection.Clear()
             pvCollection.Add(crParameterDiscreteValuePrikTezina)
             oRpt.DataDefinition.ParameterFields("PrikTezina").ApplyCurrentValues(pvCollection)
 
             crParameterDiscreteValuePrikVredn.Value = sPrikVredn
+            pvCollection.Clear()
             pvCollection.Add(crParameterDiscreteValuePrikVredn)
             oRpt.DataDefinition.ParameterFields("PrikVredn").ApplyCurrentValues(pvCollection)
 
             crParameterDiscreteValuePrikLok.Value = sPrikLok
+            pvCollection.Clear()
             pvCollection.Add(crParameterDiscreteValuePrikLok)
             oRpt.DataDefinition.ParameterFields("PrikLok").ApplyCurrentValues(pvCollection)
 
             crParameterDiscreteValuePrikPoEdMera.Value = PrikPoEdMera
+            pvCollection.Clear()
             pvCollection.Add(crParameterDiscreteValuePrikPoEdMera)
             oRpt.DataDefinition.ParameterFields("PrikPoEdMera").ApplyCurrentValues(pvCollection)
 
             crParameterDiscreteValuePrikImeArt2.Value = PrikImeArt2
+            pvCollection.Clear()
             pvCollection.Add(crParameterDiscreteValuePrikImeArt2)
             oRpt.DataDefinition.ParameterFields("PrikImeArt2").ApplyCurrentValues(pvCollection)
 
             crParameterDiscreteValuePrikGrPodg.Value = PrikGrPodg
+            pvCollection.Clear()
             pvCollection.Add(crParameterDiscreteValuePrikGrPodg)
             oRpt.DataDefinition.ParameterFields("PrikGrPodg").ApplyCurrentValues(pvCollection)
 
             crParameterDiscreteValueKojaNarac.Value = KojaNarac
+            pvCollection.Clear()
             pvCollection.Add(crParameterDiscreteValueKojaNarac)
             oRpt.DataDefinition.ParameterFields("KojaNarac").ApplyCurrentValues(pvCollection)
 
@@ -270,16 +304,19 @@ Partial Public Class IzvPreglMater
             Dim crParameterDiscreteValueIstiDatum As New ParameterDiscreteValue
 
             crParameterDiscreteValueDanok.Value = Danok
+            pvCollection.Clear()
             pvCollection.Add(crParameterDiscreteValueDanok)
             oRpt.DataDefinition.ParameterFields("SoDanok").ApplyCurrentValues(pvCollection)
 
             crParameterDiscreteValueSoKolicina.Value = SoKolicina
+            pvCollection.Clear()
             pvCollection.Add(crParameterDiscreteValueSoKolicina)
             oRpt.DataDefinition.ParameterFields("SoKolicina").ApplyCurrentValues(pvCollection)
 
             crParameterDiscreteValueIstiDatum.Value = IstiDatum
+            pvCollection.Clear()
             pvCollection.Add(crParameterDiscreteValueIstiDatum)
-            oRpt.DataDefinition.ParameterFields("BrDok").ApplyCurrentValues(pvCollection)
+            oRpt.DataDefinition.ParameterFields("IstiDatum").ApplyCurrentValues(pvCollection)
         End If
     End Sub
 
@@ -296,18 +333,22 @@ Partial Public Class IzvPreglMater
             Dim crParameterDiscreteValuePrikCena As New ParameterDiscreteValue
 
             crParameterDiscreteValueSoStavki.Value = SoStavki
+            pvCollection.Clear()
             pvCollection.Add(crParameterDiscreteValueSoStavki)
             oRpt.DataDefinition.ParameterFields("SoStavki").ApplyCurrentValues(pvCollection)
 
             crParameterDiscreteValueSoPodzbirovi.Value = SoPodzbirovi
+            pvCollection.Clear()
             pvCollection.Add(crParameterDiscreteValueSoPodzbirovi)
             oRpt.DataDefinition.ParameterFields("SoPodzbirovi").ApplyCurrentValues(pvCollection)
 
             crParameterDiscreteValueSamoDecProm.Value = sSamoDecProm
+            pvCollection.Clear()
             pvCollection.Add(crParameterDiscreteValueSamoDecProm)
             oRpt.DataDefinition.ParameterFields("SamoDecProm").ApplyCurrentValues(pvCollection)
 
             crParameterDiscreteValuePrikCena.Value = sPrikCena
+            pvCollection.Clear()
             pvCollection.Add(crParameterDiscreteValuePrikCena)
             oRpt.DataDefinition.ParameterFields("PrikCena").ApplyCurrentValues(pvCollection)
 
@@ -334,14 +375,17 @@ Partial Public Class IzvPreglMater
             Dim crParameterDiscreteValuePodred As New ParameterDiscreteValue
 
             crParameterDiscreteValuePrikVoIzv.Value = PrikVoIzv
+            pvCollection.Clear()
             pvCollection.Add(crParameterDiscreteValuePrikVoIzv)
             oRpt.DataDefinition.ParameterFields("PrikVoIzv").ApplyCurrentValues(pvCollection)
 
             crParameterDiscreteValuePrikGrPodg.Value = sPrikGrPodg
+            pvCollection.Clear()
             pvCollection.Add(crParameterDiscreteValuePrikGrPodg)
             oRpt.DataDefinition.ParameterFields("PrikGrPodg").ApplyCurrentValues(pvCollection)
 
             crParameterDiscreteValuePodred.Value = Podred
+            pvCollection.Clear()
             pvCollection.Add(crParameterDiscreteValuePodred)
             oRpt.DataDefinition.ParameterFields("Podr").ApplyCurrentValues(pvCollection)
         End If
@@ -361,27 +405,33 @@ Partial Public Class IzvPreglMater
             Dim crParameterDiscreteValuesPrikVredVlez As New ParameterDiscreteValue
 
             crParameterDiscreteValueSoVredSaldo.Value = SoVredSaldo
+            pvCollection.Clear()
             pvCollection.Add(crParameterDiscreteValueSoVredSaldo)
             oRpt.DataDefinition.ParameterFields("SoVredSaldo").ApplyCurrentValues(pvCollection)
 
             crParameterDiscreteValuesPoOrgEd.Value = sPoOrgEd
+            pvCollection.Clear()
             pvCollection.Add(crParameterDiscreteValuesPoOrgEd)
             oRpt.DataDefinition.ParameterFields("PoOrgEd").ApplyCurrentValues(pvCollection)
 
             crParameterDiscreteValueSoStavki.Value = SoStavki
+            pvCollection.Clear()
             pvCollection.Add(crParameterDiscreteValueSoStavki)
             oRpt.DataDefinition.ParameterFields("SoStavki").ApplyCurrentValues(pvCollection)
 
             crParameterDiscreteValuesOpis1.Value = sOpis1
+            pvCollection.Clear()
             pvCollection.Add(crParameterDiscreteValuesOpis1)
             oRpt.DataDefinition.ParameterFields("Opis1").ApplyCurrentValues(pvCollection)
 
             crParameterDiscreteValuesOpis2.Value = sOpis2
+            pvCollection.Clear()
             pvCollection.Add(crParameterDiscreteValuesOpis2)
             oRpt.DataDefinition.ParameterFields("Opis2").ApplyCurrentValues(pvCollection)
 
             ' sPrikVredVlez is written to the report parameter named "PrikVlez".
             crParameterDiscreteValuesPrikVredVlez.Value = sPrikVredVlez
+            pvCollection.Clear()
             pvCollection.Add(crParameterDiscreteValuesPrikVredVlez)
             oRpt.DataDefinition.ParameterFields("PrikVlez").ApplyCurrentValues(pvCollection)
 
@@ -405,10 +455,12 @@ Partial Public Class IzvPreglMater
             Dim crParameterDiscreteValueProcRazl As New ParameterDiscreteValue
 
             crParameterDiscreteValueNaGolemo.Value = NaGolemo
+            pvCollection.Clear()
             pvCollection.Add(crParameterDiscreteValueNaGolemo)
             oRpt.DataDefinition.ParameterFields("NaGolemo").ApplyCurrentValues(pvCollection)
 
             crParameterDiscreteValueProcRazl.Value = sProcRazl
+            pvCollection.Clear()
             pvCollection.Add(crParameterDiscreteValueProcRazl)
             oRpt.DataDefinition.ParameterFields("ProcRazl").ApplyCurrentValues(pvCollection)
         End If

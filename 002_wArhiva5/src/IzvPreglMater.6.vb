@@ -309,18 +309,22 @@ Partial Public Class IzvPreglMater
             Else
                 pvPocnuva.Value = "N"
             End If
+            pvCollection.Clear()
             pvCollection.Add(pvPocnuva)
             oRpt.DataDefinition.ParameterFields("PrikPodg").ApplyCurrentValues(pvCollection)
 
             pvKol1.Value = sGrpBy
+            pvCollection.Clear()
             pvCollection.Add(pvKol1)
             oRpt.DataDefinition.ParameterFields("GrpBy").ApplyCurrentValues(pvCollection)
 
             pvPrikZaliha.Value = sPrikZaliha
+            pvCollection.Clear()
             pvCollection.Add(pvPrikZaliha)
             oRpt.DataDefinition.ParameterFields("PrikZaliha").ApplyCurrentValues(pvCollection)
 
             pvPodr.Value = Podr
+            pvCollection.Clear()
             pvCollection.Add(pvPodr)
             oRpt.DataDefinition.ParameterFields("Podr").ApplyCurrentValues(pvCollection)
 
@@ -347,18 +351,22 @@ Partial Public Class IzvPreglMater
             pvSRC = New ParameterDiscreteValue
 
             pvSPC.Value = SoProdCeni
+            pvCollection.Clear()
             pvCollection.Add(pvSPC)
             oRpt.DataDefinition.ParameterFields("SoProdCeni").ApplyCurrentValues(pvCollection)
 
             pvSFC.Value = SoFiksniCeni
+            pvCollection.Clear()
             pvCollection.Add(pvSFC)
             oRpt.DataDefinition.ParameterFields("SoFiksniCeni").ApplyCurrentValues(pvCollection)
 
             pvSPNC.Value = SoPoslNabCeni
+            pvCollection.Clear()
             pvCollection.Add(pvSPNC)
             oRpt.DataDefinition.ParameterFields("SoPoslNabCeni").ApplyCurrentValues(pvCollection)
 
             pvSRC.Value = SoRazlCeni
+            pvCollection.Clear()
             pvCollection.Add(pvSRC)
             oRpt.DataDefinition.ParameterFields("SoRazlCeni").ApplyCurrentValues(pvCollection)
         End If

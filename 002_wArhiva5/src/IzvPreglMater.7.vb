@@ -22,9 +22,8 @@ Partial Public Class IzvPreglMater
             Dim StrIme4 As New ParameterDiscreteValue
             Dim StrIme5 As New ParameterDiscreteValue
 
-            ' Cleared once here and never between parameters, so each ApplyCurrentValues below
-            ' receives every value added since this point: ImeCena2 gets two values, PrikVkDDV
-            ' gets all five.
+            ' Cleared before each parameter, so each ApplyCurrentValues below receives only its
+            ' own value.
             pvCollection.Clear()
 
             StrIme1.Value = sImeCena1
@@ -32,18 +31,22 @@ Partial Public Class IzvPreglMater
             oRpt.DataDefinition.ParameterFields("ImeCena1").ApplyCurrentValues(pvCollection)
 
             StrIme2.Value = sImeCena2
+            pvCollection.Clear()
             pvCollection.Add(StrIme2)
             oRpt.DataDefinition.ParameterFields("ImeCena2").ApplyCurrentValues(pvCollection)
 
             StrIme3.Value = DalieSoDanok1
+            pvCollection.Clear()
             pvCollection.Add(StrIme3)
             oRpt.DataDefinition.ParameterFields("DanokCena1").ApplyCurrentValues(pvCollection)
 
             StrIme4.Value = DalieSoDanok2
+            pvCollection.Clear()
             pvCollection.Add(StrIme4)
             oRpt.DataDefinition.ParameterFields("DanokCena2").ApplyCurrentValues(pvCollection)
 
             StrIme5.Value = PrikVkDDV
+            pvCollection.Clear()
             pvCollection.Add(StrIme5)
             oRpt.DataDefinition.ParameterFields("PrikVkDDV").ApplyCurrentValues(pvCollection)
 
@@ -67,8 +70,6 @@ Partial Public Class IzvPreglMater
             StrIme3 = New ParameterDiscreteValue
             StrIme6 = New ParameterDiscreteValue
             StrIme4 = New ParameterDiscreteValue
-            ' pvCollection is not cleared anywhere in this method, so values left by an earlier
-            ' call on this object are sent along with the new ones.
             oFFDefs = oRpt.DataDefinition.FormulaFields
 
             ' The GroupBy formula text is rewritten only for PoArtkl and PoNisto; any other GrupPo
@@ -85,6 +86,7 @@ Partial Public Class IzvPreglMater
             Else
                 StrIme1.Value = "E"
             End If
+            pvCollection.Clear()
             pvCollection.Add(StrIme1)
             oRpt.DataDefinition.ParameterFields("GroupBy").ApplyCurrentValues(pvCollection)
 
@@ -93,23 +95,28 @@ Partial Public Class IzvPreglMater
             Else
                 StrIme5.Value = "N"
             End If
+            pvCollection.Clear()
             pvCollection.Add(StrIme5)
             oRpt.DataDefinition.ParameterFields("PrikStavki").ApplyCurrentValues(pvCollection)
 
             StrIme2.Value = Opis1
+            pvCollection.Clear()
             pvCollection.Add(StrIme2)
             oRpt.DataDefinition.ParameterFields("Opis1").ApplyCurrentValues(pvCollection)
             StrIme3.Value = Opis2
+            pvCollection.Clear()
             pvCollection.Add(StrIme3)
             oRpt.DataDefinition.ParameterFields("Opis2").ApplyCurrentValues(pvCollection)
             ' VlIzl is applied only for "Pecati" and PrikBTezina only for "Kartica"; for any other
             ' KojIzv neither parameter is applied.
             If KojIzv = "Pecati" Then
                 StrIme4.Value = VlezIzlez
+                pvCollection.Clear()
                 pvCollection.Add(StrIme4)
                 oRpt.DataDefinition.ParameterFields("VlIzl").ApplyCurrentValues(pvCollection)
             ElseIf KojIzv = "Kartica" Then
                 StrIme6.Value = sBTezina
+                pvCollection.Clear()
                 pvCollection.Add(StrIme6)
                 oRpt.DataDefinition.ParameterFields("PrikBTezina").ApplyCurrentValues(pvCollection)
             End If
@@ -170,6 +177,7 @@ Partial Public Class IzvPreglMater
             oRpt.DataDefinition.ParameterFields("KojIzv").ApplyCurrentValues(pvCollection)
 
             StrIme2.Value = PrazenKomint
+            pvCollection.Clear()
             pvCollection.Add(StrIme2)
             oRpt.DataDefinition.ParameterFields("PrazenKomint").ApplyCurrentValues(pvCollection)
 
@@ -177,21 +185,20 @@ Partial Public Class IzvPreglMater
     End Sub
 
     ''' <summary>
-    ''' Appends without clearing, so ImaKomint also receives whatever values an earlier call left in
-    ''' pvCollection.
+    ''' Clears the shared pvCollection first, so ImaKomint receives only its own value.
     ''' </summary>
     Public Sub SostAmb(ByVal ImaKomint As String)
         If sOutput = "E" Or sOutput = "P" Or sOutput = "G" Or sOutput = "XLS" Then
             Dim StrImaKomint As New ParameterDiscreteValue
             StrImaKomint.Value = ImaKomint
+            pvCollection.Clear()
             pvCollection.Add(StrImaKomint)
             oRpt.DataDefinition.ParameterFields("ImaKomint").ApplyCurrentValues(pvCollection)
         End If
     End Sub
 
     ''' <summary>
-    ''' No Clear here, so Stavki receives both values, and PoArtikal receives any values left over
-    ''' from earlier calls too.
+    ''' Each parameter receives only its own value.
     ''' </summary>
     Public Sub PFTros(ByVal sPoArt As String, ByVal sStavki As String)
         If sOutput = "E" Or sOutput = "P" Or sOutput = "G" Or sOutput = "XLS" Then
@@ -199,18 +206,19 @@ Partial Public Class IzvPreglMater
             Dim StrStavki As New ParameterDiscreteValue
 
             StrPoArt.Value = sPoArt
+            pvCollection.Clear()
             pvCollection.Add(StrPoArt)
             oRpt.DataDefinition.ParameterFields("PoArtikal").ApplyCurrentValues(pvCollection)
 
             StrStavki.Value = sStavki
+            pvCollection.Clear()
             pvCollection.Add(StrStavki)
             oRpt.DataDefinition.ParameterFields("Stavki").ApplyCurrentValues(pvCollection)
         End If
     End Sub
 
     ''' <summary>
-    ''' No Clear here, so Opis3 receives both captions together with any values left from earlier
-    ''' calls.
+    ''' Each caption goes to its own parameter alone.
     ''' </summary>
     Public Sub Opis23(ByVal Opis2 As String, ByVal Opis3 As String)
 
@@ -219,9 +227,11 @@ Partial Public Class IzvPreglMater
             Dim StrIme2 As New ParameterDiscreteValue
 
             StrIme1.Value = Opis2
+            pvCollection.Clear()
             pvCollection.Add(StrIme1)
             oRpt.DataDefinition.ParameterFields("Opis2").ApplyCurrentValues(pvCollection)
             StrIme2.Value = Opis3
+            pvCollection.Clear()
             pvCollection.Add(StrIme2)
             oRpt.DataDefinition.ParameterFields("Opis3").ApplyCurrentValues(pvCollection)
         End If
@@ -241,10 +251,11 @@ Partial Public Class IzvPreglMater
             Dim StrOrgEd As New ParameterDiscreteValue
 
             StrOrgEd.Value = ImaOrgEd
+            pvCollection.Clear()
             pvCollection.Add(StrOrgEd)
             oRpt.DataDefinition.ParameterFields("ImaOrgEd").ApplyCurrentValues(pvCollection)
-            ' Clearing after ImaOrgEd keeps that flag out of the later parameters. The four totals
-            ' then accumulate among themselves, so Vr_Izlez receives all four values.
+            ' Clearing after ImaOrgEd keeps that flag out of the later parameters; each total gets
+            ' only its own value.
             pvCollection.Clear()
 
             StrVlez.Value = KolVl
@@ -252,13 +263,16 @@ Partial Public Class IzvPreglMater
             oRpt.DataDefinition.ParameterFields("Vlez").ApplyCurrentValues(pvCollection)
 
             StrIzlez.Value = KolIzl
+            pvCollection.Clear()
             pvCollection.Add(StrIzlez)
             oRpt.DataDefinition.ParameterFields("Izlez").ApplyCurrentValues(pvCollection)
 
             StrVrVlez.Value = VrVl
+            pvCollection.Clear()
             pvCollection.Add(StrVrVlez)
             oRpt.DataDefinition.ParameterFields("Vr_Vlez").ApplyCurrentValues(pvCollection)
             StrVrIzlez.Value = VrIZl
+            pvCollection.Clear()
             pvCollection.Add(StrVrIzlez)
             oRpt.DataDefinition.ParameterFields("Vr_Izlez").ApplyCurrentValues(pvCollection)
 
@@ -278,7 +292,7 @@ Partial Public Class IzvPreglMater
     End Sub
 
     ''' <summary>
-    ''' Same as KartAmb without ImaOrgEd. It clears first, so only the four totals accumulate.
+    ''' Same as KartAmb without ImaOrgEd; each total gets only its own value.
     ''' </summary>
     Public Sub KArt(ByVal KolVl As Decimal, ByVal KolIzl As Decimal, ByVal VrVl As Decimal, ByVal VrIZl As Decimal, ByVal RO As String)
         Dim SortByMagacin As FieldDefinition
@@ -296,13 +310,16 @@ Partial Public Class IzvPreglMater
             oRpt.DataDefinition.ParameterFields("Vlez").ApplyCurrentValues(pvCollection)
 
             StrIzlez.Value = KolIzl
+            pvCollection.Clear()
             pvCollection.Add(StrIzlez)
             oRpt.DataDefinition.ParameterFields("Izlez").ApplyCurrentValues(pvCollection)
 
             StrVrVlez.Value = VrVl
+            pvCollection.Clear()
             pvCollection.Add(StrVrVlez)
             oRpt.DataDefinition.ParameterFields("Vr_Vlez").ApplyCurrentValues(pvCollection)
             StrVrIzlez.Value = VrIZl
+            pvCollection.Clear()
             pvCollection.Add(StrVrIzlez)
             oRpt.DataDefinition.ParameterFields("Vr_Izlez").ApplyCurrentValues(pvCollection)
 
@@ -360,42 +377,47 @@ Partial Public Class IzvPreglMater
             Dim StrIme10 As New ParameterDiscreteValue
             Dim StrIme11 As New ParameterDiscreteValue
 
-            ' There is no Clear before this first group, so it also carries any values an earlier
-            ' call left in pvCollection.
             StrIme1.Value = DDVBroj
+            pvCollection.Clear()
             pvCollection.Add(StrIme1)
             oRpt.DataDefinition.ParameterFields("DDVBroj").ApplyCurrentValues(pvCollection)
 
             StrIme4.Value = RazlNeto
+            pvCollection.Clear()
             pvCollection.Add(StrIme4)
             oRpt.DataDefinition.ParameterFields("TAR1").ApplyCurrentValues(pvCollection)
 
             StrIme5.Value = RazlDan
+            pvCollection.Clear()
             pvCollection.Add(StrIme5)
             oRpt.DataDefinition.ParameterFields("TAR2").ApplyCurrentValues(pvCollection)
 
             StrIme7.Value = sSoDDV
+            pvCollection.Clear()
             pvCollection.Add(StrIme7)
             oRpt.DataDefinition.ParameterFields("VI").ApplyCurrentValues(pvCollection)
 
             StrIme3.Value = sSoRazlCeni
+            pvCollection.Clear()
             pvCollection.Add(StrIme3)
             oRpt.DataDefinition.ParameterFields("DaliSub").ApplyCurrentValues(pvCollection)
 
             StrIme6.Value = PrCena
+            pvCollection.Clear()
             pvCollection.Add(StrIme6)
             oRpt.DataDefinition.ParameterFields("ProdCena").ApplyCurrentValues(pvCollection)
 
             StrIme9.Value = PrikMagCeni
+            pvCollection.Clear()
             pvCollection.Add(StrIme9)
             oRpt.DataDefinition.ParameterFields("PoMagCeni").ApplyCurrentValues(pvCollection)
 
             StrIme2.Value = ImaKomint
+            pvCollection.Clear()
             pvCollection.Add(StrIme2)
             oRpt.DataDefinition.ParameterFields("ImaKomint").ApplyCurrentValues(pvCollection)
 
-            ' This Clear splits the option group from the numeric group. From Vlez onward the
-            ' values accumulate again, up to SoartCena.
+            ' This Clear splits the option group from the numeric group.
             pvCollection.Clear()
 
             StrVlez.Value = KolVl
@@ -403,25 +425,31 @@ Partial Public Class IzvPreglMater
             oRpt.DataDefinition.ParameterFields("Vlez").ApplyCurrentValues(pvCollection)
 
             StrIzlez.Value = KolIzl
+            pvCollection.Clear()
             pvCollection.Add(StrIzlez)
             oRpt.DataDefinition.ParameterFields("Izlez").ApplyCurrentValues(pvCollection)
 
             StrVrVlez.Value = VrVl
+            pvCollection.Clear()
             pvCollection.Add(StrVrVlez)
             oRpt.DataDefinition.ParameterFields("Vr_Vlez").ApplyCurrentValues(pvCollection)
             StrVrIzlez.Value = VrIZl
+            pvCollection.Clear()
             pvCollection.Add(StrVrIzlez)
             oRpt.DataDefinition.ParameterFields("Vr_Izlez").ApplyCurrentValues(pvCollection)
 
             StrIme10.Value = RazlVlez
+            pvCollection.Clear()
             pvCollection.Add(StrIme10)
             oRpt.DataDefinition.ParameterFields("RazlVlez").ApplyCurrentValues(pvCollection)
 
             StrIme8.Value = RazlIzlez
+            pvCollection.Clear()
             pvCollection.Add(StrIme8)
             oRpt.DataDefinition.ParameterFields("RazlIzlez").ApplyCurrentValues(pvCollection)
 
             StrIme11.Value = SoartCena
+            pvCollection.Clear()
             pvCollection.Add(StrIme11)
             oRpt.DataDefinition.ParameterFields("SoartCena").ApplyCurrentValues(pvCollection)
 
@@ -447,18 +475,22 @@ Partial Public Class IzvPreglMater
             ' Trim is called on each argument, so none of Opis3 to Opis6 may be Nothing. Leading
             ' and trailing spaces never reach the report.
             StrIme1.Value = Opis3.Trim
+            pvCollection.Clear()
             pvCollection.Add(StrIme1)
             oRpt.DataDefinition.ParameterFields("Opis3").ApplyCurrentValues(pvCollection)
 
             StrIme2.Value = Opis4.Trim
+            pvCollection.Clear()
             pvCollection.Add(StrIme2)
             oRpt.DataDefinition.ParameterFields("Opis4").ApplyCurrentValues(pvCollection)
 
             StrIme3.Value = Opis5.Trim
+            pvCollection.Clear()
             pvCollection.Add(StrIme3)
             oRpt.DataDefinition.ParameterFields("Opis5").ApplyCurrentValues(pvCollection)
 
             StrIme4.Value = Opis6.Trim
+            pvCollection.Clear()
             pvCollection.Add(StrIme4)
             oRpt.DataDefinition.ParameterFields("Opis6").ApplyCurrentValues(pvCollection)
         End If
@@ -480,28 +512,34 @@ Partial Public Class IzvPreglMater
             If KolicDo = "" Then KolicDo = "9999999999999999999.99"
 
             StrIme2.Value = Danok
+            pvCollection.Clear()
             pvCollection.Add(StrIme2)
             oRpt.DataDefinition.ParameterFields("SoDanok").ApplyCurrentValues(pvCollection)
 
             StrIme1.Value = Stavki
+            pvCollection.Clear()
             pvCollection.Add(StrIme1)
             oRpt.DataDefinition.ParameterFields("Stavki").ApplyCurrentValues(pvCollection)
 
             StrIme3.Value = sPrikLok
+            pvCollection.Clear()
             pvCollection.Add(StrIme3)
             oRpt.DataDefinition.ParameterFields("PrikLok").ApplyCurrentValues(pvCollection)
 
             StrIme4.Value = sKojaCena
+            pvCollection.Clear()
             pvCollection.Add(StrIme4)
             oRpt.DataDefinition.ParameterFields("KojaCena").ApplyCurrentValues(pvCollection)
 
 
             StrIme5.Value = DalieSoDanok
+            pvCollection.Clear()
             pvCollection.Add(StrIme5)
             oRpt.DataDefinition.ParameterFields("DalieSoDanok").ApplyCurrentValues(pvCollection)
 
 
             StrIme11.Value = Podred
+            pvCollection.Clear()
             pvCollection.Add(StrIme11)
             oRpt.DataDefinition.ParameterFields("Podred").ApplyCurrentValues(pvCollection)
 
@@ -516,18 +554,19 @@ Partial Public Class IzvPreglMater
 
 
     ''' <summary>
-    ''' No Clear here, so Podred receives both values, and Stavki receives any values left from
-    ''' earlier calls.
+    ''' Each parameter receives only its own value.
     ''' </summary>
     Public Sub PromArtSerBr(ByVal Podred As String, ByVal SoStavki As String)
         If sOutput = "E" Or sOutput = "P" Or sOutput = "G" Or sOutput = "XLS" Then
             Dim StrIme1 As New ParameterDiscreteValue
             Dim StrIme2 As New ParameterDiscreteValue
             StrIme1.Value = SoStavki
+            pvCollection.Clear()
             pvCollection.Add(StrIme1)
             oRpt.DataDefinition.ParameterFields("Stavki").ApplyCurrentValues(pvCollection)
 
             StrIme2.Value = Podred
+            pvCollection.Clear()
             pvCollection.Add(StrIme2)
             oRpt.DataDefinition.ParameterFields("Podred").ApplyCurrentValues(pvCollection)
         End If

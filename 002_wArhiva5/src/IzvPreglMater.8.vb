@@ -8,8 +8,8 @@ Partial Public Class IzvPreglMater
     Inherits IzvPreglOpst
 
     ''' <summary>
-    ''' Sets the report's "Stavki" and "Podr" parameters, in that order. pvCollection is not cleared
-    ''' here, so it still holds anything added before this call.
+    ''' Sets the report's "Stavki" and "Podr" parameters, in that order. pvCollection is cleared
+    ''' before each, so it holds nothing added before this call.
     ''' </summary>
     Sub OdjavaSerBr(ByVal SoStavki As String, ByVal Podred As String)
         ' Options are set only for these four output codes. For any other output this method sets
@@ -18,10 +18,12 @@ Partial Public Class IzvPreglMater
             Dim pv As New ParameterDiscreteValue
             Dim pv1 As New ParameterDiscreteValue
             pv.Value = SoStavki
+            pvCollection.Clear()
             pvCollection.Add(pv)
             ' The parameter name must match one defined in the loaded report.
             oRpt.DataDefinition.ParameterFields("Stavki").ApplyCurrentValues(pvCollection)
             pv1.Value = Podred
+            pvCollection.Clear()
             pvCollection.Add(pv1)
             oRpt.DataDefinition.ParameterFields("Podr").ApplyCurrentValues(pvCollection)
         End If
@@ -30,6 +32,7 @@ Partial Public Class IzvPreglMater
         If sOutput = "E" Or sOutput = "P" Or sOutput = "G" Or sOutput = "XLS" Then
             Dim pv As New ParameterDiscreteValue
             pv.Value = SoStavki
+            pvCollection.Clear()
             pvCollection.Add(pv)
             oRpt.DataDefinition.ParameterFields("Stavki").ApplyCurrentValues(pvCollection)
         End If
@@ -40,9 +43,11 @@ Partial Public Class IzvPreglMater
             Dim pv As New ParameterDiscreteValue
             Dim pv1 As New ParameterDiscreteValue
             pv.Value = PrikRazlCena
+            pvCollection.Clear()
             pvCollection.Add(pv)
             oRpt.DataDefinition.ParameterFields("PrikRazlC").ApplyCurrentValues(pvCollection)
             pv1.Value = RokKontr
+            pvCollection.Clear()
             pvCollection.Add(pv1)
             oRpt.DataDefinition.ParameterFields("RokKontr").ApplyCurrentValues(pvCollection)
         End If
@@ -52,9 +57,11 @@ Partial Public Class IzvPreglMater
             Dim pv As New ParameterDiscreteValue
             Dim pv1 As New ParameterDiscreteValue
             pv.Value = PrikKolic
+            pvCollection.Clear()
             pvCollection.Add(pv)
             oRpt.DataDefinition.ParameterFields("PrikKolic").ApplyCurrentValues(pvCollection)
             pv1.Value = Podr
+            pvCollection.Clear()
             pvCollection.Add(pv1)
             oRpt.DataDefinition.ParameterFields("Podr").ApplyCurrentValues(pvCollection)
         End If
@@ -63,6 +70,7 @@ Partial Public Class IzvPreglMater
         If sOutput = "E" Or sOutput = "P" Or sOutput = "G" Or sOutput = "XLS" Then
             Dim pv As New ParameterDiscreteValue
             pv.Value = PrikKolic
+            pvCollection.Clear()
             pvCollection.Add(pv)
             oRpt.DataDefinition.ParameterFields("PrikKolic").ApplyCurrentValues(pvCollection)
         End If
@@ -73,10 +81,12 @@ Partial Public Class IzvPreglMater
             Dim pv1 As New ParameterDiscreteValue
 
             pv.Value = sStPoOrgEd
+            pvCollection.Clear()
             pvCollection.Add(pv)
             oRpt.DataDefinition.ParameterFields("StPoOrgEd").ApplyCurrentValues(pvCollection)
 
             pv1.Value = sZbPoArt
+            pvCollection.Clear()
             pvCollection.Add(pv1)
             oRpt.DataDefinition.ParameterFields("ZbPoArt").ApplyCurrentValues(pvCollection)
         End If
@@ -84,7 +94,7 @@ Partial Public Class IzvPreglMater
 
     ''' <summary>
     ''' Sets nine report parameters in a fixed order and can also change the sort. pvCollection is
-    ''' not cleared between steps, so every Add adds to what is already there.
+    ''' cleared between steps, so every parameter gets only its own value.
     ''' </summary>
     Sub ZalKontrSer(ByVal SoStavki As String, ByVal sPrikPakuv As String, ByVal sPrikTezina As String, ByVal ImeCena As String, ByVal Podred As String, ByVal PrikUL As String, ByVal PrikVredn As String, ByVal sPrikLok As String, ByVal sPocSo As String)
         If sOutput = "E" Or sOutput = "P" Or sOutput = "G" Or sOutput = "XLS" Then
@@ -98,38 +108,51 @@ Partial Public Class IzvPreglMater
             Dim pv7 As New ParameterDiscreteValue
             Dim pv8 As New ParameterDiscreteValue
             pv.Value = SoStavki
+            pvCollection.Clear()
             pvCollection.Add(pv)
             oRpt.DataDefinition.ParameterFields("SoStavki").ApplyCurrentValues(pvCollection)
 
             pv1.Value = sPrikPakuv
+            pvCollection.Clear()
             pvCollection.Add(pv1)
             oRpt.DataDefinition.ParameterFields("PrikPakuv").ApplyCurrentValues(pvCollection)
 
             pv2.Value = sPrikTezina
+            pvCollection.Clear()
             pvCollection.Add(pv2)
             oRpt.DataDefinition.ParameterFields("PrikTezina").ApplyCurrentValues(pvCollection)
 
             pv3.Value = Podred
+            pvCollection.Clear()
             pvCollection.Add(pv3)
             oRpt.DataDefinition.ParameterFields("Podred").ApplyCurrentValues(pvCollection)
 
             pv4.Value = PrikUL
+            pvCollection.Clear()
             pvCollection.Add(pv4)
             oRpt.DataDefinition.ParameterFields("PrikUL").ApplyCurrentValues(pvCollection)
 
             pv5.Value = PrikVredn
+            pvCollection.Clear()
             pvCollection.Add(pv5)
             oRpt.DataDefinition.ParameterFields("PrikVredn").ApplyCurrentValues(pvCollection)
 
             pv6.Value = sPrikLok
+            pvCollection.Clear()
             pvCollection.Add(pv6)
             oRpt.DataDefinition.ParameterFields("PrikLok").ApplyCurrentValues(pvCollection)
 
             ' sPocSo goes to the parameter "SoGrPodg". The argument name and the report parameter
             ' name differ.
             pv7.Value = sPocSo
+            pvCollection.Clear()
             pvCollection.Add(pv7)
             oRpt.DataDefinition.ParameterFields("SoGrPodg").ApplyCurrentValues(pvCollection)
+
+            pv8.Value = ImeCena
+            pvCollection.Clear()
+            pvCollection.Add(pv8)
+            oRpt.DataDefinition.ParameterFields("ImeCena").ApplyCurrentValues(pvCollection)
             ' Only "A" overrides the sort. Any other Podred value leaves the report's own sort
             ' fields as they are.
             If Podred = "A" Then
@@ -158,6 +181,7 @@ Partial Public Class IzvPreglMater
             pvCollection.Add(pv)
             oRpt.DataDefinition.ParameterFields("PrethZadolz").ApplyCurrentValues(pvCollection)
             pv1.Value = PrethRazdolz
+            pvCollection.Clear()
             pvCollection.Add(pv1)
             oRpt.DataDefinition.ParameterFields("PrethRazdolz").ApplyCurrentValues(pvCollection)
         End If
@@ -173,8 +197,7 @@ Partial Public Class IzvPreglMater
     End Sub
 
     ''' <summary>
-    ''' Sets four parameters after one Clear. Each later ApplyCurrentValues uses the collection with
-    ''' every value added so far in this call.
+    ''' Sets four parameters, clearing the collection before each.
     ''' </summary>
     Sub AmbKartKom(ByVal KojaAmb As String, ByVal Stavki As String, ByVal PoDatum As String, ByVal PoKomint As String)
         If sOutput = "E" Or sOutput = "P" Or sOutput = "G" Or sOutput = "XLS" Then
@@ -187,12 +210,15 @@ Partial Public Class IzvPreglMater
             pvCollection.Add(pv)
             oRpt.DataDefinition.ParameterFields("KojaAmb").ApplyCurrentValues(pvCollection)
             pv1.Value = Stavki
+            pvCollection.Clear()
             pvCollection.Add(pv1)
             oRpt.DataDefinition.ParameterFields("Stavki").ApplyCurrentValues(pvCollection)
             pv2.Value = PoDatum
+            pvCollection.Clear()
             pvCollection.Add(pv2)
             oRpt.DataDefinition.ParameterFields("PoDatum").ApplyCurrentValues(pvCollection)
             pv3.Value = PoKomint
+            pvCollection.Clear()
             pvCollection.Add(pv3)
             oRpt.DataDefinition.ParameterFields("PoKomint").ApplyCurrentValues(pvCollection)
 
@@ -214,6 +240,7 @@ Partial Public Class IzvPreglMater
             Else
                 pv.Value = "N"
             End If
+            pvCollection.Clear()
             pvCollection.Add(pv)
             oRpt.DataDefinition.ParameterFields("ZBT").ApplyCurrentValues(pvCollection)
         End If

@@ -108,49 +108,58 @@ Partial Public Class IzvPreglMater
             Dim ePokaziMagCeni As New CrystalDecisions.Shared.ParameterDiscreteValue
             Dim eImaKomint As New CrystalDecisions.Shared.ParameterDiscreteValue
 
-            ' pvCollection is not cleared anywhere in this method. Each ApplyCurrentValues call
-            ' below therefore receives every value added so far, in the order they were added.
             eKolicVlez.Value = KolVl
+            pvCollection.Clear()
             pvCollection.Add(eKolicVlez)
             oRpt.DataDefinition.ParameterFields("Vlez").ApplyCurrentValues(pvCollection)
 
             eKolicIzlez.Value = KolIzl
+            pvCollection.Clear()
             pvCollection.Add(eKolicIzlez)
             oRpt.DataDefinition.ParameterFields("Izlez").ApplyCurrentValues(pvCollection)
 
             eVrVlez.Value = VrVl
+            pvCollection.Clear()
             pvCollection.Add(eVrVlez)
             oRpt.DataDefinition.ParameterFields("Vr_Vlez").ApplyCurrentValues(pvCollection)
 
             eVrIzlez.Value = VrIZl
+            pvCollection.Clear()
             pvCollection.Add(eVrIzlez)
             oRpt.DataDefinition.ParameterFields("Vr_Izlez").ApplyCurrentValues(pvCollection)
 
             eRazlNeto.Value = RazlNeto
+            pvCollection.Clear()
             pvCollection.Add(eRazlNeto)
             oRpt.DataDefinition.ParameterFields("TAR1").ApplyCurrentValues(pvCollection)
 
             eRazlDan.Value = RazlDan
+            pvCollection.Clear()
             pvCollection.Add(eRazlDan)
             oRpt.DataDefinition.ParameterFields("TAR2").ApplyCurrentValues(pvCollection)
 
             eSoDDV.Value = sSoDDV
+            pvCollection.Clear()
             pvCollection.Add(eSoDDV)
             oRpt.DataDefinition.ParameterFields("VI").ApplyCurrentValues(pvCollection)
 
             eDalisUB.Value = sSoRazlCeni
+            pvCollection.Clear()
             pvCollection.Add(eDalisUB)
             oRpt.DataDefinition.ParameterFields("DaliSub").ApplyCurrentValues(pvCollection)
 
             eProdavCena.Value = PrCena
+            pvCollection.Clear()
             pvCollection.Add(eProdavCena)
             oRpt.DataDefinition.ParameterFields("ProdCena").ApplyCurrentValues(pvCollection)
 
             ePokaziMagCeni.Value = PrikMagCeni
+            pvCollection.Clear()
             pvCollection.Add(ePokaziMagCeni)
             oRpt.DataDefinition.ParameterFields("PoMagCeni").ApplyCurrentValues(pvCollection)
 
             eImaKomint.Value = ImaKomint
+            pvCollection.Clear()
             pvCollection.Add(eImaKomint)
             oRpt.DataDefinition.ParameterFields("ImaKomint").ApplyCurrentValues(pvCollection)
 
@@ -186,10 +195,12 @@ Partial Public Class IzvPreglMater
 
 
             eDatPoc.Value = DatPoc
+            pvCollection.Clear()
             pvCollection.Add(eDatPoc)
             oRpt.DataDefinition.ParameterFields("DatPoc").ApplyCurrentValues(pvCollection)
 
             eDDV.Value = DDVBroj
+            pvCollection.Clear()
             pvCollection.Add(eDDV)
             oRpt.DataDefinition.ParameterFields("DDVBroj").ApplyCurrentValues(pvCollection)
 
@@ -202,18 +213,22 @@ Partial Public Class IzvPreglMater
             oRpt.DataDefinition.ParameterFields("NabVredn").ApplyCurrentValues(pvCollection)
 
             eProdVredn.Value = ProdVredn
+            pvCollection.Clear()
             pvCollection.Add(eProdVredn)
             oRpt.DataDefinition.ParameterFields("ProdVredn").ApplyCurrentValues(pvCollection)
 
             eVkalkDan.Value = VkalkDan
+            pvCollection.Clear()
             pvCollection.Add(eVkalkDan)
             oRpt.DataDefinition.ParameterFields("VkalkDan").ApplyCurrentValues(pvCollection)
 
             eObvrskaDan.Value = ObvrskaDan
+            pvCollection.Clear()
             pvCollection.Add(eObvrskaDan)
             oRpt.DataDefinition.ParameterFields("ObvrskaDan").ApplyCurrentValues(pvCollection)
 
             eVrednProd.Value = VrednProd
+            pvCollection.Clear()
             pvCollection.Add(eVrednProd)
             oRpt.DataDefinition.ParameterFields("VrednProd").ApplyCurrentValues(pvCollection)
         End If
@@ -252,34 +267,42 @@ Partial Public Class IzvPreglMater
             Dim sProcCena As String = TekParam.ZemiStr("CijaNarac").Trim
 
             eBrNal.Value = BrojDok
+            pvCollection.Clear()
             pvCollection.Add(eBrNal)
             oRpt.DataDefinition.ParameterFields("OrgEd").ApplyCurrentValues(pvCollection)
 
             eTar1.Value = sMarza
+            pvCollection.Clear()
             pvCollection.Add(eTar1)
             oRpt.DataDefinition.ParameterFields("BrNal").ApplyCurrentValues(pvCollection)
 
             eOrgEd.Value = sTar
+            pvCollection.Clear()
             pvCollection.Add(eOrgEd)
             oRpt.DataDefinition.ParameterFields("TAR1").ApplyCurrentValues(pvCollection)
 
             ePatnik.Value = Patnik
+            pvCollection.Clear()
             pvCollection.Add(ePatnik)
             oRpt.DataDefinition.ParameterFields("Patnik").ApplyCurrentValues(pvCollection)
 
             eOpis3.Value = Opis3
+            pvCollection.Clear()
             pvCollection.Add(eOpis3)
             oRpt.DataDefinition.ParameterFields("Opis3").ApplyCurrentValues(pvCollection)
 
             eOpis4.Value = Opis4
+            pvCollection.Clear()
             pvCollection.Add(eOpis4)
             oRpt.DataDefinition.ParameterFields("Opis4").ApplyCurrentValues(pvCollection)
 
             ePrPodg.Value = PrikPodg
+            pvCollection.Clear()
             pvCollection.Add(ePrPodg)
             oRpt.DataDefinition.ParameterFields("PrikPodg").ApplyCurrentValues(pvCollection)
 
             ePrikBarKod.Value = PrikBarKod
+            pvCollection.Clear()
             pvCollection.Add(ePrikBarKod)
             oRpt.DataDefinition.ParameterFields("PrikBarKod").ApplyCurrentValues(pvCollection)
 
@@ -353,74 +376,92 @@ Partial Public Class IzvPreglMater
             End If
 
             ePoledo.Value = ImePret
+            pvCollection.Clear()
             pvCollection.Add(ePoledo)
             oRpt.DataDefinition.ParameterFields("ImePret").ApplyCurrentValues(pvCollection)
 
             eAdresa.Value = Adresa
+            pvCollection.Clear()
             pvCollection.Add(eAdresa)
             oRpt.DataDefinition.ParameterFields("Adresa").ApplyCurrentValues(pvCollection)
 
             eMesto.Value = Mesto
+            pvCollection.Clear()
             pvCollection.Add(eMesto)
             oRpt.DataDefinition.ParameterFields("SMesto").ApplyCurrentValues(pvCollection)
 
             eSmetka.Value = Smetka
+            pvCollection.Clear()
             pvCollection.Add(eSmetka)
             oRpt.DataDefinition.ParameterFields("Smetka").ApplyCurrentValues(pvCollection)
 
             eBanka.Value = Banka
+            pvCollection.Clear()
             pvCollection.Add(eBanka)
             oRpt.DataDefinition.ParameterFields("Banka").ApplyCurrentValues(pvCollection)
 
             eDDV.Value = DDVBroj
+            pvCollection.Clear()
             pvCollection.Add(eDDV)
             oRpt.DataDefinition.ParameterFields("DDVBroj").ApplyCurrentValues(pvCollection)
 
             eTelefon.Value = Telefon
+            pvCollection.Clear()
             pvCollection.Add(eTelefon)
             oRpt.DataDefinition.ParameterFields("Telefon").ApplyCurrentValues(pvCollection)
 
             eEMail.Value = EMail
+            pvCollection.Clear()
             pvCollection.Add(eEMail)
             oRpt.DataDefinition.ParameterFields("EMail").ApplyCurrentValues(pvCollection)
 
             eTekst2.Value = sTekst2
+            pvCollection.Clear()
             pvCollection.Add(eTekst2)
             oRpt.DataDefinition.ParameterFields("Tekst2").ApplyCurrentValues(pvCollection)
 
             eTekst2a.Value = sTekst2a
+            pvCollection.Clear()
             pvCollection.Add(eTekst2a)
             oRpt.DataDefinition.ParameterFields("Tekst2a").ApplyCurrentValues(pvCollection)
 
             eTekst3.Value = sTekst3
+            pvCollection.Clear()
             pvCollection.Add(eTekst3)
             oRpt.DataDefinition.ParameterFields("Tekst3").ApplyCurrentValues(pvCollection)
 
             eTekst3a.Value = sTekst3a
+            pvCollection.Clear()
             pvCollection.Add(eTekst3a)
             oRpt.DataDefinition.ParameterFields("Tekst3a").ApplyCurrentValues(pvCollection)
 
             eTekst4.Value = Tekst4
+            pvCollection.Clear()
             pvCollection.Add(eTekst4)
             oRpt.DataDefinition.ParameterFields("Tekst4").ApplyCurrentValues(pvCollection)
 
             eTekst5.Value = Tekst5
+            pvCollection.Clear()
             pvCollection.Add(eTekst5)
             oRpt.DataDefinition.ParameterFields("Tekst5").ApplyCurrentValues(pvCollection)
 
             eTekst6.Value = Tekst6
+            pvCollection.Clear()
             pvCollection.Add(eTekst6)
             oRpt.DataDefinition.ParameterFields("Tekst6").ApplyCurrentValues(pvCollection)
 
             eTekst7.Value = Tekst7
+            pvCollection.Clear()
             pvCollection.Add(eTekst7)
             oRpt.DataDefinition.ParameterFields("Tekst7").ApplyCurrentValues(pvCollection)
 
             eIznosSoBukv.Value = sIznosSoBukvi
+            pvCollection.Clear()
             pvCollection.Add(eIznosSoBukv)
             oRpt.DataDefinition.ParameterFields("IznosSoBukvi").ApplyCurrentValues(pvCollection)
 
             eRazdrobi.Value = Razdrobi
+            pvCollection.Clear()
             pvCollection.Add(eRazdrobi)
             oRpt.DataDefinition.ParameterFields("Razdrobi").ApplyCurrentValues(pvCollection)
 
@@ -433,10 +474,12 @@ Partial Public Class IzvPreglMater
             oRpt.DataDefinition.ParameterFields("Kasa").ApplyCurrentValues(pvCollection)
 
             eKasaPoDDV.Value = KasaPoDDV
+            pvCollection.Clear()
             pvCollection.Add(eKasaPoDDV)
             oRpt.DataDefinition.ParameterFields("KasaPoDDV").ApplyCurrentValues(pvCollection)
 
             eToc200.Value = dToc200
+            pvCollection.Clear()
             pvCollection.Add(eToc200)
             oRpt.DataDefinition.ParameterFields("Toc200").ApplyCurrentValues(pvCollection)
 

@@ -61,8 +61,8 @@ Public Class MaskArhSostDokum
     Private Sub MoiSostDok_DodeliOdObj() Handles MoiSostDok.DodeliOdObj
 
         With MoiSostDok
-            ' Sifra_OE is formatted with width 3, the width used when the key field is laid out.
-            txtSifra.Text = TekProm.SrediSifra(Convert.ToString(.Sifra_OE), 3)
+            ' Sifra_OE is formatted with width 2, the width of the key field.
+            txtSifra.Text = TekProm.SrediSifra(Convert.ToString(.Sifra_OE), 2)
             txtIme.Text = .ImeSostDok
 
         End With

@@ -26,7 +26,7 @@ Partial Public Class MaskKonfArhDozvBr
 
     Private lblOp As Label
     Private lblImeOp As Label
-    Private txtOperator As TugaSifra
+    Private WithEvents txtOperator As TugaSifra
 
     Dim grboxOsn As GroupBox
     Dim sPoraka As String = ""
@@ -128,6 +128,7 @@ Partial Public Class MaskKonfArhDozvBr
             txtSifra_Oe.Text = .Sifra_OE
             txtDelov_God.Text = .Delov_God
             txtArh_Broj.Text = .Arh_Broj
+            txtOperator.Text = .Sifraoper
 
         End With
 
@@ -152,6 +153,10 @@ Partial Public Class MaskKonfArhDozvBr
     Private Sub txtArh_Br_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtArh_Broj.Validated
         MoiKonfArhDozvBr.Arh_Broj = txtArh_Broj.Text
 
+    End Sub
+
+    Private Sub txtOperator_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtOperator.Validated
+        MoiKonfArhDozvBr.Sifraoper = txtOperator.Text
     End Sub
 
     Protected Overrides Function DefMeniLevo() As String()

@@ -141,7 +141,7 @@ Public Class ObrNovaVerzija
 
         Try
 
-            If Zemi.VerServer.Contains(":") Or Zemi.VerServer.Contains("@") Then
+            If Zemi.VerServer.Contains(":") And Zemi.VerServer.Contains("@") Then
                 useri = Zemi.VerServer.Substring(0, Zemi.VerServer.IndexOf(":"c))
                 pass = Zemi.VerServer.Substring(Zemi.VerServer.IndexOf(":"c) + 1, Zemi.VerServer.IndexOf("@"c) - Zemi.VerServer.IndexOf(":"c) - 1)
                 server = Zemi.VerServer.Substring(Zemi.VerServer.IndexOf("@"c) + 1)
@@ -162,7 +162,8 @@ Public Class ObrNovaVerzija
         For Each ftpFile In csvs
             Try
 
-                wFtp.Download(ftpFile.Filename, TempFolder() & ftpFile.Filename, True)
+                ' Lokalno samo imeto na fajlot, za da ostane vo TempFolder.
+                wFtp.Download(ftpFile.Filename, TempFolder() & ftpFile.Filename.Substring(ftpFile.Filename.LastIndexOfAny("/\".ToCharArray) + 1), True)
                 TekstPoraki.AppendText(ftpFile.Filename & vbCrLf)
             Catch ex As Exception
 

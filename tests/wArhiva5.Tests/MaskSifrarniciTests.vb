@@ -66,7 +66,7 @@ Public Class MaskSifrarniciTests
         Assert.IsTrue(f.Zacuvaj())
         Vnesi(f, "txtSifra", "77")
         Assert.AreEqual("Тест состојба", Pole(Of TextBox)(f, "txtIme").Text)
-        Assert.AreEqual("077", Pole(Of TextBox)(f, "txtSifra").Text)
+        Assert.AreEqual("77", Pole(Of TextBox)(f, "txtSifra").Text)
         f.Close()
     End Sub
 
@@ -111,19 +111,23 @@ Public Class MaskSifrarniciTests
     <Test>
     Public Sub DozvoleniArhivskiBroevi()
         Sql("DELETE FROM KonfArhDozvBr WHERE Sifra_Oe = 771")
+        Sql("DELETE FROM Operatori WHERE Sifraoper = 'op771'")
+        Sql("INSERT INTO Operatori VALUES ('op771', @p0)", "Тест оператор")
         Dim f = OdMeni(Of MaskKonfArhDozvBr)("a-konfarhdozvbr")
 
         Vnesi(f, "txtSifra_GrKor", "db_owner")
         Vnesi(f, "txtSifra_Oe", "771")
         Vnesi(f, "txtDelov_God", "2024")
         Vnesi(f, "txtArh_Broj", "100")
+        Vnesi(f, "txtOperator", "op771")
         Assert.IsTrue(f.Zacuvaj())
         Vnesi(f, "txtSifra_GrKor", "db_owner")
         Vnesi(f, "txtSifra_Oe", "771")
         Assert.AreEqual("100", Pole(Of TextBox)(f, "txtArh_Broj").Text)
+        Assert.AreEqual("op771", Pole(Of TextBox)(f, "txtOperator").Text)
         Vnesi(f, "txtDelov_God", "2025")
         Assert.IsTrue(f.Zacuvaj())
-        Assert.AreEqual("2025", Sql("SELECT Delov_God FROM KonfArhDozvBr WHERE Sifra_GrKor = 'db_owner' AND Sifra_Oe = 771 AND Arh_Broj = '100'"))
+        Assert.AreEqual("2025", Sql("SELECT Delov_God FROM KonfArhDozvBr WHERE Sifra_GrKor = 'db_owner' AND Sifra_Oe = 771 AND Arh_Broj = '100' AND Sifraoper = 'op771'"))
         f.Close()
         ' The row would restrict db_owner's numbers in the entry form after the tests.
         Sql("DELETE FROM KonfArhDozvBr WHERE Sifra_Oe = 771")
