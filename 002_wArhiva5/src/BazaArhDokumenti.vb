@@ -384,8 +384,8 @@ Public Class BazaArhDokumenti
             .Parameters.Add(New SqlParameter("@PatekaDoc", SqlDbType.NVarChar))
 
             ' After DrugoReset bDokumenti is an empty array, UBound is -1 and no row is written.
-            ' In FTP mode only the FTP path is stored, and a file whose upload threw gets no row; a
-            ' file kept in the database before FTP was switched on is stored there again.
+            ' In FTP mode only the FTP path is stored, and a file whose upload throws fails the save;
+            ' a file kept in the database before FTP was switched on is stored there again.
             For indeks = 0 To UBound(bDokumenti)
 
                 If daliFtp = "D" AndAlso ObjVoStr(bDokumenti(indeks).PatekaFTP).StartsWith("ftp") Then
@@ -424,11 +424,11 @@ Public Class BazaArhDokumenti
 
             Dim ftpStartuvaj As New wFtpClient(RacunarFTP, bUsername, bPassword)
             result = ftpStartuvaj.Upload(patekaLocal, A06 & "/" & Ftp)
-            ' result becomes True whenever Upload returns without an exception. ZacuvajDrugiDok
-            ' therefore skips only files whose upload threw.
+            ' result becomes True whenever Upload returns without an exception. An upload that
+            ' throws fails the save, so its transaction is rolled back.
             result = True
         Catch eError As Exception
-
+            Throw
         End Try
         Return result
     End Function
@@ -603,6 +603,7 @@ Public Class BazaArhDokumenti
         Catch ex As Exception
             Try
                 bImaseDrDok = False
+                MsgBox(ex.Message)
             Catch ex2 As Exception
             End Try
         End Try

@@ -314,7 +314,7 @@ Public Class MaskArhDokumenti
             Try
                 Dim vGolemina As Integer
                 Fajl = Nothing
-                Fajl = New System.IO.FileStream(sPatekaSlika, System.IO.FileMode.Open)
+                Fajl = New System.IO.FileStream(sPatekaSlika, System.IO.FileMode.Open, System.IO.FileAccess.Read)
                 Dim finSlika As New System.IO.FileInfo(sPatekaSlika)
                 Dim lGolemina As Long = finSlika.Length
                 vGolemina = Convert.ToInt32(lGolemina)
@@ -375,7 +375,7 @@ Public Class MaskArhDokumenti
                     Dim fin1 As New System.IO.FileInfo(sPatekaDoc)
                     Dim Fajl As System.IO.FileStream
                     Fajl = Nothing
-                    Fajl = New System.IO.FileStream(sPatekaDoc, System.IO.FileMode.Open)
+                    Fajl = New System.IO.FileStream(sPatekaDoc, System.IO.FileMode.Open, System.IO.FileAccess.Read)
                     Dim fin As New System.IO.FileInfo(sPatekaDoc)
                     Dim lGolemina As Long = fin.Length
                     Dim vGolemina As Int32

@@ -107,7 +107,8 @@ Public Class SrvTxt
         If acIdSumi Is Nothing OrElse UBound(acIdSumi) < 0 Then
         Else
             TekZnCol = "kto_anal"
-            TekGrup = ""
+            ' Nothing until the first detail row opens the first group.
+            TekGrup = Nothing
             If acIdSumi Is Nothing Then
                 am = -1
             Else
@@ -125,9 +126,11 @@ Public Class SrvTxt
                     If Not IstaEGrupata(TekGrup, TekZnCol, wDolz, Tabela.Rows(i)) Then
                         ' The subtotal carries the previous group's prefix and sums and goes in
                         ' above the row that starts the new group.
-                        DodajSubTotal(TekZnCol, wDolz, Tabela, TekGrup, acIdSumi, TekSuma, _
-                                      i, iGolem, True, IdPodgrupa)
-                        IzvPreglOpst.NulSum(TekSuma)
+                        If TekGrup IsNot Nothing Then
+                            DodajSubTotal(TekZnCol, wDolz, Tabela, TekGrup, acIdSumi, TekSuma, _
+                                          i, iGolem, True, IdPodgrupa)
+                            IzvPreglOpst.NulSum(TekSuma)
+                        End If
                         ' Must follow DodajSubTotal: only then does i point at the row that starts
                         ' the new group.
                         PamtiNovaGrupa(TekGrup, TekZnCol, wDolz, Tabela.Rows(i))
@@ -144,7 +147,7 @@ Public Class SrvTxt
                 i += 1
             End While
             ' Closes the last group; i equals the row count here, so the row is appended.
-            DodajSubTotal(TekZnCol, wDolz, Tabela, TekGrup, acIdSumi, TekSuma, _
+            If TekGrup IsNot Nothing Then DodajSubTotal(TekZnCol, wDolz, Tabela, TekGrup, acIdSumi, TekSuma, _
                                  i, iGolem, True, IdPodgrupa)  '200309
         End If
     End Sub

@@ -45,6 +45,7 @@ Public Class StrTextBox
                 e.Cancel = True
             End If
         End If
+        MyBase.OnValidating(e)
     End Sub
 
     Public Overrides Function VoRed() As Boolean

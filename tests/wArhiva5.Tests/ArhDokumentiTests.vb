@@ -280,7 +280,10 @@ Public Class ArhDokumentiTests
         Vnesi(f, "txtArhBroj", "20")
         Vnesi(f, "txtPodBroevi", "1")
         Klik(f, "wbPostavi", A)
-        Klik(f, "wbPostavi", B)
+        ' A file another program holds open for reading is still attached.
+        Using Otvoren As New FileStream(B, FileMode.Open, FileAccess.Read, FileShare.Read)
+            Klik(f, "wbPostavi", B)
+        End Using
         Assert.AreEqual("skenB.pdf", Ime.Text)
         Assert.IsTrue(f.Zacuvaj())
         Vnesi(f, "txtArhBroj", "21")
@@ -324,7 +327,8 @@ Public Class ArhDokumentiTests
     ''' <summary>
     ''' Browser mode with TekParam.DaliFtp = "D": the file goes to the FTP server under
     ''' year_number_sub-number_name and only its address to the database; loaded again it is
-    ''' downloaded, saved to disk, and removing the only file saves the record without it.
+    ''' downloaded, saved to disk, and removing the only file saves the record without it; an upload
+    ''' the server refuses fails the save.
     ''' </summary>
     <Test>
     Public Sub PriloziNaFtp()
@@ -362,6 +366,17 @@ Public Class ArhDokumentiTests
         Assert.AreEqual(0, Dijalozi(Sub() Assert.IsTrue(f.Zacuvaj())))
         CollectionAssert.AreEqual(File.ReadAllBytes(A), Bajti("SELECT SlikaDoc FROM Arh_DrugiDoc WHERE Delov_God = 2087 AND Arh_Broj = 41 AND PatekaDoc NOT LIKE 'ftp%'"))
         Assert.AreEqual(1, Sql("SELECT COUNT(*) FROM Arh_DrugiDoc WHERE Delov_God = 2087 AND Arh_Broj = 41 AND SlikaDoc IS NULL AND PatekaDoc = @p0", FtpPateka & "2087_41_1_nov.pdf"))
+        f.Close()
+
+        ' An upload the server refuses (its folder is missing) fails the save, and no record is stored.
+        Sql("UPDATE Konfig SET patekaFtp = @p0", FtpPateka.Replace("/arhdok/", "/nema/"))
+        TekParam.Podigni()
+        f = OtvoriOpcija(Of MaskArhDokumenti)("a-arhdokumenti")
+        Vnesi(f, "txtArhBroj", "42")
+        Vnesi(f, "txtPodBroevi", "1")
+        Klik(f, "wbPostavi", A)
+        Dijalozi(Sub() Assert.IsFalse(f.Zacuvaj()))
+        Assert.AreEqual(0, Sql("SELECT COUNT(*) FROM Arh_Dokumenti WHERE Delov_God = 2087 AND Arh_Broj = 42"))
         f.Close()
     End Sub
     ''' <summary>Runs the action, closing the dialogs it shows (of any kind); returns how many there were.</summary>
