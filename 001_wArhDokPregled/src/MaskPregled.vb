@@ -100,6 +100,7 @@ Public Class MaskPregled
 			' This centres the button vertically against the browser.
 			.Location = New Point(pozicijaLevo, Convert.ToInt32((wbDokumenti.Top + (wbDokumenti.Bottom - wbDokumenti.Top) / 2)))
 			.Text = ""
+			If .Image IsNot Nothing Then .Image.Dispose()
 			.Image = System.Drawing.Image.FromFile(wPatekaExe & "prethoden.gif")
 			.FlatStyle = FlatStyle.Popup
 			.Anchor = AnchorStyles.Bottom Or AnchorStyles.Left
@@ -112,6 +113,7 @@ Public Class MaskPregled
 			.Location = New Point(pozicijaLevo, Convert.ToInt32((wbDokumenti.Top + (wbDokumenti.Bottom - wbDokumenti.Top) / 2)))
 			.Size = New Size(50, 50)
 			.Text = ""
+			If .Image IsNot Nothing Then .Image.Dispose()
 			.Image = System.Drawing.Image.FromFile(wPatekaExe & "nareden.gif")
 			.FlatStyle = FlatStyle.Popup
 			.Anchor = AnchorStyles.Bottom Or AnchorStyles.Left
@@ -122,6 +124,7 @@ Public Class MaskPregled
 			.Location = New Point(Convert.ToInt32((wSirinaLevaLenta / 2) - (.Width / 2)), 10)
 			.Text = "Превземи"
 			.TextAlign = ContentAlignment.BottomLeft
+			If .Image IsNot Nothing Then .Image.Dispose()
 			.Image = System.Drawing.Image.FromFile(wPatekaExe & "save.ico")
 			.ImageAlign = ContentAlignment.BottomRight
 			.FlatStyle = FlatStyle.Popup
@@ -134,6 +137,7 @@ Public Class MaskPregled
 			.Location = New Point(Convert.ToInt32((wSirinaLevaLenta / 2) - (.Width / 2)), wbSpusti.Width + 3)
 			.Text = "Печати"
 			.TextAlign = ContentAlignment.BottomLeft
+			If .Image IsNot Nothing Then .Image.Dispose()
 			.Image = System.Drawing.Image.FromFile(wPatekaExe & "Printers2.ico")
 			.ImageAlign = ContentAlignment.BottomRight
 			.FlatStyle = FlatStyle.Popup
@@ -178,13 +182,17 @@ Public Class MaskPregled
 
 				wTekKordImgKopce = wTekKordImgKopce + (wIntervalKopce + .Width)
 
-				wPatekaShecel = .Tag.ToString.ToLower()
-				' Paths containing jpg, jpeg, gif or png get a thumbnail of the file itself,
-				' scaled to the button size. All other paths get the generic document icon.
+				wPatekaShecel = IO.Path.GetExtension(.Tag.ToString).ToLower()
+				' Files with the extension jpg, jpeg, gif or png get a thumbnail of the file itself,
+				' scaled to the button size. All other files get the generic document icon. The image
+				' of the previous layout is released first.
+				If .BackgroundImage IsNot Nothing Then .BackgroundImage.Dispose()
 				If wPatekaShecel.Contains("jpg") Or wPatekaShecel.Contains("jpeg") Or wPatekaShecel.Contains("gif") Or wPatekaShecel.Contains("png") Then
 					.Text = ""
 					.BackgroundImageLayout = System.Windows.Forms.ImageLayout.Center
-					.BackgroundImage = System.Drawing.Image.FromFile(.Tag.ToString).GetThumbnailImage(.Width, .Height, Nothing, System.IntPtr.Zero)
+					Using Izvor As System.Drawing.Image = System.Drawing.Image.FromFile(.Tag.ToString)
+						.BackgroundImage = Izvor.GetThumbnailImage(.Width, .Height, Nothing, System.IntPtr.Zero)
+					End Using
 				Else
 					.BackgroundImageLayout = System.Windows.Forms.ImageLayout.Stretch
 					.BackgroundImage = System.Drawing.Image.FromFile(wPatekaExe & "Text Document.ico")

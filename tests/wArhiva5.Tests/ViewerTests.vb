@@ -53,6 +53,13 @@ Public Class ViewerTests
             Assert.AreEqual(3, Kopcina.Count)
             Assert.IsNotNull(Kopcina(0).BackgroundImage)
             Assert.AreEqual(Tekst, Kopcina(2).Text)
+            ' A new layout (the window resized) releases the thumbnail it replaces.
+            Dim Bese As Image = Kopcina(0).BackgroundImage
+            Forma.WindowState = FormWindowState.Normal
+            Forma.Size = New Size(700, 500)
+            Application.DoEvents()
+            Assert.AreNotSame(Bese, Kopcina(0).BackgroundImage)
+            Assert.Throws(Of ArgumentException)(Sub() Bese.GetThumbnailImage(1, 1, Nothing, IntPtr.Zero))
             ' Napred and Nazad stop at the ends of the list.
             Dim Napred As Button = Pole(Of Button)(Forma, "wbNapred")
             Dim Nazad As Button = Pole(Of Button)(Forma, "wbNazad")
