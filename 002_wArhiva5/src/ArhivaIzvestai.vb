@@ -128,6 +128,7 @@ Public Class IzvIfc
         Dim XmlRead As New System.Xml.XmlTextReader(PatekaKonfig & "IzvPar" & Zemi.JazikIzv & ".xml")
         ' With no resolver, external DTDs and entities referenced by the file are not fetched.
         XmlRead.XmlResolver = Nothing
+        Try
         While XmlRead.Read()
             ' Any element at any depth counts if it has a Kod attribute; codes not added by
             ' DodajPole are skipped.
@@ -166,7 +167,9 @@ Public Class IzvIfc
                 XmlRead.MoveToElement()
             End If
         End While
-        XmlRead.Close()
+        Finally
+            XmlRead.Close()
+        End Try
 
     End Sub
 
@@ -204,6 +207,7 @@ Public Class IzvIfcKom
         ' Only GoIma is reset; Tekst, Font, Drg1 and Drg2 keep the caller's values when there is
         ' no match or the attribute is absent.
         PoleReport.GoIma = False
+        Try
         While XmlRead.Read()
             If XmlRead.NodeType = Xml.XmlNodeType.Element Then
                 If XmlRead.HasAttributes Then
@@ -236,7 +240,9 @@ Public Class IzvIfcKom
                 XmlRead.MoveToElement()
             End If
         End While
-        XmlRead.Close()
+        Finally
+            XmlRead.Close()
+        End Try
 
         Return PoleReport.GoIma
 

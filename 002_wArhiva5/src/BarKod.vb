@@ -83,8 +83,10 @@ Public Class BarKod
                                     End If
                                 End If
 
-                                NovaNiza(Broj) = SifraVr
-                                NovaNizaImeKomit(Broj) = TekIme
+                                If Broj < 100 Then
+                                    NovaNiza(Broj) = SifraVr
+                                    NovaNizaImeKomit(Broj) = TekIme
+                                End If
                             Loop
                         End If
 

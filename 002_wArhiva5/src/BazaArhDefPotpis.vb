@@ -112,10 +112,9 @@ Public Class BazaArhDefPotpis
         Try
 
             If DaliSifra Then
-                ' Key columns pass through Int16, so values outside -32768..32767 throw. The catch
-                ' only shows a message box, and Sifra_rab is then not read.
-                bSifra_Oe = System.Convert.ToInt16(sqlRead.Item("Sifra_Oe"))
-                bRbr_Potpis = System.Convert.ToInt16(sqlRead.Item("Rbr_Potpis"))
+                ' A failed read only shows a message box, and Sifra_rab is then not read.
+                bSifra_Oe = System.Convert.ToInt32(sqlRead.Item("Sifra_Oe"))
+                bRbr_Potpis = System.Convert.ToInt32(sqlRead.Item("Rbr_Potpis"))
             End If
 
             bSifra_Rab = Konv.ObjVoInt(sqlRead.Item("Sifra_rab"))

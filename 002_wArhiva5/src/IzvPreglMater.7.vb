@@ -121,9 +121,8 @@ Partial Public Class IzvPreglMater
                 oRpt.DataDefinition.ParameterFields("PrikBTezina").ApplyCurrentValues(pvCollection)
             End If
 
-            ' Pozitivni keeps every nonzero row, negative ones included. Both branches join their
-            ' tests with "or", so a row with Kolicina 0 and Vrednost 5 passes the Pozitivni filter
-            ' and the Nula filter alike. Card reports test only {@VrSost}.
+            ' Pozitivni keeps every nonzero row, negative ones included; Nula keeps the rows with
+            ' both zero, so no row passes both. Card reports test only {@VrSost}.
             If KojaSost = KojaZaliha.Pozitivni Then
                 If KojIzv = "Kartica" Then
                     Selekcija = "{@VrSost} <> 0"
@@ -134,7 +133,7 @@ Partial Public Class IzvPreglMater
                 If KojIzv = "Kartica" Then
                     Selekcija = "{@VrSost} = 0"
                 Else
-                    Selekcija = "{@Vrednost}= 0 or {@Kolicina} = 0"
+                    Selekcija = "{@Vrednost}= 0 and {@Kolicina} = 0"
                 End If
             End If
             ' Selekcija is assigned only for Pozitivni and Nula; for any other KojaSost it is

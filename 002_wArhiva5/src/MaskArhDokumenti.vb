@@ -335,6 +335,8 @@ Public Class MaskArhDokumenti
 
             Catch ex As Exception
                 MsgBox(ex.Message, MsgBoxStyle.Exclamation)
+            Finally
+                If Fajl IsNot Nothing Then Fajl.Close()
             End Try
 
 
@@ -693,6 +695,7 @@ Public Class MaskArhDokumenti
         AddHandler Me.txtListaBroj_Dok.Enter, AddressOf Me.Pole_Enter1
         AddHandler Me.txtListaSifra_Nal.Enter, AddressOf Me.Pole_Enter1
         AddHandler Me.txtListaBroj_Nal.Enter, AddressOf Me.Pole_Enter1
+        AddHandler Me.txtDatumNalog.Enter, AddressOf Me.Pole_Enter1
         Me.lsvStavkiCFMA.PocniBezFokus()
 
     End Sub
@@ -1045,7 +1048,7 @@ Public Class MaskArhDokumenti
                             Dim PrivremenoOdlozi As New MemoryStream(MojarhDokumenti.DrugiDokumenti(tekovenDok).PodatokDok)
                             ' SaveFileDialog.OpenFile creates or truncates the chosen file, so no
                             ' old bytes remain past the new content.
-                            Dim PrivremenoCitaj As Stream = Fajl.OpenFile
+                            Using PrivremenoCitaj As Stream = Fajl.OpenFile
                             Dim bojta(Buflen) As Byte
                             ReDim bojta(Buflen)
                             Dim Rabota As Boolean = True
@@ -1061,7 +1064,7 @@ Public Class MaskArhDokumenti
                             Loop
 
                             PrivremenoOdlozi.Close()
-                            PrivremenoCitaj.Close()
+                            End Using
                         End If
                         If udahme Then
                             Msg.Por("p-uspehprevzemiDok")
@@ -1069,6 +1072,7 @@ Public Class MaskArhDokumenti
                             Msg.Por("p-greskarevzemiDok")
                         End If
                     Catch ex As Exception
+                        Msg.Por("p-greskarevzemiDok")
                     End Try
                 End If
             End If

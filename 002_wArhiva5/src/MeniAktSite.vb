@@ -140,6 +140,7 @@ Public Class MeniAktSite
     Private Shared Sub ZaNas(ByVal AktMoznost As String)
         Dim oFormAbout As New frmAbout
         oFormAbout.ShowDialog()
+        oFormAbout.Dispose()
     End Sub
     ''' <summary>
     ''' Modal dialog, so no window is returned to the caller.
@@ -147,6 +148,7 @@ Public Class MeniAktSite
     Private Shared Sub SmeniPwd()
         Dim oForm As New PromLozinka
         oForm.ShowDialog()
+        oForm.Dispose()
     End Sub
     Private Shared Sub PostaviPrivOrgTip(ByVal AktMoznost As String)
         Dim oBaza As New BazaPrivOrgTip
@@ -208,6 +210,7 @@ Public Class MeniAktSite
     Private Shared Sub TekOpc()
         Dim oFormPromTekOpcii As New PromTekOpcii
         oFormPromTekOpcii.ShowDialog()
+        oFormPromTekOpcii.Dispose()
     End Sub 'TekOpc
     Private Shared Sub PolniSite1Sif(ByVal AktMoznost As String)
         Dim oObr As New ObrPolniSite1Sif(AktMoznost)
@@ -381,6 +384,7 @@ Public Class MeniAktSite
     Private Shared Sub NovaVerzija(ByVal AktMoznost As String)
         Dim oObr As New ObrNovaVerzija(AktMoznost)
         oObr.ShowDialog()
+        oObr.Dispose()
         ' Po Application.Restart glavniot prozorec e zatvoren, no pod Mono programata ne zavrsuva sama.
         If oForm.IsDisposed Then End
     End Sub

@@ -538,10 +538,10 @@ Public Class MeniDef
                         ' DodajOdzemiMoznost are not searched once the named menu is found.
                         Return True
                     Else
-                        ' The shift works on the caller's array even though the parameter is
-                        ' ByVal, because arrays are references. Example: {"t","a","b","c"} with
-                        ' PosStr 1 becomes {"t","b","c","c"}, and the ReDim below drops the
-                        ' repeated last slot.
+                        ' The shift works on a copy, so other lists holding the same array keep
+                        ' it whole. Example: {"t","a","b","c"} with PosStr 1 becomes
+                        ' {"t","b","c","c"}, and the ReDim below drops the repeated last slot.
+                        acMeni = CType(acMeni.Clone(), String())
                         ShiftOstatok(acMeni, PosStr)
                         ReDim Preserve acMeni(UBound(acMeni) - 1)
                         MeniSite(i) = acMeni

@@ -60,6 +60,7 @@ Public Class Msg
             End If
         End With
         Dim Rez As DialogResult = f.ShowDialog
+        f.Dispose()
         r = Nothing
 
         ' Any result other than Yes (No, Cancel, Esc, closing the window) counts as False.
@@ -128,6 +129,7 @@ Public Class Msg
             End If
         End With
         Dim Rez As DialogResult = f.ShowDialog
+        f.Dispose()
         r = Nothing
 
         If Rez = Windows.Forms.DialogResult.Yes Then
@@ -172,6 +174,7 @@ Public Class Msg
 
         f = New MsgDveOpc(Naslov, GorePoraka, GorePoraka2, Poraka1, Opc1, Poraka2, Opc2, Izbor, DefIzbor, TxtKopce)
         f.ShowDialog()
+        f.Dispose()
 
         ' The chosen option is read after the dialog closes, however it was closed.
         Return f.Izbrano
@@ -240,6 +243,7 @@ Public Class Msg
             .DA = Vorednost
         End With
         Dim Rez As DialogResult = f.ShowDialog
+        f.Dispose()
 
         r = Nothing
 
@@ -279,6 +283,7 @@ Public Class Msg
             .DA = Vorednost
         End With
         Dim Rez As DialogResult = f.ShowDialog
+        f.Dispose()
         r = Nothing
 
         If Rez = Windows.Forms.DialogResult.Yes Then
@@ -327,6 +332,7 @@ Public Class Msg
             .DA = Vorednost
         End With
         Dim Rez As DialogResult = f.ShowDialog
+        f.Dispose()
         r = Nothing
 
         If Rez = Windows.Forms.DialogResult.Yes Then

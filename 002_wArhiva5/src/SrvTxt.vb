@@ -284,6 +284,7 @@ Public Class SrvTxt
         Dim wTabela As DataTable
         Dim wRedici, wKoloni As Integer
         Dim zapis As Boolean = False
+        Dim Uspeh As Boolean = True
 
         Try
             wFil = IO.File.CreateText(ImeNaFile)
@@ -345,6 +346,7 @@ Public Class SrvTxt
             Next
         Catch
             MsgBox("Greska pri zapisuvanje vo " & ImeNaFile)
+            Uspeh = False
         End Try
         If zapis Then
             Try
@@ -354,8 +356,8 @@ Public Class SrvTxt
         End If
 
 
-        ' Returns True even after a write error; failures show only as the message box.
-        Return True
+        ' A write error shows the message box and returns False.
+        Return Uspeh
     End Function
 
     Public Shared Function StaviVoTxt(ByVal cmdOvde As SqlClient.SqlCommand, _

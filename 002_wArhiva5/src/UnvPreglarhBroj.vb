@@ -169,6 +169,7 @@ Public Class UnvPreglarhBroj
         Catch ex As Exception
             Try
                 PodigniArhDokument = False
+                MsgBox(ex.Message)
             Catch ex3 As Exception
             End Try
         End Try
@@ -246,6 +247,7 @@ Public Class UnvPreglarhBroj
                     ZacuvaniPateki(i) = PatekaStartTemp & FNDel
 
                 Catch ex As Exception
+                    If TokDat IsNot Nothing Then TokDat.Close()
                     MsgBox("Nemozam da zazuvam privremeno : " & ex.Message)
                 End Try
             Next

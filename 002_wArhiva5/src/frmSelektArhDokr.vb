@@ -217,6 +217,7 @@ Partial Public Class frmSelektArhDokr
         ReDim bMatrica(wKolkuPolinja)
         sMsg = ""
         bImaRedici = False
+        Try
         While rRed.Read = True
             bImaRedici = True
 
@@ -250,7 +251,9 @@ Partial Public Class frmSelektArhDokr
 
             lsvMatic.DodajRedica(bMatrica)
         End While
-        rRed.Close()
+        Finally
+            rRed.Close()
+        End Try
         rRed = Nothing
         lsvMatic.ZavrsiCrtanje()
 
