@@ -240,7 +240,6 @@ Partial Public Class IzvPreglMater
             Else
                 pv.Value = "N"
             End If
-            pvCollection.Clear()
             pvCollection.Add(pv)
             oRpt.DataDefinition.ParameterFields("ZBT").ApplyCurrentValues(pvCollection)
         End If
