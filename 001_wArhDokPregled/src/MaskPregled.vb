@@ -4,7 +4,6 @@
 Public Class MaskPregled
 
        Private wPatekaExe As String
-	Private wFontLat As String = "Tahoma" 'nastan font na latinski
 	Private wVisinaLenta As Integer = 150
 	Private wSirinaLevaLenta As Integer = 110
 	Private WithEvents wbDokumenti As WebBrowser = New WebBrowser
@@ -16,8 +15,6 @@ Public Class MaskPregled
 	''' -1 means no document has been opened yet.
 	''' </summary>
 	Private tekovenDok As Integer = -1
-	Private lblImeDok As Label = New Label
-       Private mojRandom As System.Random = New Random
 	Private nacrtavElementi As Boolean = False
        Private wKopcina As New List(Of System.Windows.Forms.Button)
 	Private pnlLev As Panel = New Panel
@@ -47,8 +44,8 @@ Public Class MaskPregled
 	'DINAMICKI SE BRAZE SITE OBJEKTI, SE DODELUVA I IZGLED I ZGOLEMUVANJE SO RESIZE--->
 	Private Sub NacrtajEkran()
 		Me.WindowState = Windows.Forms.FormWindowState.Maximized
-		Me.Width() = System.Windows.Forms.Screen.PrimaryScreen.WorkingArea.Width
-		Me.Height() = System.Windows.Forms.Screen.PrimaryScreen.WorkingArea.Height
+		Me.Width = System.Windows.Forms.Screen.PrimaryScreen.WorkingArea.Width
+		Me.Height = System.Windows.Forms.Screen.PrimaryScreen.WorkingArea.Height
 		NacrtajBrowser(Me.Width, Me.Height - 10, 0, 0)
 
 		' This must run before NacrtajKopcina, which only lays out the buttons already in
@@ -153,7 +150,7 @@ Public Class MaskPregled
 		Dim wSirKopceMax As Integer = wSirKopce
 		Dim wIntervalKopce As Integer = 5
 
-		Dim wPatekaShecel As String
+		Dim wEkstenzija As String
 
 		If wKopcina.Count > 0 Then
 			' For example, with a width of 1200 and 10 documents, each button is 120 wide with
@@ -182,12 +179,12 @@ Public Class MaskPregled
 
 				wTekKordImgKopce = wTekKordImgKopce + (wIntervalKopce + .Width)
 
-				wPatekaShecel = IO.Path.GetExtension(.Tag.ToString).ToLower()
+				wEkstenzija = IO.Path.GetExtension(.Tag.ToString).ToLower()
 				' Files with the extension jpg, jpeg, gif or png get a thumbnail of the file itself,
 				' scaled to the button size. All other files get the generic document icon. The image
 				' of the previous layout is released first.
 				If .BackgroundImage IsNot Nothing Then .BackgroundImage.Dispose()
-				If wPatekaShecel.Contains("jpg") Or wPatekaShecel.Contains("jpeg") Or wPatekaShecel.Contains("gif") Or wPatekaShecel.Contains("png") Then
+				If wEkstenzija.Contains("jpg") Or wEkstenzija.Contains("jpeg") Or wEkstenzija.Contains("gif") Or wEkstenzija.Contains("png") Then
 					.Text = ""
 					.BackgroundImageLayout = System.Windows.Forms.ImageLayout.Center
 					Using Izvor As System.Drawing.Image = System.Drawing.Image.FromFile(.Tag.ToString)
@@ -252,7 +249,6 @@ Public Class MaskPregled
 			If tekovenDok >= 0 Then
 				wbDokumenti.ShowSaveAsDialog()
 			End If
-		Else
 		End If
 	End Sub
 
@@ -261,7 +257,6 @@ Public Class MaskPregled
 			If tekovenDok >= 0 Then
 				wbDokumenti.ShowPrintDialog()
 			End If
-		Else
 		End If
 	End Sub
 

@@ -24,7 +24,6 @@ Public Module modPrv
     ''' </summary>
     <STAThread()>
     Sub Main()
-        Dim Del_Doc_Id As String
         Dim strDocIds() As String
         Dim strParams() As String
         Dim Param As String
@@ -34,7 +33,6 @@ Public Module modPrv
         strParams = System.Environment.GetCommandLineArgs()
 
         Dim frmNov As MaskPregled
-        Dim wExem As Exception
 
         For Each Param In strParams
             ' Arguments of two characters or fewer are skipped, so a bare key like "G=" leaves its
@@ -52,10 +50,9 @@ Public Module modPrv
                 ElseIf Param.StartsWith("N=") Then
                     wNaslov = Param.Substring(2)
                 ElseIf Param.StartsWith("D=") Then
-                    Del_Doc_Id = Param.Substring(2)
                     ' "7;9;" also yields a trailing empty id. Without a D= argument, strDocIds
                     ' stays Nothing and is passed to the form that way.
-                    strDocIds = Del_Doc_Id.Split(";"c)
+                    strDocIds = Param.Substring(2).Split(";"c)
                 End If
             End If
         Next
@@ -74,7 +71,7 @@ Public Module modPrv
                 End If
                 frmNov = New MaskPregled(wPatekaExe, wNaslov, strDocIds)
                 frmNov.ShowDialog()
-            Catch wExem
+            Catch wExem As Exception
                 MsgBox(wExem.Message)
             End Try
         End If
@@ -126,7 +123,6 @@ Public Module modPrv
             If ds.Tables.Count > 0 Then
                 If ds.Tables(0).Rows.Count > 0 Then
                     Dim i As Integer
-                    i = 0
                     bImaDokumenti = True
                     ' ReDim drops any earlier documents. Only the local path and the image are
                     ' filled.
@@ -144,10 +140,7 @@ Public Module modPrv
                 bImaDokumenti = False
             End If
         Catch exp As Exception
-            Try
-                bImaDokumenti = False
-            Catch exp2 As Exception
-            End Try
+            bImaDokumenti = False
         End Try
         ' The result is always True, so callers must read bImaDokumenti instead.
         Return True
