@@ -27,7 +27,7 @@ Public Class Msg
         Dim Poraka2 As String = Nothing
         Dim r As ResN
 
-        r = ResNAsi.ResPrasDaj
+        r = ResNasi.ResPrasDaj
         ' The title is a fixed literal and is not looked up in the resources.
         Naslov = "ARHIVA"
 
