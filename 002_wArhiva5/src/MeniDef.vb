@@ -96,8 +96,7 @@ Public Class MeniDef
         Get
             ' Each call returns a new array, so a caller's changes do not reach this class. The
             ' other properties return the live arrays themselves.
-            Dim acMeni() As String = New String() {"prazen"}
-            Return acMeni
+            Return New String() {"prazen"}
         End Get
     End Property
 
@@ -582,11 +581,9 @@ Public Class MeniDef
         ' The toolbar is rebuilt from the full definition on every call, so earlier reductions do
         ' not pile up.
         DefToolBar()
-        Dim iMax As Integer = UBound(ToolMeni)
-        Dim HashNILI() As Boolean = New Boolean( _
-                iMax) {}
+        Dim Postoi() As Boolean = New Boolean(UBound(ToolMeni)) {}
         For i As Integer = 0 To UBound(ToolMeni)
-            HashNILI(i) = MoznostMdiPostoi(ToolMeni(i))
+            Postoi(i) = MoznostMdiPostoi(ToolMeni(i))
         Next
         Dim PosleIMax As Integer = -1
         ' Kept items are compacted to the front in their original order, and ToolSliki is moved in
@@ -595,7 +592,7 @@ Public Class MeniDef
         ' {"a-arhviddokum","a-arhpodviddok","a-arhdokumenti"} with
         ' {"Rabotnik","Presmetka","RabVreme"}.
         For i As Integer = 0 To UBound(ToolMeni)
-            If HashNILI(i) Then
+            If Postoi(i) Then
                 PosleIMax += 1
                 ToolMeni(PosleIMax) = ToolMeni(i)
                 ToolSliki(PosleIMax) = ToolSliki(i)
