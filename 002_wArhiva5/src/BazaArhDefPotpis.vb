@@ -107,8 +107,6 @@ Public Class BazaArhDefPotpis
 
     Protected Overrides Sub Smesti(ByVal sqlRead As SqlDataReader, ByVal DaliSifra As Boolean)
 
-        Dim tmpGreska As Int32 = -1
-
         Try
 
             If DaliSifra Then
