@@ -224,8 +224,6 @@ Public Class BazaKonfArhDozvBr
 #Region " Obrab Vrednost "
     Private pSifra_GrKor As String
     Private pSifra_Oe As String
-    Private pDelov_God As String
-    Private pArh_Broj As String
 #End Region
 
 End Class
