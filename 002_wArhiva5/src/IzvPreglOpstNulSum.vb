@@ -1,5 +1,5 @@
 ''' <summary>
-''' Del od prozorecot za izvestai (IzvPreglOpst, issue 7) sto go koristi SrvTxt.
+''' Del od prozorecot za izvestai (IzvPreglOpst) sto go koristi SrvTxt.
 ''' </summary>
 Partial Public Class IzvPreglOpst
     ''' <summary>Gi nulira site sumi.</summary>
