@@ -25,7 +25,7 @@ Partial Public Class IzvPreglMater
             Dim Ceni As Boolean
             Dim fCena, fCenaSoOsnova As String
 
-            Dim i, KolkuPodgrupi, j As Integer
+            Dim i, KolkuPodgrupi As Integer
             Dim [oF](5) As FormulaFieldDefinition
             Dim ObCeni(11) As FormulaFieldDefinition
             Dim ObCeniSoOsnova(6) As FormulaFieldDefinition

@@ -7,7 +7,6 @@ Imports System.Math
 Imports System
 Imports System.Data
 Imports wArhiva5.Funkcii
-Imports wArhiva5.DM
 Imports VB = Microsoft.VisualBasic
 #End Region
 
@@ -60,8 +59,8 @@ Partial  Public Class IzvPreglMater
         Dim crBanka, crSmetka, crDDVBroj As ParameterDiscreteValue
         Dim crTelefon, CrEMail, crTekst7 As ParameterDiscreteValue
         Dim crTekst2, crTekst2a, crTekst3, crTekst3a, crValuta, crIznos, crPaleti, crBarKod As ParameterDiscreteValue
-        Dim crAdresa, crMesto, crImeVal, crKoleti, crNeto, crSlobTekst As ParameterDiscreteValue
-        Dim sTekst2, sTekst2a, sTekst3, sTekst3a, sTekstPred As String
+        Dim crAdresa, crMesto, crImeVal, crKoleti, crNeto As ParameterDiscreteValue
+        Dim sTekst2, sTekst2a, sTekst3, sTekst3a As String
         Dim crTekst4, crTekst5, crTekst6, crVozilo, crIznosSoBukvi As ParameterDiscreteValue
 
 
@@ -148,7 +147,6 @@ Partial  Public Class IzvPreglMater
             crDDVBroj = New ParameterDiscreteValue
             crTelefon = New ParameterDiscreteValue
             CrEMail = New ParameterDiscreteValue
-            crSlobTekst = New ParameterDiscreteValue
             crTekst2 = New ParameterDiscreteValue
             crTekst2a = New ParameterDiscreteValue
             crTekst3 = New ParameterDiscreteValue
@@ -220,7 +218,6 @@ Partial  Public Class IzvPreglMater
                 sTekst3a = ""
 
             End If
-            sTekstPred = ""
 
             ' The free text and TekstPred go into formula fields through KreirajRTF, not into
             ' parameters. The report must define formulas with exactly these names.
@@ -329,7 +326,7 @@ Partial  Public Class IzvPreglMater
         Dim crANal, crTar, crToc200 As ParameterDiscreteValue
         Dim crDaliIspr, crImeCena1, crDanokCena1, crImeCena2, crDanokCena2, crBrNal As ParameterDiscreteValue
         Dim crOrgEdPoNabavni, crPrikPodg, crTrebCenaSoDanok, crKasa, crKasaPoDDV As ParameterDiscreteValue
-        Dim crDDVBroj, crDaliPrenosnica, crMarza, crSlobTekst As ParameterDiscreteValue
+        Dim crDDVBroj, crDaliPrenosnica, crMarza As ParameterDiscreteValue
 
         'da se snimi vo kolekcija 
         If sOutput = "E" Or sOutput = "P" Or sOutput = "G" Or sOutput = "XLS" Then
@@ -343,7 +340,6 @@ Partial  Public Class IzvPreglMater
             crDaliIspr = New ParameterDiscreteValue
             crMarza = New ParameterDiscreteValue
             crDDVBroj = New ParameterDiscreteValue
-            crSlobTekst = New ParameterDiscreteValue
             crImeCena1 = New ParameterDiscreteValue
             crImeCena2 = New ParameterDiscreteValue
             crDanokCena1 = New ParameterDiscreteValue
@@ -427,8 +423,6 @@ Partial  Public Class IzvPreglMater
             End Select
 
  
-            Dim sTekst5 As String
-            sTekst5 = ""
             ' Only the free text is applied as a formula here. Unlike DevFakt, there is no
             ' TekstPred formula.
             fieldDefs = oRpt.DataDefinition.FormulaFields

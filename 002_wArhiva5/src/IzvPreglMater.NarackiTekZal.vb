@@ -116,8 +116,6 @@ Partial Public Class IzvPreglMater
             ' Every other form must define formula fields "SlobodenTekst" and "TekstPred", or Item
             ' fails. Both get RTF text built from the arguments.
             If KojObrazec <> TipObrazec.Odobrenie Then
-                Dim sSlobodenTekst As String = ""
-
                 Dim FormulaDefinitions As CrystalDecisions.CrystalReports.Engine.FormulaFieldDefinitions
                 FormulaDefinitions = oRpt.DataDefinition.FormulaFields
                 Dim form As FormulaFieldDefinition

@@ -13,7 +13,6 @@ Partial Public Class IzvPreglMater
         If sOutput = "E" Or sOutput = "P" Or sOutput = "G" Or sOutput = "XLS" Then
 
 
-            Dim ZalStavParam As New CrystalDecisions.Shared.ParameterDiscreteValue
             Dim SoStavParam As New CrystalDecisions.Shared.ParameterDiscreteValue
             Dim PrikPakuvParam As New CrystalDecisions.Shared.ParameterDiscreteValue
             Dim PrikTezinaParam As New CrystalDecisions.Shared.ParameterDiscreteValue
@@ -129,7 +128,6 @@ Partial Public Class IzvPreglMater
             ' quantity is exactly zero.
             Dim sUslov As String = "=0"
 
-            Dim ZalStavParam As New CrystalDecisions.Shared.ParameterDiscreteValue
             Dim SoStavParam As New CrystalDecisions.Shared.ParameterDiscreteValue
             Dim PrikPakuvParam As New CrystalDecisions.Shared.ParameterDiscreteValue
             Dim PrikTezinaParam As New CrystalDecisions.Shared.ParameterDiscreteValue

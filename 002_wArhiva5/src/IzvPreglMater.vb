@@ -366,7 +366,6 @@ Partial Public Class IzvPreglMater
             If KojObrazec <> TipObrazec.Odobrenie Then
                 Dim oFormulaFields As CrystalDecisions.CrystalReports.Engine.FormulaFieldDefinitions
                 Dim oFormulaField As CrystalDecisions.CrystalReports.Engine.FormulaFieldDefinition
-                Dim sIsp As String = ""
                 oFormulaFields = oRpt.DataDefinition.FormulaFields
                 oFormulaField = oFormulaFields.Item("SlobodenTekst")
                 oFormulaField.Text = UnvFunkcii.KreirajRTF(SlobTekst)
