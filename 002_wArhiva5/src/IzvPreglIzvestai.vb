@@ -29,7 +29,7 @@ Public Class IzvPreglIzvestai
         ' Lowering and trimming lets the name match regardless of case or surrounding spaces, so
         ' every literal below must be written in lower case.
         Dim sImeSp_Ok As String = sImeStProc.ToLower.Trim
-        Dim sImeKoloreona As String = ImeNaPoleto.ToLower.Trim
+        Dim sImeKolona As String = ImeNaPoleto.ToLower.Trim
         If sImeSp_Ok = "sp_soart_zaliha_oe" Or sImeSp_Ok = "sp_zaliha_datum" Then
             Dim gSifraArt As String = gTabelata.Rows(TekRedNulaBaziran)("sifra_art").ToString
         ElseIf sImeSp_Ok = "sp_stavr_prom_art_n" Or sImeSp_Ok = "sp_stavr_prom_art_n_nab" Then

@@ -30,7 +30,7 @@ Partial Public Class IzvPreglMater
             Dim ObCeni(11) As FormulaFieldDefinition
             Dim ObCeniSoOsnova(6) As FormulaFieldDefinition
 
-            Dim pvPocnuva, pvKol1, pvPrikZaliha, pvPodr As ParameterDiscreteValue
+            Dim pvPocnuva, pvGrpBy, pvPrikZaliha, pvPodr As ParameterDiscreteValue
             Dim sSelForm As String
 
             ' Formula fields are addressed by position, in three blocks of six: 0-5 hold the
@@ -299,7 +299,7 @@ Partial Public Class IzvPreglMater
 
             pvPocnuva = New ParameterDiscreteValue
             pvPrikZaliha = New ParameterDiscreteValue
-            pvKol1 = New ParameterDiscreteValue
+            pvGrpBy = New ParameterDiscreteValue
             pvPodr = New ParameterDiscreteValue
 
             ' PrikPodg expects "D" or "N", so the DaNe value is mapped to those letters; any value
@@ -313,9 +313,9 @@ Partial Public Class IzvPreglMater
             pvCollection.Add(pvPocnuva)
             oRpt.DataDefinition.ParameterFields("PrikPodg").ApplyCurrentValues(pvCollection)
 
-            pvKol1.Value = sGrpBy
+            pvGrpBy.Value = sGrpBy
             pvCollection.Clear()
-            pvCollection.Add(pvKol1)
+            pvCollection.Add(pvGrpBy)
             oRpt.DataDefinition.ParameterFields("GrpBy").ApplyCurrentValues(pvCollection)
 
             pvPrikZaliha.Value = sPrikZaliha

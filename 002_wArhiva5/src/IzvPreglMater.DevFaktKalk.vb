@@ -58,7 +58,7 @@ Partial  Public Class IzvPreglMater
         Dim crDVPBroj, crFirma As ParameterDiscreteValue
         Dim crBanka, crSmetka, crDDVBroj As ParameterDiscreteValue
         Dim crTelefon, CrEMail, crTekst7 As ParameterDiscreteValue
-        Dim crTekst2, crTekst2a, crTekst3, crTekst3a, crValuta, crIznos, crPaleti, crBarKod As ParameterDiscreteValue
+        Dim crTekst2, crTekst2a, crTekst3, crTekst3a, crBruto, crIznos, crPaleti, crBarKod As ParameterDiscreteValue
         Dim crAdresa, crMesto, crImeVal, crKoleti, crNeto As ParameterDiscreteValue
         Dim sTekst2, sTekst2a, sTekst3, sTekst3a As String
         Dim crTekst4, crTekst5, crTekst6, crVozilo, crIznosSoBukvi As ParameterDiscreteValue
@@ -71,7 +71,7 @@ Partial  Public Class IzvPreglMater
             crFirma = New ParameterDiscreteValue
             crImeVal = New ParameterDiscreteValue
             crKoleti = New ParameterDiscreteValue
-            crValuta = New ParameterDiscreteValue
+            crBruto = New ParameterDiscreteValue
             crNeto = New ParameterDiscreteValue
             crSmetka = New ParameterDiscreteValue
             crVozilo = New ParameterDiscreteValue
@@ -100,9 +100,9 @@ Partial  Public Class IzvPreglMater
             pvCollection.Add(crKoleti)
             oRpt.DataDefinition.ParameterFields("Koleti").ApplyCurrentValues(pvCollection)
 
-            crValuta.Value = Bruto
+            crBruto.Value = Bruto
             pvCollection.Clear()
-            pvCollection.Add(crValuta)
+            pvCollection.Add(crBruto)
             oRpt.DataDefinition.ParameterFields("Bruto").ApplyCurrentValues(pvCollection)
 
             crNeto.Value = Neto

@@ -241,7 +241,7 @@ Partial Public Class IzvPreglMater
     ''' sort.
     ''' </summary>
     Public Sub KartAmb(ByVal KolVl As Decimal, ByVal KolIzl As Decimal, ByVal VrVl As Decimal, ByVal VrIZl As Decimal, ByVal RO As String, ByVal ImaOrgEd As String)
-        Dim SortByMagacin As FieldDefinition
+        Dim SortByDatum As FieldDefinition
         If sOutput = "E" Or sOutput = "P" Or sOutput = "G" Or sOutput = "XLS" Then
             Dim StrVlez As New ParameterDiscreteValue
             Dim StrIzlez As New ParameterDiscreteValue
@@ -277,8 +277,8 @@ Partial Public Class IzvPreglMater
 
             ' The report's first table must have a Datum_Dok field, and the report must already
             ' have at least one sort field. SortFields(0) is replaced, not added to.
-            SortByMagacin = oRpt.Database.Tables(0).Fields("Datum_Dok")
-            oRpt.DataDefinition.SortFields(0).Field = SortByMagacin
+            SortByDatum = oRpt.Database.Tables(0).Fields("Datum_Dok")
+            oRpt.DataDefinition.SortFields(0).Field = SortByDatum
 
             ' Only "O" sorts by date descending; any other RO, including "", sorts ascending.
             If RO = "O" Then
@@ -294,7 +294,7 @@ Partial Public Class IzvPreglMater
     ''' Same as KartAmb without ImaOrgEd; each total gets only its own value.
     ''' </summary>
     Public Sub KArt(ByVal KolVl As Decimal, ByVal KolIzl As Decimal, ByVal VrVl As Decimal, ByVal VrIZl As Decimal, ByVal RO As String)
-        Dim SortByMagacin As FieldDefinition
+        Dim SortByDatum As FieldDefinition
         If sOutput = "E" Or sOutput = "P" Or sOutput = "G" Or sOutput = "XLS" Then
             Dim StrVlez As New ParameterDiscreteValue
             Dim StrIzlez As New ParameterDiscreteValue
@@ -322,8 +322,8 @@ Partial Public Class IzvPreglMater
             pvCollection.Add(StrVrIzlez)
             oRpt.DataDefinition.ParameterFields("Vr_Izlez").ApplyCurrentValues(pvCollection)
 
-            SortByMagacin = oRpt.Database.Tables(0).Fields("Datum_Dok")
-            oRpt.DataDefinition.SortFields(0).Field = SortByMagacin
+            SortByDatum = oRpt.Database.Tables(0).Fields("Datum_Dok")
+            oRpt.DataDefinition.SortFields(0).Field = SortByDatum
 
             If RO = "O" Then
                 oRpt.DataDefinition.SortFields(0).SortDirection = SortDirection.DescendingOrder
@@ -337,10 +337,10 @@ Partial Public Class IzvPreglMater
     ''' Only resets the date sort; no parameters are applied.
     ''' </summary>
     Public Sub KartArtVar1(ByVal RO As String)
-        Dim SortByMagacin As FieldDefinition
+        Dim SortByDatum As FieldDefinition
         If sOutput = "E" Or sOutput = "P" Or sOutput = "G" Or sOutput = "XLS" Then
-            SortByMagacin = oRpt.Database.Tables(0).Fields("Datum_Dok")
-            oRpt.DataDefinition.SortFields(0).Field = SortByMagacin
+            SortByDatum = oRpt.Database.Tables(0).Fields("Datum_Dok")
+            oRpt.DataDefinition.SortFields(0).Field = SortByDatum
 
             If RO = "O" Then
                 oRpt.DataDefinition.SortFields(0).SortDirection = SortDirection.DescendingOrder
@@ -358,7 +358,7 @@ Partial Public Class IzvPreglMater
     ''' PoMagCeni.
     ''' </summary>
     Public Sub KArtNabCeni(ByVal KolVl As Decimal, ByVal KolIzl As Decimal, ByVal VrVl As Decimal, ByVal VrIZl As Decimal, ByVal RazlNeto As Decimal, ByVal RazlDan As Decimal, ByVal sSoDDV As String, ByVal sSoRazlCeni As String, ByVal PrCena As String, ByVal RO As String, ByVal PrikMagCeni As String, ByVal ImaKomint As String, ByVal RazlVlez As Decimal, ByVal RazlIzlez As Decimal, ByVal DDVBroj As String, ByVal SoartCena As Decimal)
-        Dim SortByMagacin As FieldDefinition
+        Dim SortByDatum As FieldDefinition
         If sOutput = "E" Or sOutput = "P" Or sOutput = "G" Or sOutput = "XLS" Then
             Dim StrVlez As New ParameterDiscreteValue
             Dim StrIzlez As New ParameterDiscreteValue
@@ -452,8 +452,8 @@ Partial Public Class IzvPreglMater
             pvCollection.Add(StrIme11)
             oRpt.DataDefinition.ParameterFields("SoartCena").ApplyCurrentValues(pvCollection)
 
-            SortByMagacin = oRpt.Database.Tables(0).Fields("Datum_Dok")
-            oRpt.DataDefinition.SortFields(0).Field = SortByMagacin
+            SortByDatum = oRpt.Database.Tables(0).Fields("Datum_Dok")
+            oRpt.DataDefinition.SortFields(0).Field = SortByDatum
 
             If RO = "O" Then
                 oRpt.DataDefinition.SortFields(0).SortDirection = SortDirection.DescendingOrder

@@ -376,15 +376,15 @@ Partial Public Class IzvPreglMater
     Public Sub PromTar(ByVal Danok As String, ByVal Razliki As String, ByVal PrikPod1 As String)
         If sOutput = "E" Or sOutput = "P" Or sOutput = "G" Or sOutput = "XLS" Then
             Dim pvDanok1 As New ParameterDiscreteValue
-            Dim pvDanok2 As New ParameterDiscreteValue
+            Dim pvRazliki As New ParameterDiscreteValue
             Dim pvPrikPod As New ParameterDiscreteValue
             pvDanok1.Value = Danok
             pvCollection.Clear()
             pvCollection.Add(pvDanok1)
             oRpt.DataDefinition.ParameterFields("SoDanok").ApplyCurrentValues(pvCollection)
-            pvDanok2.Value = Razliki
+            pvRazliki.Value = Razliki
             pvCollection.Clear()
-            pvCollection.Add(pvDanok2)
+            pvCollection.Add(pvRazliki)
             oRpt.DataDefinition.ParameterFields("SoRazliki").ApplyCurrentValues(pvCollection)
             pvPrikPod.Value = PrikPod1
             pvCollection.Clear()

@@ -190,7 +190,7 @@ Partial Public Class IzvPreglMater
             Dim eObvrskaDan As New CrystalDecisions.Shared.ParameterDiscreteValue
             Dim eVrednProd As New CrystalDecisions.Shared.ParameterDiscreteValue
             Dim eDatPoc As New CrystalDecisions.Shared.ParameterDiscreteValue
-            Dim eNabProdPFMerge As New CrystalDecisions.Shared.ParameterDiscreteValue
+            Dim eNabVredn As New CrystalDecisions.Shared.ParameterDiscreteValue
             Dim eDDV As New CrystalDecisions.Shared.ParameterDiscreteValue
 
 
@@ -208,8 +208,8 @@ Partial Public Class IzvPreglMater
             ' from here on, not DatPoc or DDVBroj.
             pvCollection.Clear()
 
-            eNabProdPFMerge.Value = NabVredn
-            pvCollection.Add(eNabProdPFMerge)
+            eNabVredn.Value = NabVredn
+            pvCollection.Add(eNabVredn)
             oRpt.DataDefinition.ParameterFields("NabVredn").ApplyCurrentValues(pvCollection)
 
             eProdVredn.Value = ProdVredn
@@ -249,10 +249,10 @@ Partial Public Class IzvPreglMater
         If sOutput = "E" Or sOutput = "P" Or sOutput = "G" Or sOutput = "XLS" Then
             Dim SortFields As CrystalDecisions.CrystalReports.Engine.FieldDefinition
 
-            Dim eBrNal As New CrystalDecisions.Shared.ParameterDiscreteValue
+            Dim eBrojDok As New CrystalDecisions.Shared.ParameterDiscreteValue
             Dim eToc200 As New CrystalDecisions.Shared.ParameterDiscreteValue
-            Dim eTar1 As New CrystalDecisions.Shared.ParameterDiscreteValue
-            Dim eOrgEd As New CrystalDecisions.Shared.ParameterDiscreteValue
+            Dim eMarza As New CrystalDecisions.Shared.ParameterDiscreteValue
+            Dim eTar As New CrystalDecisions.Shared.ParameterDiscreteValue
             Dim ePatnik As New CrystalDecisions.Shared.ParameterDiscreteValue
             Dim eKasa As New CrystalDecisions.Shared.ParameterDiscreteValue
             Dim eKasaPoDDV As New CrystalDecisions.Shared.ParameterDiscreteValue
@@ -266,19 +266,19 @@ Partial Public Class IzvPreglMater
             ' method.
             Dim sProcCena As String = TekParam.ZemiStr("CijaNarac").Trim
 
-            eBrNal.Value = BrojDok
+            eBrojDok.Value = BrojDok
             pvCollection.Clear()
-            pvCollection.Add(eBrNal)
+            pvCollection.Add(eBrojDok)
             oRpt.DataDefinition.ParameterFields("OrgEd").ApplyCurrentValues(pvCollection)
 
-            eTar1.Value = sMarza
+            eMarza.Value = sMarza
             pvCollection.Clear()
-            pvCollection.Add(eTar1)
+            pvCollection.Add(eMarza)
             oRpt.DataDefinition.ParameterFields("BrNal").ApplyCurrentValues(pvCollection)
 
-            eOrgEd.Value = sTar
+            eTar.Value = sTar
             pvCollection.Clear()
-            pvCollection.Add(eOrgEd)
+            pvCollection.Add(eTar)
             oRpt.DataDefinition.ParameterFields("TAR1").ApplyCurrentValues(pvCollection)
 
             ePatnik.Value = Patnik
@@ -306,7 +306,7 @@ Partial Public Class IzvPreglMater
             pvCollection.Add(ePrikBarKod)
             oRpt.DataDefinition.ParameterFields("PrikBarKod").ApplyCurrentValues(pvCollection)
 
-            Dim ePoledo As New CrystalDecisions.Shared.ParameterDiscreteValue
+            Dim eImePret As New CrystalDecisions.Shared.ParameterDiscreteValue
             Dim eAdresa As New CrystalDecisions.Shared.ParameterDiscreteValue
             Dim eMesto As New CrystalDecisions.Shared.ParameterDiscreteValue
             Dim eSmetka As New CrystalDecisions.Shared.ParameterDiscreteValue
@@ -374,9 +374,9 @@ Partial Public Class IzvPreglMater
                 oFormulaField.Text = UnvFunkcii.KreirajRTF(TekstPred)
             End If
 
-            ePoledo.Value = ImePret
+            eImePret.Value = ImePret
             pvCollection.Clear()
-            pvCollection.Add(ePoledo)
+            pvCollection.Add(eImePret)
             oRpt.DataDefinition.ParameterFields("ImePret").ApplyCurrentValues(pvCollection)
 
             eAdresa.Value = Adresa
