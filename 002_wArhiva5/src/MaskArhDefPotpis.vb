@@ -45,8 +45,6 @@ Public Class MaskArhDefPotpis
     Dim grboxOsn As New GroupBox
     Dim grboxVtor As New GroupBox
 
-    Dim sPoraka As String = ""
-
     Protected Overrides Sub NacrtajEkran()
         ' Both code lookups report through this error provider, so it is bound to the form before
         ' the fields are laid out.

@@ -2,8 +2,6 @@ Public Class MaskArhPodVidDok
 
     Private WithEvents MojPodVidDok As BazaArhPodVidDok
 
-    Private sPoraka As String = ""
-
     ''' <summary>
     ''' Builds every field control before InitializeComponent, then binds the record object and
     ''' creates the key control last.

@@ -2,8 +2,6 @@ Public Class MaskArhSostDokum
 
     Private WithEvents MoiSostDok As BazaArhSostDokum
 
-    Private sPoraka As String = ""
-
     ''' <summary>
     ''' The object is assigned and OstaviVrednosti is set before the key control is created, because
     ''' Kluc receives that object.

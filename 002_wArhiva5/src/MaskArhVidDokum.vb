@@ -4,8 +4,6 @@ Public Class MaskArhVidDokum
 
     Private bGledajDanDokMaska As String
 
-    Private sPoraka As String = ""
-
     ''' <summary>
     ''' The object is assigned and OstaviVrednosti is set before the key control is created, because
     ''' Kluc receives that object.

@@ -2,7 +2,6 @@ Partial Public Class MaskKomint
 
     Private bGridAktiven As Boolean = False
     Private WithEvents Moikomint As BazaKomint
-    Private sPoraka As String = ""
     Private PonistiPriPotvrda As Boolean = False
 
     '*******************************************

@@ -26,7 +26,6 @@ Partial Public Class MaskKonfArhDokAvt
     Private WithEvents txtSif_PodVidDok As TugaSifra
     Private lblArhBroj As Label
     Private WithEvents txtArhBroj As NumTextBox
-    Dim sPoraka As String = ""
 
 #Region " IZBOR"
     Sub New(ByVal LokObj As BazaKonfArhDokAvt, ByVal AktMoznost As String)

@@ -29,7 +29,6 @@ Partial Public Class MaskKonfArhDozvBr
     Private WithEvents txtOperator As TugaSifra
 
     Dim grboxOsn As GroupBox
-    Dim sPoraka As String = ""
 
 #End Region
 

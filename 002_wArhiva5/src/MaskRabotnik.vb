@@ -29,13 +29,11 @@ Public Class MaskRabotnik
 #End Region
 
 #Region " Dizajner"
-	Private sPoraka As String = ""
 	Private bImaFirmi As Boolean = False
 	''' <summary>
 	''' Read once per form instance; only "D" turns on picture loading.
 	''' </summary>
 	Private bSlikaRabPodigni As String = TekParam.ZemiStr("SlikaRabPodigni")
-	Private bMozeVnesPlata As Boolean = True
 
 	Protected Overrides Sub NacrtajEkran()
 		' Error icons from GreskaProv are drawn on this form.
