@@ -88,11 +88,6 @@ Public Class MaskRabotnik
 		With MoiRabotnik
 			txtSifra.Text = .Sifra_Rab
 
-			Dim SifraOrg As String = .Sifra_Oe
-			Dim ImeOrg As String = .ImeOrg
-			Dim ImeRab As String = .ImeRab
-			Dim Sifra_Firma As String = .Sifra_Firma
-
 			txtIme.Text = .ImeRab
 			lstSifra_Oe.NajdiPrikazi(.Sifra_Oe, .ImeOrg)
 			lstSifraOper.NajdiPrikazi(.Sifraoper, .ImeOper)
