@@ -15,7 +15,7 @@ Public Class MaskArhDefPotpis
     ''' handle its DodeliOdObj event.
     ''' </summary>
     Public Sub New(ByVal LokObj As BazaArhDefPotpis, ByVal AktMoznost As String)
-        MyBase.New(DirectCast(LokObj, BazaOpstObj), AktMoznost)
+        MyBase.New(LokObj, AktMoznost)
 
         'This call is required by the Windows Form Designer.
         InitializeComponent()

@@ -95,7 +95,7 @@ Public Class MaskArhPodVidDok
         With MojPodVidDok
 
             ' The code is formatted with width 4, the same width given to the key control.
-            txtSifra.Text = TekProm.SrediSifra(Convert.ToString(.Sif_PodVidDok), 4)
+            txtSifra.Text = TekProm.SrediSifra(.Sif_PodVidDok, 4)
             txtImePodVid.Text = .ImePodVidDok
             txtSif_ArhVidDok.Text = .Sif_VidDok
             txtTrajnost.Text = Konv.ObjVoStr(.Trajnost)

@@ -60,7 +60,7 @@ Public Class MaskArhSostDokum
 
         With MoiSostDok
             ' Sifra_OE is formatted with width 2, the width of the key field.
-            txtSifra.Text = TekProm.SrediSifra(Convert.ToString(.Sifra_OE), 2)
+            txtSifra.Text = TekProm.SrediSifra(.Sifra_OE, 2)
             txtIme.Text = .ImeSostDok
 
         End With

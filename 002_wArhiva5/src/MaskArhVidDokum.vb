@@ -64,7 +64,7 @@ Public Class MaskArhVidDokum
 
         With MoiVidDok
             ' Sifra_OE is formatted with width 2, the same as the key control.
-            txtSifra.Text = TekProm.SrediSifra(Convert.ToString(.Sifra_OE), 2)
+            txtSifra.Text = TekProm.SrediSifra(.Sifra_OE, 2)
             txtIme.Text = .ImeVidDok
 
         End With
