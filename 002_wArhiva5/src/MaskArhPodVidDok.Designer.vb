@@ -14,7 +14,7 @@ Partial Class MaskArhPodVidDok
     Private lblDodTrajnost As System.Windows.Forms.Label
     Private WithEvents txtTrajnost As wArhiva5.NumTextBox
     Private lblDodImeArhVid As System.Windows.Forms.Label
-    Private lblImeArhVid As System.Windows.Forms.Label
+    Private lblSif_ArhVidDok As System.Windows.Forms.Label
     Private WithEvents txtSif_ArhVidDok As wArhiva5.TugaSifra
     Private lblPecPodBroevi As System.Windows.Forms.Label
     Private lblDodPecPodBroevi As System.Windows.Forms.Label

@@ -19,7 +19,7 @@ Public Class MaskArhPodVidDok
         txtTrajnost = New wArhiva5.NumTextBox
 
         lblDodImeArhVid = New System.Windows.Forms.Label
-        lblImeArhVid = New System.Windows.Forms.Label
+        lblSif_ArhVidDok = New System.Windows.Forms.Label
         ' The description label must already exist here, because the lookup field receives it.
         ' Width 2 matches the key width of the document type screen.
         txtSif_ArhVidDok = New wArhiva5.TugaSifra("ArhVidDokum", 2, lblDodImeArhVid, GreskaProv)
@@ -54,7 +54,7 @@ Public Class MaskArhPodVidDok
         NovGroup(grboxOsn)
         DodPole("m-sifpodviddok", 5, lblSifra, txtSifra)
         DodPole("m-imepodviddok", 30, lblImePodVid, txtImePodVid)
-        DodPoleOpis("m-sifviddok", 2, lblImeArhVid, txtSif_ArhVidDok, lblDodImeArhVid, 30)
+        DodPoleOpis("m-sifviddok", 2, lblSif_ArhVidDok, txtSif_ArhVidDok, lblDodImeArhVid, 30)
 
         DodPole("m-trajnost", 2, lblTrajnost, txtTrajnost, lblDodTrajnost, "m-god")
 
