@@ -109,7 +109,7 @@ Partial Public Class MaskKonfArhDokAvt
         txtArhBroj.Text = ""
         txtSif_PodVidDok.Text = ""
         txtDelovGod.Text = ""
-        MoiNalozi_DodeliOdObj()
+        MoiKonfArh_DodeliOdObj()
 
         ' WinForms refuses to make a hidden or disabled control active, so focus moves only when
         ' the field can take it.
@@ -120,7 +120,7 @@ Partial Public Class MaskKonfArhDokAvt
     ''' Runs on the object's DodeliOdObj event and also directly from OdPocetok. Every value goes
     ''' through Konv.ObjVoStr before it reaches a text box.
     ''' </summary>
-    Private Sub MoiNalozi_DodeliOdObj() Handles MoiKonfArh.DodeliOdObj
+    Private Sub MoiKonfArh_DodeliOdObj() Handles MoiKonfArh.DodeliOdObj
         With MoiKonfArh
             txtSifDok.Text = Konv.ObjVoStr(.Sifra_Dok)
             txtSifGrOe.Text = Konv.ObjVoStr(.Sifra_GrOe)
