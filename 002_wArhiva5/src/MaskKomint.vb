@@ -113,7 +113,7 @@ Partial Public Class MaskKomint
     ''' <summary>
     ''' Moving to any grid row is always allowed.
     ''' </summary>
-    Private Function OdiVoNovRed(ByVal OdRed As Integer) As Boolean
+    Private Function OdiVoNovRed(ByVal Red As Integer) As Boolean
         Return True
     End Function
 

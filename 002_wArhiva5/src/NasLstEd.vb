@@ -10,7 +10,7 @@ Public Class NasLstEd
 
     Public Delegate Function VlezVoPole() As Boolean
     Public Delegate Function IzlezOdPole() As Boolean
-    Public Delegate Function MozeVoRed(ByVal OdRed As Integer) As Boolean
+    Public Delegate Function MozeVoRed(ByVal Red As Integer) As Boolean
 
     Public MozeBrisenjeRed As Boolean
 
