@@ -12,7 +12,6 @@ Public Class StrTextBox
     ''' </summary>
     Public Sub New(ByVal Dolzina As Integer, ByVal Vrednosti As String, ByVal MozePrazen As Boolean, ByVal errProv As ErrorProvider)
         Dim i, j As Integer
-        Dim sTekVred As String
 
         iDolz = Dolzina
         sVred = Vrednosti
@@ -27,7 +26,6 @@ Public Class StrTextBox
             sKoiVred(0) = ""
             j = 0
             For i = 1 To sVred.Length Step iDolz
-                sTekVred = Mid(sVred, i, iDolz)
                 j += 1
                 ' Trimmed so a padded entry such as "A " matches typed "A".
                 sKoiVred(j) = Mid(sVred, i, iDolz).Trim  '200309
