@@ -122,7 +122,7 @@ Public Class IzvIfc
         If KolkuPolinja < 0 Then Exit Sub
 
         Dim wKade As Integer
-        Dim TekstX, tFontX, Drg1X, Drg2X, KodX As String
+        Dim KodX As String
         ' The path is PatekaKonfig & "IzvPar" & language & ".xml", so JazikIzv "EN" gives
         ' "IzvParEN.xml". A missing file throws here.
         Dim XmlRead As New System.Xml.XmlTextReader(PatekaKonfig & "IzvPar" & Zemi.JazikIzv & ".xml")
@@ -143,21 +143,17 @@ Public Class IzvIfc
                                 ' the file lets the later element overwrite the attributes it
                                 ' carries.
                                 If XmlRead.MoveToAttribute("Tekst") Then
-                                    TekstX = XmlRead.Value
-                                    .Tekst = TekstX
+                                    .Tekst = XmlRead.Value
                                 End If
                                 If XmlRead.MoveToAttribute("Font") Then
-                                    tFontX = XmlRead.Value
-                                    .Font = tFontX
+                                    .Font = XmlRead.Value
                                 End If
 
                                 If XmlRead.MoveToAttribute("Drg1") Then
-                                    Drg1X = XmlRead.Value
-                                    .Drg1 = Drg1X
+                                    .Drg1 = XmlRead.Value
                                 End If
                                 If XmlRead.MoveToAttribute("Drg2") Then
-                                    Drg2X = XmlRead.Value
-                                    .Drg2 = Drg2X
+                                    .Drg2 = XmlRead.Value
                                 End If
                             End With
                         End If
@@ -190,7 +186,6 @@ Public Class IzvIfc
 End Class
 
 Public Class IzvIfcKom
-    Private KolkuPolinja As Integer
 
     ''' <summary>
     ''' Opens and scans IzvKom&lt;language&gt;.xml on every call, so each lookup costs a full file
@@ -201,7 +196,7 @@ Public Class IzvIfcKom
         ' For "MK" the file is never opened and the caller's values stay as they are.
         If Zemi.JazikIzv = "MK" Then Return False
 
-        Dim TekstX, tFontX, Drg1X, Drg2X, KodX As String
+        Dim KodX As String
         Dim XmlRead As New System.Xml.XmlTextReader(PatekaKonfig & "IzvKom" & Zemi.JazikIzv & ".xml")
         XmlRead.XmlResolver = Nothing
         ' Only GoIma is reset; Tekst, Font, Drg1 and Drg2 keep the caller's values when there is
@@ -218,20 +213,16 @@ Public Class IzvIfcKom
                         If KodX = BarajKodPole Then
                             PoleReport.GoIma = True
                             If XmlRead.MoveToAttribute("Tekst") Then
-                                TekstX = XmlRead.Value
-                                PoleReport.Tekst = TekstX
+                                PoleReport.Tekst = XmlRead.Value
                             End If
                             If XmlRead.MoveToAttribute("Font") Then
-                                tFontX = XmlRead.Value
-                                PoleReport.Font = tFontX
+                                PoleReport.Font = XmlRead.Value
                             End If
                             If XmlRead.MoveToAttribute("Drg1") Then
-                                Drg1X = XmlRead.Value
-                                PoleReport.Drg1 = Drg1X
+                                PoleReport.Drg1 = XmlRead.Value
                             End If
                             If XmlRead.MoveToAttribute("Drg2") Then
-                                Drg2X = XmlRead.Value
-                                PoleReport.Drg2 = Drg2X
+                                PoleReport.Drg2 = XmlRead.Value
                             End If
                             Exit While
                         End If
@@ -285,7 +276,6 @@ Public Class IzvIzvestai
     Public Shared Sub Delovodnik(ByVal EkranPrinter As String, ByVal DatumOd As Date, ByVal DatumDo As Date)
         Dim MyCommand As New System.Data.SqlClient.SqlCommand
         Dim IzvForma As IzvPreglIzvestai
-        Dim Greska As Greski
 
         Dim ImeRep As String = "crDelovodnik"
         Dim ImeProc As String = "arh_Delovodnik"
