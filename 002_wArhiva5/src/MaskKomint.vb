@@ -212,9 +212,8 @@ Partial Public Class MaskKomint
         End If
         ' The grid rows are read with a 1-based index, so row r of the loop is Pole(..., r + 1).
         ' Rows whose bank code is blank are skipped, which drops the trailing empty entry row.
-        Dim BrRed As Integer = lstBanki.BrojNaRedici - 1, TekBrojStav As Integer = 0, BrojVoGrid As Integer
+        Dim BrRed As Integer = lstBanki.BrojNaRedici - 1, BrojVoGrid As Integer
         Dim NivBanki() As BazaKomint.KBankiStr
-        Dim ValProv As Boolean = True
         ReDim NivBanki(-1)
         If BrRed >= 0 Then
             BrojVoGrid = -1
@@ -243,7 +242,7 @@ Partial Public Class MaskKomint
         Else
             Moikomint.ImaBanka = "N"
         End If
-        Return ValProv
+        Return True
     End Function
     '********************************************
 
