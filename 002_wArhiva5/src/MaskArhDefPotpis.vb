@@ -15,7 +15,7 @@ Public Class MaskArhDefPotpis
     ''' handle its DodeliOdObj event.
     ''' </summary>
     Public Sub New(ByVal LokObj As BazaArhDefPotpis, ByVal AktMoznost As String)
-        MyBase.New(DirectCast(LokObj, BazaOpstObj), AktMoznost)
+        MyBase.New(LokObj, AktMoznost)
 
         'This call is required by the Windows Form Designer.
         InitializeComponent()
@@ -44,8 +44,6 @@ Public Class MaskArhDefPotpis
 
     Dim grboxOsn As New GroupBox
     Dim grboxVtor As New GroupBox
-
-    Dim sPoraka As String = ""
 
     Protected Overrides Sub NacrtajEkran()
         ' Both code lookups report through this error provider, so it is bound to the form before

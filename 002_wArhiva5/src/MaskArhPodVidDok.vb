@@ -2,8 +2,6 @@ Public Class MaskArhPodVidDok
 
     Private WithEvents MojPodVidDok As BazaArhPodVidDok
 
-    Private sPoraka As String = ""
-
     ''' <summary>
     ''' Builds every field control before InitializeComponent, then binds the record object and
     ''' creates the key control last.
@@ -21,7 +19,7 @@ Public Class MaskArhPodVidDok
         txtTrajnost = New wArhiva5.NumTextBox
 
         lblDodImeArhVid = New System.Windows.Forms.Label
-        lblImeArhVid = New System.Windows.Forms.Label
+        lblSif_ArhVidDok = New System.Windows.Forms.Label
         ' The description label must already exist here, because the lookup field receives it.
         ' Width 2 matches the key width of the document type screen.
         txtSif_ArhVidDok = New wArhiva5.TugaSifra("ArhVidDokum", 2, lblDodImeArhVid, GreskaProv)
@@ -56,7 +54,7 @@ Public Class MaskArhPodVidDok
         NovGroup(grboxOsn)
         DodPole("m-sifpodviddok", 5, lblSifra, txtSifra)
         DodPole("m-imepodviddok", 30, lblImePodVid, txtImePodVid)
-        DodPoleOpis("m-sifviddok", 2, lblImeArhVid, txtSif_ArhVidDok, lblDodImeArhVid, 30)
+        DodPoleOpis("m-sifviddok", 2, lblSif_ArhVidDok, txtSif_ArhVidDok, lblDodImeArhVid, 30)
 
         DodPole("m-trajnost", 2, lblTrajnost, txtTrajnost, lblDodTrajnost, "m-god")
 
@@ -97,7 +95,7 @@ Public Class MaskArhPodVidDok
         With MojPodVidDok
 
             ' The code is formatted with width 4, the same width given to the key control.
-            txtSifra.Text = TekProm.SrediSifra(Convert.ToString(.Sif_PodVidDok), 4)
+            txtSifra.Text = TekProm.SrediSifra(.Sif_PodVidDok, 4)
             txtImePodVid.Text = .ImePodVidDok
             txtSif_ArhVidDok.Text = .Sif_VidDok
             txtTrajnost.Text = Konv.ObjVoStr(.Trajnost)

@@ -2,8 +2,6 @@ Public Class MaskArhSostDokum
 
     Private WithEvents MoiSostDok As BazaArhSostDokum
 
-    Private sPoraka As String = ""
-
     ''' <summary>
     ''' The object is assigned and OstaviVrednosti is set before the key control is created, because
     ''' Kluc receives that object.
@@ -62,7 +60,7 @@ Public Class MaskArhSostDokum
 
         With MoiSostDok
             ' Sifra_OE is formatted with width 2, the width of the key field.
-            txtSifra.Text = TekProm.SrediSifra(Convert.ToString(.Sifra_OE), 2)
+            txtSifra.Text = TekProm.SrediSifra(.Sifra_OE, 2)
             txtIme.Text = .ImeSostDok
 
         End With

@@ -4,8 +4,6 @@ Public Class MaskArhVidDokum
 
     Private bGledajDanDokMaska As String
 
-    Private sPoraka As String = ""
-
     ''' <summary>
     ''' The object is assigned and OstaviVrednosti is set before the key control is created, because
     ''' Kluc receives that object.
@@ -66,7 +64,7 @@ Public Class MaskArhVidDokum
 
         With MoiVidDok
             ' Sifra_OE is formatted with width 2, the same as the key control.
-            txtSifra.Text = TekProm.SrediSifra(Convert.ToString(.Sifra_OE), 2)
+            txtSifra.Text = TekProm.SrediSifra(.Sifra_OE, 2)
             txtIme.Text = .ImeVidDok
 
         End With

@@ -29,13 +29,11 @@ Public Class MaskRabotnik
 #End Region
 
 #Region " Dizajner"
-	Private sPoraka As String = ""
 	Private bImaFirmi As Boolean = False
 	''' <summary>
 	''' Read once per form instance; only "D" turns on picture loading.
 	''' </summary>
 	Private bSlikaRabPodigni As String = TekParam.ZemiStr("SlikaRabPodigni")
-	Private bMozeVnesPlata As Boolean = True
 
 	Protected Overrides Sub NacrtajEkran()
 		' Error icons from GreskaProv are drawn on this form.
@@ -89,11 +87,6 @@ Public Class MaskRabotnik
 	Private Sub MoiRabotnik_DodeliOdObj() Handles MoiRabotnik.DodeliOdObj
 		With MoiRabotnik
 			txtSifra.Text = .Sifra_Rab
-
-			Dim SifraOrg As String = .Sifra_Oe
-			Dim ImeOrg As String = .ImeOrg
-			Dim ImeRab As String = .ImeRab
-			Dim Sifra_Firma As String = .Sifra_Firma
 
 			txtIme.Text = .ImeRab
 			lstSifra_Oe.NajdiPrikazi(.Sifra_Oe, .ImeOrg)
