@@ -91,7 +91,6 @@ Public Class SrvTxt
     ''' a "120" one after 1201.
     ''' </summary>
     Private Shared Sub GrupBBil(ByVal Tabela As DataTable, ByVal wDolz As Integer, ByVal acIdSumi() As String, ByVal IdPodgrupa As String)
-        Dim wKolku As Integer
         Dim TekRedica As DataRow
         Dim i As Integer
         Dim am As Integer
@@ -100,7 +99,6 @@ Public Class SrvTxt
         Dim TekGrup As String
         Dim TekIznos As Decimal
         Dim iGolem As Integer
-        Dim exc As Exception
 
 
         ' With no sum columns no subtotal rows are inserted.
@@ -140,7 +138,7 @@ Public Class SrvTxt
                         Try
                             TekIznos = ObjVoDec(TekRedica(acIdSumi(j)))
                             TekSuma(j) = TekSuma(j) + TekIznos
-                        Catch exc
+                        Catch exc As Exception
                         End Try
                     Next j
                 End If
@@ -157,13 +155,12 @@ Public Class SrvTxt
     ''' </summary>
     Public Shared Sub BBilSkraten(ByVal dsTek As DataSet, ByVal ImeNaFile As String, ByVal wOpcParam As String, ByVal acIdSumi() As String)
         Dim wFil As IO.StreamWriter
-        Dim i, j As Integer
-        Dim RedicaP, go As DataRow
-        Dim SostOp, TekZap, SozdadeP, SozdadeOp, SozdadeAnl, ImenaP, NovaSostOp, NovaSostP As String
+        Dim i As Integer
+        Dim TekZap, SozdadeP, SozdadeAnl, ImenaP As String
         Dim TekPodgrupa As String
         Dim PocSaldo, TekDol, TekPob, VkDol, VkPob, Saldo As Decimal
         Dim wTabela As DataTable
-        Dim wRedici, wKoloni As Integer
+        Dim wRedici As Integer
         Dim zapis As Boolean = False
 
         ' The 3-digit pass must run first: the 1-digit pass skips its rows and places each P1
@@ -177,7 +174,6 @@ Public Class SrvTxt
             zapis = True
             wTabela = dsTek.Tables(0)
             wRedici = wTabela.Rows.Count
-            wKoloni = wTabela.Columns.Count
 
             TekZap = "Konto"
             TekZap &= vbTab & "Ime"
@@ -207,7 +203,6 @@ Public Class SrvTxt
                     SozdadeP = ""
                 End If
                 SozdadeAnl = ObjVoStr(wTabela.Rows(i)("Kto_Anal")).Trim
-                SostOp = SozdadeAnl
                 ' Account is right-padded with zeros to the group width: detail 1001 becomes
                 ' 100100, a P3 total 100 stays 100.
                 If TekPodgrupa = "P" Then
@@ -277,7 +272,6 @@ Public Class SrvTxt
     Public Shared Function StaviVoTxt(ByVal dsTek As DataSet, ByVal ImeNaFile As String, ByVal SoNaslovi As DaNe, ByVal DecZnak As String) As Boolean
         Dim wFil As IO.StreamWriter
         Dim i, j As Integer
-        Dim wRedicaRez As DataRow
         Dim wRezultanta As Object
         Dim wRez As String
         Dim TekZap As String
@@ -383,7 +377,7 @@ Public Class SrvTxt
         Dim wFil As IO.StreamWriter
         Dim i As Integer
         Dim Naracka As Decimal
-        Dim ImeN, TekZap As String
+        Dim SifraArt, TekZap As String
         Dim wTabela As DataTable
         Dim wRedici As Integer
         Dim zapis As Boolean = False
@@ -401,10 +395,10 @@ Public Class SrvTxt
             wFil.WriteLine()
             For i = 0 To wRedici - 1
                 Naracka = ObjVoDec(wTabela.Rows(i)("Kolic"))
-                ImeN = ObjVoStr(wTabela.Rows(i)("Sifra_art"))
+                SifraArt = ObjVoStr(wTabela.Rows(i)("Sifra_art"))
                 TekZap = ObjVoStr(wTabela.Rows(i)("ImeArt"))
 
-                TekZap = ImeN & vbTab & TekZap & vbTab & Naracka.ToString
+                TekZap = SifraArt & vbTab & TekZap & vbTab & Naracka.ToString
                 wFil.WriteLine(TekZap)
             Next
         Catch
