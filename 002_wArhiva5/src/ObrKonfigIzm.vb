@@ -14,11 +14,9 @@ Public Class ObrKonfigIzm
     Private WithEvents txtAkcija As New StrTextBox(1, "DN", False, GreskaProv)
     Private lblPole As New System.Windows.Forms.Label
     Private lblDataType As New System.Windows.Forms.Label
-    Private lblVrednostNum As New System.Windows.Forms.Label
     Private lblVrednost As New System.Windows.Forms.Label
     Private lblAkcija As New System.Windows.Forms.Label
     Private lblGolemina As New System.Windows.Forms.Label
-    Private lblInicDat As New System.Windows.Forms.Label
     Public bPole As String
     Public bVredn As String
     Public bTip As String
@@ -92,7 +90,6 @@ Public Class ObrKonfigIzm
     Protected Overrides Sub IzvrsiObrabotka()
 
         Dim cmd As New SqlCommand
-        Dim tn As SqlTransaction
         Try
 
             With cmd
@@ -100,7 +97,6 @@ Public Class ObrKonfigIzm
                 .CommandType = CommandType.StoredProcedure
                 .CommandText = "arh_Konfig"
                 .CommandTimeout = 180
-                .Transaction = tn
                 .Parameters.Clear()
                 .Parameters.Add("@Pole", txtPole.Text)
                 .Parameters.Add("@DataType", bTip)

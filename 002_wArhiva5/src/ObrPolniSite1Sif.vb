@@ -43,7 +43,6 @@ Public Class ObrPolniSite1Sif
     End Sub
 
     Protected Overrides Sub DrugoLoad()
-        Dim ValNaKont As New Font(TekProm.fontTekNum, 11)
         TekstPoraki.Height = 50
         Me.ActiveControl = txtZapocni
     End Sub

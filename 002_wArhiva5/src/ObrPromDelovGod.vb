@@ -9,8 +9,6 @@ Public Class ObrPromDelovGod
 
     Private GreskaProv As New ErrorProvider
 
-    Private bZapocni As String
-
     Private lblDelovGod As New Label
     Private WithEvents txtDelovGod As New StrTextBox(4, "", False, GreskaProv)
 
@@ -46,7 +44,6 @@ Public Class ObrPromDelovGod
         ' Prefilled with the current working year, so running unchanged sends the same year again.
         txtDelovGod.Text = ObjVoStr(TekParam.DelovGod)
 
-        Dim ValNaKont As New Font(TekProm.fontTekNum, 11)
         TekstPoraki.Height = 50
         Me.ActiveControl = txtDelovGod
     End Sub

@@ -43,7 +43,6 @@ Public Class ObrTruncateLog
     End Sub
 
     Protected Overrides Sub DrugoLoad()
-        Dim ValNaKont As New Font(TekProm.fontTekNum, 11)
         TekstPoraki.Height = 50
         Me.ActiveControl = txtZapocni
     End Sub
