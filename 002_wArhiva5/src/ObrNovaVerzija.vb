@@ -58,7 +58,6 @@ Public Class ObrNovaVerzija
     End Function
     Protected Overrides Sub IzvrsiObrabotka()
         Dim Greska As Boolean = False
-        Dim Spisok As New ArrayList
 
         Dim wsp As Boolean = PrevzemiFajlovi()
 
@@ -136,8 +135,8 @@ Public Class ObrNovaVerzija
         Dim useri As String
         Dim pass As String
         Dim server As String
-        Dim dar As FTPdirectory
-        Dim csvs As FTPdirectory
+        Dim Lista As FTPdirectory
+        Dim Fajlovi As FTPdirectory
 
         Try
 
@@ -149,8 +148,8 @@ Public Class ObrNovaVerzija
             Else
                 wFtp = New FTPclient(Zemi.VerServer)
             End If
-            dar = wFtp.ListDirectoryDetail("")
-            csvs = dar.GetFiles("")
+            Lista = wFtp.ListDirectoryDetail("")
+            Fajlovi = Lista.GetFiles("")
 
         Catch ex As Exception
             TekstPoraki.AppendText(ex.Message & vbCrLf)
@@ -159,7 +158,7 @@ Public Class ObrNovaVerzija
 
         Dim ftpFile As FTPfileInfo
 
-        For Each ftpFile In csvs
+        For Each ftpFile In Fajlovi
             Try
 
                 ' Lokalno samo imeto na fajlot, za da ostane vo TempFolder.

@@ -184,7 +184,7 @@ Public Class ObrPopraviVlIzl
     ''' code, the entry's date and time parsed back from the grid text, and its code.
     ''' </summary>
     Private Sub PromeniVlIzl(ByVal pSifRab As String)
-        Dim lRedica, lKol, lPrekin As Int32
+        Dim lBrRedici, lRed, lPrekin As Int32
         ' Counts rows sent, e.g. 3 flagged rows out of 10 gives "VNESENI SE 3 DOKUMENTI".
         Dim Semafor As Int32 = 0
         lPrekin = 0
@@ -199,17 +199,17 @@ Public Class ObrPopraviVlIzl
 
         Try
 
-            lRedica = lstStavki.BrojNaRedici
-            For lKol = 1 To lRedica
+            lBrRedici = lstStavki.BrojNaRedici
+            For lRed = 1 To lBrRedici
                 With SQL
-                    If lstStavki.Pole("cepnat", lKol) = "D" Then
+                    If lstStavki.Pole("cepnat", lRed) = "D" Then
                         .Parameters.Clear()
                         .Parameters.Add(New SqlParameter("@Sifra_Rab", pSifRab))
                         ' The grid text came from Convert.ToString on the loaded Datum, so both
                         ' conversions use the current culture and the value sent back carries at
                         ' most whole seconds.
-                        .Parameters.Add(New SqlParameter("@Datum", Convert.ToDateTime(lstStavki.Pole("datvre", lKol))))
-                        .Parameters.Add(New SqlParameter("@Kod", lstStavki.Pole("kod", lKol)))
+                        .Parameters.Add(New SqlParameter("@Datum", Convert.ToDateTime(lstStavki.Pole("datvre", lRed))))
+                        .Parameters.Add(New SqlParameter("@Kod", lstStavki.Pole("kod", lRed)))
                         .ExecuteNonQuery()
                         Semafor += 1
                     End If

@@ -128,7 +128,7 @@ Public Class PodgKnigaPodVid
 
     Protected Overrides Sub IzvrsiPrikaz()
 
-        Dim Iznos As Integer
+        Dim BrCekirani As Integer
 
         If UnvFunkcii.DaliIstaGodina(txtDatumOd.Value, txtDatumDO.Value) = False Then
 
@@ -142,11 +142,9 @@ Public Class PodgKnigaPodVid
 
         Dim ImeCek As String = ""
 
-        Iznos = 0
+        BrCekirani = lstSifra_Oe.KolkuImaCekirani
 
-        Iznos = lstSifra_Oe.KolkuImaCekirani
-
-        If Iznos < 3 Then
+        If BrCekirani < 3 Then
             ImeCek = lstSifra_Oe.DajImeCekirani
         Else
             ImeCek = lstSifra_Oe.DajCekirani

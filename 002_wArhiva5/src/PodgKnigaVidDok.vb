@@ -106,12 +106,12 @@ Public Class PodgKnigaVidDok
 
     Protected Overrides Sub IzvrsiPrikaz()
 
-        Dim Od As String
-        Dim Dol As String
+        Dim DatDo As String
+        Dim DatOd As String
 
         If chSite.Checked = False Then
-            Dol = txtOd.Text
-            Od = txtDo.Text
+            DatOd = txtOd.Text
+            DatDo = txtDo.Text
         End If
 
         If UnvFunkcii.DaliIstaGodina(txtDatumOd.Value, txtDatumDO.Value) = False Then
@@ -122,7 +122,7 @@ Public Class PodgKnigaVidDok
         End If
 
 
-        IzvIzvestai.KnigaVidDok(KadeIzv, txtDatumOd.Value, txtDatumDO.Value, txtSif_VidDok.Text, Dol, Od)
+        IzvIzvestai.KnigaVidDok(KadeIzv, txtDatumOd.Value, txtDatumDO.Value, txtSif_VidDok.Text, DatOd, DatDo)
 
 
     End Sub
