@@ -3,7 +3,7 @@
 -- file here, in name order, to the mariadb command-line client (`mariadb arhiva < file`): first
 -- 01_schema.sql (tables), then the procedures by area (10_..., 20_..., ...), then 90_seed.sql.
 -- A file that defines procedures starts with `DELIMITER $$` and ends each statement with `$$`;
--- other files use `;`. Later issues add their own files (NN_area.sql) in the same form.
+-- other files use `;`. New areas add their own files (NN_area.sql) in the same form.
 -- Procedures follow the program's SqlClient calls: parameter @X of a call is p_X here; the call's
 -- ReturnValue (e.g. @Greska) is OUT p_RETURN_VALUE; errors are raised with
 -- SIGNAL SQLSTATE '45000' SET MESSAGE_TEXT = '...', MYSQL_ERRNO = 50000.
