@@ -292,8 +292,8 @@ Public Class BazaArhDokumenti
         Dim brDokumenti As Integer = bDokumenti.Length()
         Dim Patekapom As String = ""
         Dim RacunarFTP As String = ""
-        Dim A06 As String = ""
-        Dim Ftp As String = ""
+        Dim Folder As String = ""
+        Dim ImeFajl As String = ""
         Dim indeks As Integer = 0
 
         Try
@@ -303,11 +303,11 @@ Public Class BazaArhDokumenti
                 If Not Patekapom.StartsWith("ftp") Then Continue For
                 Faltovi = Patekapom.Split("/")
                 RacunarFTP = Faltovi(2)
-                A06 = Faltovi(3)
-                Ftp = Faltovi(4)
+                Folder = Faltovi(3)
+                ImeFajl = Faltovi(4)
 
                 Dim ftpBrisi As New wFtpClient(RacunarFTP, bUsername, bPassword)
-                ftpBrisi.FtpDelete(A06 & "/" & Ftp)
+                ftpBrisi.FtpDelete(Folder & "/" & ImeFajl)
 
             Next
 
@@ -411,19 +411,19 @@ Public Class BazaArhDokumenti
         Dim Faltovi() As String
         Dim Temppateka As String
         Dim RacunarFTP As String
-        Dim A06 As String
-        Dim Ftp As String
+        Dim Folder As String
+        Dim ImeFajl As String
         Try
             Temppateka = patekaFTP.Substring(6, patekaFTP.Length - 6)
             Faltovi = Temppateka.Split("/")
             RacunarFTP = Faltovi(0)
-            A06 = ""
-            A06 = Faltovi(1)
-            Ftp = ""
-            Ftp = Faltovi(2)
+            Folder = ""
+            Folder = Faltovi(1)
+            ImeFajl = ""
+            ImeFajl = Faltovi(2)
 
             Dim ftpStartuvaj As New wFtpClient(RacunarFTP, bUsername, bPassword)
-            result = ftpStartuvaj.Upload(patekaLocal, A06 & "/" & Ftp)
+            result = ftpStartuvaj.Upload(patekaLocal, Folder & "/" & ImeFajl)
             ' result becomes True whenever Upload returns without an exception. An upload that
             ' throws fails the save, so its transaction is rolled back.
             result = True
@@ -439,24 +439,24 @@ Public Class BazaArhDokumenti
         Dim Faltovi() As String
         Dim Temppateka As String
         Dim RacunarFTP As String
-        Dim A06 As String
-        Dim Ftp As String
+        Dim Folder As String
+        Dim ImeFajl As String
         Try
             ' The same six-character prefix rule as in ZacuvajFTP applies. The file is written
             ' under its FTP file name to PatekaExe & "ArhTempDoc\".
             Temppateka = patekaFTP.Substring(6, patekaFTP.Length - 6)
             Faltovi = Temppateka.Split("/")
             RacunarFTP = Faltovi(0)
-            A06 = ""
-            A06 = Faltovi(1)
-            Ftp = ""
-            Ftp = Faltovi(2)
+            Folder = ""
+            Folder = Faltovi(1)
+            ImeFajl = ""
+            ImeFajl = Faltovi(2)
 
             Dim ftpStartuvaj As New wFtpClient(RacunarFTP, bUsername, bPassword)
-            result = ftpStartuvaj.Download(A06 & "/" & Ftp, bPatekaExe & "ArhTempDoc\" & Ftp, True)
-            bDokumenti(i).PodatokDok = IO.File.ReadAllBytes(bPatekaExe & "ArhTempDoc\" & Ftp)
-            bDokumenti(i).PatekaDokLocal = patekaLocal & Ftp
-            bDokumenti(i).PatekaDokTemp = patekaLocal & Ftp
+            result = ftpStartuvaj.Download(Folder & "/" & ImeFajl, bPatekaExe & "ArhTempDoc\" & ImeFajl, True)
+            bDokumenti(i).PodatokDok = IO.File.ReadAllBytes(bPatekaExe & "ArhTempDoc\" & ImeFajl)
+            bDokumenti(i).PatekaDokLocal = patekaLocal & ImeFajl
+            bDokumenti(i).PatekaDokTemp = patekaLocal & ImeFajl
         Catch eError As Exception
             MsgBox(eError.Message)
         End Try
@@ -545,7 +545,7 @@ Public Class BazaArhDokumenti
                                      ByVal pPodBroevi As String, _
                                      ByVal cnTek As SqlConnection) As Boolean
         Dim cmdPodDr As New SqlCommand
-        Dim D6SD As New DataSet
+        Dim DsPom As New DataSet
         Dim DaPom As SqlDataAdapter
         Dim rind As Integer
 
@@ -567,15 +567,15 @@ Public Class BazaArhDokumenti
         End With
         Try
             DaPom = New SqlDataAdapter(cmdPodDr)
-            DaPom.Fill(D6SD)
-            If D6SD.Tables.Count > 0 Then
-                If D6SD.Tables(0).Rows.Count > 0 Then
+            DaPom.Fill(DsPom)
+            If DsPom.Tables.Count > 0 Then
+                If DsPom.Tables(0).Rows.Count > 0 Then
                     rind = 0
                     bImaseDrDok = True
                     ' ReDim replaces the array, so files added with DodadiFajl before the load are
                     ' dropped.
-                    ReDim bDokumenti(D6SD.Tables(0).Rows.Count - 1)
-                    With D6SD.Tables(0)
+                    ReDim bDokumenti(DsPom.Tables(0).Rows.Count - 1)
+                    With DsPom.Tables(0)
                         For rind = 0 To .Rows.Count() - 1
                             ' Datoteka zacuvana vo bazata pred da se vkluci FTP se podiga od bazata.
                             If daliFtp = "D" AndAlso ObjVoStr(.Rows(rind)("PatekaDoc")).StartsWith("ftp") Then
@@ -616,7 +616,7 @@ Public Class BazaArhDokumenti
                                      ByVal pPodBroevi As String, _
                                      ByVal cnTek As SqlConnection) As Boolean
         Dim cmdPodArhDokr As New SqlCommand
-        Dim D6SD As New DataSet
+        Dim DsPom As New DataSet
         Dim DaPom As SqlDataAdapter
         Dim rind As Integer
 
@@ -636,13 +636,13 @@ Public Class BazaArhDokumenti
         End With
         Try
             DaPom = New SqlDataAdapter(cmdPodArhDokr)
-            DaPom.Fill(D6SD)
-            If D6SD.Tables.Count > 0 Then
-                If D6SD.Tables(0).Rows.Count > 0 Then
+            DaPom.Fill(DsPom)
+            If DsPom.Tables.Count > 0 Then
+                If DsPom.Tables(0).Rows.Count > 0 Then
                     rind = 0
                     bImaseArhDokrVrski = True
-                    ReDim bArhDokrVrska(D6SD.Tables(0).Rows.Count - 1)
-                    With D6SD.Tables(0)
+                    ReDim bArhDokrVrska(DsPom.Tables(0).Rows.Count - 1)
+                    With DsPom.Tables(0)
                         For rind = 0 To .Rows.Count() - 1
                             ' The key parts come from the arguments, not from the row. They must
                             ' be numeric strings for Convert.ToInt32.
@@ -774,11 +774,11 @@ Public Class BazaArhDokumenti
 
     'Ova se povikuva samo interno od ovoj objekt
     Private Function SebePodigni() As Boolean
-        Dim N6Greska As Greski
+        Dim NasaGreska As Greski
 
         ' The error from loading is dropped here. Callers see only the Boolean result and the
         ' DodeliOdObj event.
-        SebePodigni = Podigni(True, PodigniOpcii.PostoiNepostoi, N6Greska)
+        SebePodigni = Podigni(True, PodigniOpcii.PostoiNepostoi, NasaGreska)
 
         RaiseEvent DodeliOdObj()
     End Function
@@ -786,13 +786,13 @@ Public Class BazaArhDokumenti
     '------------------- Najdi Sleden Arh Broj vo godinava (a inc za 1) -----------
     Public Function SledenBroj() As String
         Dim ErrorNum As Integer
-        Dim N6At As New SqlCommand
+        Dim MojCmd As New SqlCommand
         Dim gPoraka As String
 
         If bDelov_god = "" Then Return ""
 
         Try
-            With N6At
+            With MojCmd
                 .Connection = cn
                 .CommandType = CommandType.StoredProcedure
                 .CommandText = "arh_NajdiSleden_ArhBroj"
@@ -826,13 +826,13 @@ Public Class BazaArhDokumenti
     '------------------- Najdi Sleden Arh Podbroevi vo arhivata (a inc za 1) -----------
     Public Function SledenBrojPodBroevi() As String
         Dim ErrorNum As Integer
-        Dim N6At As New SqlCommand
+        Dim MojCmd As New SqlCommand
         Dim gPoraka As String
 
         If Not (bDelov_god <> "" AndAlso bArh_Broj <> "") Then Return ""
 
         Try
-            With N6At
+            With MojCmd
                 .Connection = cn
                 .CommandType = CommandType.StoredProcedure
                 .CommandText = "arh_NajdiSleden_PodBroj"
