@@ -62,7 +62,6 @@ Public Class BazaArhDokumenti
     Private bIznos_Dok As Decimal
     Private bVaznost_Dok As Date
     Private pDelov_god, pArh_Broj, pPodBroevi As String
-    Private MojArhDokumenti As BazaArhDokumenti
 
     '---------------- Slika od dokumentot -------------------------------
     Private bDaliPodigniSlika As Boolean
@@ -417,9 +416,7 @@ Public Class BazaArhDokumenti
             Temppateka = patekaFTP.Substring(6, patekaFTP.Length - 6)
             Faltovi = Temppateka.Split("/")
             RacunarFTP = Faltovi(0)
-            Folder = ""
             Folder = Faltovi(1)
-            ImeFajl = ""
             ImeFajl = Faltovi(2)
 
             Dim ftpStartuvaj As New wFtpClient(RacunarFTP, bUsername, bPassword)
@@ -447,9 +444,7 @@ Public Class BazaArhDokumenti
             Temppateka = patekaFTP.Substring(6, patekaFTP.Length - 6)
             Faltovi = Temppateka.Split("/")
             RacunarFTP = Faltovi(0)
-            Folder = ""
             Folder = Faltovi(1)
-            ImeFajl = ""
             ImeFajl = Faltovi(2)
 
             Dim ftpStartuvaj As New wFtpClient(RacunarFTP, bUsername, bPassword)
@@ -570,7 +565,6 @@ Public Class BazaArhDokumenti
             DaPom.Fill(DsPom)
             If DsPom.Tables.Count > 0 Then
                 If DsPom.Tables(0).Rows.Count > 0 Then
-                    rind = 0
                     bImaseDrDok = True
                     ' ReDim replaces the array, so files added with DodadiFajl before the load are
                     ' dropped.
@@ -639,7 +633,6 @@ Public Class BazaArhDokumenti
             DaPom.Fill(DsPom)
             If DsPom.Tables.Count > 0 Then
                 If DsPom.Tables(0).Rows.Count > 0 Then
-                    rind = 0
                     bImaseArhDokrVrski = True
                     ReDim bArhDokrVrska(DsPom.Tables(0).Rows.Count - 1)
                     With DsPom.Tables(0)
