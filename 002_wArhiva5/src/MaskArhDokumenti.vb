@@ -547,7 +547,6 @@ Public Class MaskArhDokumenti
                         ' A VB array bound is the last index, so this holds 1025 bytes. Only
                         ' the first 1024 are used per read.
                         Dim bojta(Buflen) As Byte
-                        ReDim bojta(Buflen)
                         Dim Rabota As Boolean = True
                         Do While Rabota
                             Dim KolkuProcitao = PrivremenoOdlozi.Read(bojta, 0, Buflen)
@@ -729,7 +728,6 @@ Public Class MaskArhDokumenti
             pozicijaLevo += .Width
 
         End With
-        Dim Edvo As Integer = Math.Round(Me.wbDokumenti.Width * 0.5, 0)
         With wbNapred
             .Location = New Point(pozicijaLevo, pozicijaGore + System.Convert.ToInt32(visinaBrowser * 0.5))
             .Size = New Size(30, 30)
@@ -836,7 +834,7 @@ Public Class MaskArhDokumenti
         PonudiArhBrojZaDelovGod(txtDelovGod.Text)
     End Sub
 
-    Private Sub txtArhBroj_KeyPress(ByVal sender As Object, ByVal e As KeyEventArgs) Handles txtArhBroj.KeyDown
+    Private Sub txtArhBroj_KeyDownPopUp(ByVal sender As Object, ByVal e As KeyEventArgs) Handles txtArhBroj.KeyDown
         ' End opens the number popup, which writes into both the number and sub-number fields.
         If e.KeyCode = System.Windows.Forms.Keys.End Then
             PopUpArhDok = New wArhiva5.NasPanelPopUpArhDok(modPrv.oForm, 5, 100, Me.txtArhBroj, Me.txtPodBroevi)
@@ -1050,7 +1048,6 @@ Public Class MaskArhDokumenti
                             ' old bytes remain past the new content.
                             Using PrivremenoCitaj As Stream = Fajl.OpenFile
                             Dim bojta(Buflen) As Byte
-                            ReDim bojta(Buflen)
                             Dim Rabota As Boolean = True
                             Do While Rabota
                                 Dim KolkuProcitao = PrivremenoOdlozi.Read(bojta, 0, Buflen)
@@ -1143,7 +1140,6 @@ Public Class MaskArhDokumenti
 
     Private Sub PrikaziCFMADok(ByVal Sifra_Kup As Integer, ByRef Izbrani_Dok() As BazaArhDokumenti.ArhDokr_Vrska, ByVal Datum_Dok As Date)
         Dim sqlcmm As New System.Data.SqlClient.SqlCommand
-        Dim proces As Integer = 0
         Try
 
             With sqlcmm
@@ -1227,7 +1223,7 @@ Public Class MaskArhDokumenti
             If arhDokrVrski(i).Datum_Nal <> Konv.DefDatum Then
                 ' "/" in a custom date format is the current culture's separator, so the text may
                 ' not contain slashes.
-                datNalog = Format(arhDokrVrski(i).Datum_Nal, "dd/MM/yyyy").ToString()
+                datNalog = Format(arhDokrVrski(i).Datum_Nal, "dd/MM/yyyy")
             End If
 
             Redica = New String() {Konv.IntVoStr(arhDokrVrski(i).Sifra_Oe), _
@@ -1314,8 +1310,6 @@ Public Class MaskArhDokumenti
     ''' </summary>
     Private Function PopolniPrivil() As Boolean
         Dim dr As System.Data.SqlClient.SqlDataReader
-        Dim red As String = ""
-        Dim select_sql As String = ""
         Dim com As New System.Data.SqlClient.SqlCommand
         Dim Privil As ArhPrivil
 
