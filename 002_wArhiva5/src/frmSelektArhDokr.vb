@@ -38,18 +38,11 @@ Partial Public Class frmSelektArhDokr
     Private txtBroj_Dok As New OpstTextBox
     Private txtDokument As New OpstTextBox
     Private txtDatum_Dok As New OpstTextBox
-    Private txtSifra_Kup As New OpstTextBox
-    Private txtImeKup As New OpstTextBox
     Private txtOpis As New OpstTextBox
     Private txtSifra_Nal As New OpstTextBox
     Private txtBroj_Nal As New OpstTextBox
     Private txtDatum_Nal As New OpstTextBox
     Private txtNalog As New OpstTextBox
-    Private txtDelov_God As New OpstTextBox
-    Private txtArh_Broj As New OpstTextBox
-    Private txtPodBroevi As New OpstTextBox
-    Private txtDatum_Arh As New OpstTextBox
-    Private txtPredmet As New OpstTextBox
 
     Private txtIznos As New NumTextBox
 
@@ -196,7 +189,6 @@ Partial Public Class frmSelektArhDokr
     Private Sub PopolniOdDobienCmd(ByVal selCmd As SqlCommand)
         Dim rRed As SqlDataReader
         Dim bMatrica() As String
-        Dim sMsg As String
 
         Dim bImaRedici As Boolean
 
@@ -215,25 +207,24 @@ Partial Public Class frmSelektArhDokr
         rRed = selCmd.ExecuteReader
         ' This gives wKolkuPolinja + 1 cells, indexed from 0. Cell 0 is the "+" marker column.
         ReDim bMatrica(wKolkuPolinja)
-        sMsg = ""
         bImaRedici = False
         Try
         While rRed.Read = True
             bImaRedici = True
 
             bMatrica(0) = " "
-            bMatrica(1) = CStr(ObjVoStr(rRed.Item("Sifra_Oe"))).Trim
-            bMatrica(2) = CStr(ObjVoStr(rRed.Item("Sifra_Dok"))).Trim
-            bMatrica(3) = CStr(ObjVoStr(rRed.Item("Broj_Dok"))).Trim
+            bMatrica(1) = ObjVoStr(rRed.Item("Sifra_Oe")).Trim
+            bMatrica(2) = ObjVoStr(rRed.Item("Sifra_Dok")).Trim
+            bMatrica(3) = ObjVoStr(rRed.Item("Broj_Dok")).Trim
             ' The visible document label is composed from the three hidden key cells above.
             bMatrica(4) = UnvFormat.OeDokBroj(bMatrica(1), bMatrica(2), bMatrica(3))
-            bMatrica(5) = Format(ObjVoDate(rRed.Item("Datum_Dok")), "dd/MM/yyyy").ToString
+            bMatrica(5) = Format(ObjVoDate(rRed.Item("Datum_Dok")), "dd/MM/yyyy")
             ' The amount is stored as formatted text and parsed back with ObjVoDec when the
             ' selection is confirmed.
-            bMatrica(6) = CDec(ObjVoDec(rRed.Item("Iznos"))).ToString(fTxtIznos)
-            bMatrica(7) = CStr(ObjVoStr(rRed.Item("Opis"))).ToString
-            bMatrica(8) = CStr(ObjVoStr(rRed.Item("Sifra_Nal"))).Trim
-            bMatrica(9) = CStr(ObjVoStr(rRed.Item("Broj_Nal"))).Trim
+            bMatrica(6) = ObjVoDec(rRed.Item("Iznos")).ToString(fTxtIznos)
+            bMatrica(7) = ObjVoStr(rRed.Item("Opis"))
+            bMatrica(8) = ObjVoStr(rRed.Item("Sifra_Nal")).Trim
+            bMatrica(9) = ObjVoStr(rRed.Item("Broj_Nal")).Trim
             ' The ledger label is built only when Broj_Nal is present, otherwise the cell holds a
             ' single space.
             If bMatrica(9).Trim <> "" Then
@@ -243,8 +234,8 @@ Partial Public Class frmSelektArhDokr
             End If
             ' The date is checked as text first, so an empty Datum_Nal is shown as a blank instead
             ' of being formatted.
-            If CStr(ObjVoStr(rRed.Item("Datum_Nal"))).Trim <> "" Then
-                bMatrica(11) = Format(ObjVoDate(rRed.Item("Datum_Nal")), "dd/MM/yyyy").ToString
+            If ObjVoStr(rRed.Item("Datum_Nal")).Trim <> "" Then
+                bMatrica(11) = Format(ObjVoDate(rRed.Item("Datum_Nal")), "dd/MM/yyyy")
             Else
                 bMatrica(11) = " "
             End If
