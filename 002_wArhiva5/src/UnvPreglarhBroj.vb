@@ -12,7 +12,6 @@ Public Class UnvPreglarhBroj
     Public Shared Function PreglArhDok(ByVal DelovGod As String, ByRef PodBroevi As String) As String
 
         Dim ArhBroj As String
-        Dim PredefUslov As String = ""
 
         Dim cmd As SqlClient.SqlCommand = New SqlClient.SqlCommand
         With cmd
@@ -74,16 +73,16 @@ Public Class UnvPreglarhBroj
     Public Shared Function PodigniArhivskiDokument(ByVal Delov_God As String, ByVal Arh_Broj As String, ByVal PodBroevi As String, ByVal cnTek As SqlClient.SqlConnection, ByVal Naslov As String) As Boolean
 
         Dim bDokumentiPateka() As String
-        Dim TmpPatekaExe As String = Zemi.ZemiKonfig("PatekaTemp")
+        Dim PatekaTemp As String = Zemi.ZemiKonfig("PatekaTemp")
 
         Try
-            If PodigniPatekiArhDokument(Delov_God, Arh_Broj, PodBroevi, cnTek, TmpPatekaExe, bDokumentiPateka) Then
+            If PodigniPatekiArhDokument(Delov_God, Arh_Broj, PodBroevi, cnTek, PatekaTemp, bDokumentiPateka) Then
                 If bDokumentiPateka IsNot Nothing Then
-                    Dim i As String
-                    For Each i In bDokumentiPateka
-                        If i <> "" Then
+                    Dim Pateka As String
+                    For Each Pateka In bDokumentiPateka
+                        If Pateka <> "" Then
                             Application.DoEvents()
-                            Process.Start(i)
+                            Process.Start(Pateka)
                         End If
                     Next
                 End If
@@ -142,7 +141,6 @@ Public Class UnvPreglarhBroj
             cDataAdapt.Fill(cDataSet)
             If cDataSet.Tables.Count > 0 Then
                 If cDataSet.Tables(0).Rows.Count > 0 Then
-                    i = 0
                     ReDim bDokumenti(cDataSet.Tables(0).Rows.Count - 1)
                     With cDataSet.Tables(0)
                         For i = 0 To .Rows.Count - 1
@@ -187,7 +185,7 @@ Public Class UnvPreglarhBroj
         IO.File.Delete(Privremeno)
     End Function
 
-    Private Shared Function ZacuvajLokalno(ByVal DrugiDokumenti() As ArhDokument, ByVal PatekaExe As String, ByRef ZacuvaniPateki() As String) As Boolean
+    Private Shared Function ZacuvajLokalno(ByVal DrugiDokumenti() As ArhDokument, ByVal PatekaTemp As String, ByRef ZacuvaniPateki() As String) As Boolean
 
         ZacuvajLokalno = False
         Dim gen As New Random()
@@ -208,11 +206,11 @@ Public Class UnvPreglarhBroj
             Dim vlst As IO.MemoryStream
             Dim TokDat As IO.Stream
 
-            If Not IO.Directory.Exists(PatekaExe & "ArhTempDoc") Then
-                IO.Directory.CreateDirectory(PatekaExe & "ArhTempDoc")
+            If Not IO.Directory.Exists(PatekaTemp & "ArhTempDoc") Then
+                IO.Directory.CreateDirectory(PatekaTemp & "ArhTempDoc")
             End If
 
-            Dim PatekaStartTemp As String = PatekaExe & "ArhTempDoc\"
+            Dim PatekaStartTemp As String = PatekaTemp & "ArhTempDoc\"
 
             For i = 0 To j
                 If DrugiDokumenti(i).PodatokDok Is Nothing Then
@@ -227,7 +225,6 @@ Public Class UnvPreglarhBroj
                     dolzPak = 1024
                     vlst = New IO.MemoryStream(DrugiDokumenti(i).PodatokDok)
                     TokDat = IO.File.Create(PatekaStartTemp & FNDel)
-                    ReDim BajtTekst(dolzPak)
                     ReDim BajtTekst(dolzPak)
                     raboten = True
                     Do While (raboten)
