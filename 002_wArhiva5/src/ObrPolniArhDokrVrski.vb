@@ -219,7 +219,6 @@ Public Class ObrPolniArhDokrVrski
     End Function
     Private Function PrefDokVoArh() As Boolean
         'zemi gi konfiguracionite podatoci
-        Dim LCmd As New SqlClient.SqlCommand
         PrefDokVoArh = True
 
         ' Without configuration rows nothing is read or written, and no transaction is begun.
@@ -278,13 +277,13 @@ Public Class ObrPolniArhDokrVrski
                             Dim pPredmet As String
                             Dim pDatumArh As Date
                             Dim pVaznostArh As Date
-                            Dim pDapATrajnostOdSor As String
+                            Dim pIme_Lice As String
                             Dim pSif_ArhPodVid As String
-                            Dim pSifra_Mesto As String
+                            Dim pTraenDok As String
                             Dim pPatekaDok As String
 
                             pPredmet = ""
-                            pDapATrajnostOdSor = ""
+                            pIme_Lice = ""
                             pDatumArh = Date.Today
                             pSif_ArhPodVid = ""
                             If K.SifPodVidDok <> "" Then pSif_ArhPodVid = K.SifPodVidDok
@@ -294,14 +293,14 @@ Public Class ObrPolniArhDokrVrski
                             ' so 10 gives today plus ten years. A failed lookup yields 0, which
                             ' makes the validity today.
                             pVaznostArh = Date.Today.AddYears(PodiGniArhPodVidDok(SqlTrans, pSif_ArhPodVid))
-                            pSifra_Mesto = "N"
+                            pTraenDok = "N"
                             ' Documents missing a unit, type or number are skipped. The numbers
                             ' already looked up for them are not saved.
                             If M.Sifra_Oe <> 0 AndAlso M.Sifra_Dok <> 0 AndAlso M.Broj_Dok <> 0 Then
 
                                 'zacuvaj go vo baza
 
-                                ZauvajArhDokumenti(SqlTrans, DelovenGod, ArhBroj, PodBrojDok, pPredmet, ObjVoDate(M.Datum_Dok), M.Sifra_Kup, pDapATrajnostOdSor, M.Broj_Dok, ObjVoStr(M.Sifra_Oe), ObjVoDate(pDatumArh), pSif_ArhPodVid, "", M.IznosDok, "", pSifra_Mesto, pPatekaDok, pVaznostArh)
+                                ZauvajArhDokumenti(SqlTrans, DelovenGod, ArhBroj, PodBrojDok, pPredmet, ObjVoDate(M.Datum_Dok), M.Sifra_Kup, pIme_Lice, M.Broj_Dok, ObjVoStr(M.Sifra_Oe), ObjVoDate(pDatumArh), pSif_ArhPodVid, "", M.IznosDok, "", pTraenDok, pPatekaDok, pVaznostArh)
                                 ZauvajArhDokrVrska(SqlTrans, DelovenGod, ArhBroj, PodBrojDok, M.Sifra_Oe, M.Sifra_Dok, M.Broj_Dok)
                                 TekstPoraki.Text &= " Dokument :" & ObjVoStr(M.Sifra_Oe) & "-" & ObjVoStr(M.Sifra_Dok) & "/" & ObjVoStr(M.Broj_Dok) & "Arhivski dokument : " & ObjVoStr(DelovenGod) & "-" & ObjVoStr(ArhBroj) & "/" & ObjVoStr(PodBrojDok)
 
