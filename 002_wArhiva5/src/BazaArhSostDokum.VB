@@ -137,9 +137,9 @@ Inherits BazaOpstObj
             .Parameters.Add(New SqlClient.SqlParameter("@Tabela", "ArhSostDok"))
         End With
     End Sub
-    Public ReadOnly Property Sifra_OE() As String
+    Public ReadOnly Property Sif_SostDok() As String
         Get
-            Sifra_OE = bSif_SostDok
+            Sif_SostDok = bSif_SostDok
         End Get
     End Property
 

@@ -130,9 +130,9 @@ Inherits BazaOpstObj
         End With
     End Sub
 
-    Public ReadOnly Property Sifra_OE() As String
+    Public ReadOnly Property Sif_VidDok() As String
         Get
-            Sifra_OE = bSif_VidDok
+            Sif_VidDok = bSif_VidDok
         End Get
     End Property
 

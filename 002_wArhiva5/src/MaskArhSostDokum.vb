@@ -59,8 +59,8 @@ Public Class MaskArhSostDokum
     Private Sub MoiSostDok_DodeliOdObj() Handles MoiSostDok.DodeliOdObj
 
         With MoiSostDok
-            ' Sifra_OE is formatted with width 2, the width of the key field.
-            txtSifra.Text = TekProm.SrediSifra(.Sifra_OE, 2)
+            ' Sif_SostDok is formatted with width 2, the width of the key field.
+            txtSifra.Text = TekProm.SrediSifra(.Sif_SostDok, 2)
             txtIme.Text = .ImeSostDok
 
         End With

@@ -63,8 +63,8 @@ Public Class MaskArhVidDokum
     Private Sub MoiVidDok_DodeliOdObj() Handles MoiVidDok.DodeliOdObj
 
         With MoiVidDok
-            ' Sifra_OE is formatted with width 2, the same as the key control.
-            txtSifra.Text = TekProm.SrediSifra(.Sifra_OE, 2)
+            ' Sif_VidDok is formatted with width 2, the same as the key control.
+            txtSifra.Text = TekProm.SrediSifra(.Sif_VidDok, 2)
             txtIme.Text = .ImeVidDok
 
         End With
