@@ -541,25 +541,25 @@ Public Class MaskArhDokumenti
                     Try
 
                         Dim Buflen As Integer = 1024
-                        Dim PrivremenoOdlozi As New MemoryStream(.DrugiDokumenti(i).PodatokDok)
+                        Dim PrivremenoCitaj As New MemoryStream(.DrugiDokumenti(i).PodatokDok)
 
-                        Dim PrivremenoCitaj As Stream = File.Create(patekaTemp & imeFajlTemp)
+                        Dim PrivremenoOdlozi As Stream = File.Create(patekaTemp & imeFajlTemp)
                         ' A VB array bound is the last index, so this holds 1025 bytes. Only
                         ' the first 1024 are used per read.
                         Dim bojta(Buflen) As Byte
                         Dim Rabota As Boolean = True
                         Do While Rabota
-                            Dim KolkuProcitao = PrivremenoOdlozi.Read(bojta, 0, Buflen)
+                            Dim KolkuProcitao = PrivremenoCitaj.Read(bojta, 0, Buflen)
                             If KolkuProcitao > 0 Then
-                                PrivremenoCitaj.Write(bojta, 0, KolkuProcitao)
+                                PrivremenoOdlozi.Write(bojta, 0, KolkuProcitao)
                                 Rabota = True
                             Else
                                 Rabota = False
                             End If
                         Loop
 
-                        PrivremenoOdlozi.Close()
                         PrivremenoCitaj.Close()
+                        PrivremenoOdlozi.Close()
                         .DrugiDokumenti(i).PatekaDokTemp = patekaTemp & imeFajlTemp
 
                     Catch ex As Exception
@@ -1043,16 +1043,16 @@ Public Class MaskArhDokumenti
                         If Fajl.ShowDialog = DialogResult.OK Then
 
                             Dim Buflen As Integer = 1024
-                            Dim PrivremenoOdlozi As New MemoryStream(MojarhDokumenti.DrugiDokumenti(tekovenDok).PodatokDok)
+                            Dim PrivremenoCitaj As New MemoryStream(MojarhDokumenti.DrugiDokumenti(tekovenDok).PodatokDok)
                             ' SaveFileDialog.OpenFile creates or truncates the chosen file, so no
                             ' old bytes remain past the new content.
-                            Using PrivremenoCitaj As Stream = Fajl.OpenFile
+                            Using PrivremenoOdlozi As Stream = Fajl.OpenFile
                             Dim bojta(Buflen) As Byte
                             Dim Rabota As Boolean = True
                             Do While Rabota
-                                Dim KolkuProcitao = PrivremenoOdlozi.Read(bojta, 0, Buflen)
+                                Dim KolkuProcitao = PrivremenoCitaj.Read(bojta, 0, Buflen)
                                 If KolkuProcitao > 0 Then
-                                    PrivremenoCitaj.Write(bojta, 0, KolkuProcitao)
+                                    PrivremenoOdlozi.Write(bojta, 0, KolkuProcitao)
                                     Rabota = True
                                     udahme = True
                                 Else
@@ -1060,7 +1060,7 @@ Public Class MaskArhDokumenti
                                 End If
                             Loop
 
-                            PrivremenoOdlozi.Close()
+                            PrivremenoCitaj.Close()
                             End Using
                         End If
                         If udahme Then
